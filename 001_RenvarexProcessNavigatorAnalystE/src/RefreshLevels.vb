@@ -1,0 +1,63 @@
+Imports Renvarex.ProcessNavigator.AnalystEdition.mdlMain
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Microsoft.Win32
+
+Public Class RefreshLevels
+
+	Public Sub ch()
+
+		Dim pMapCount As Integer
+		Dim objRollback As New clsRollback
+		pMapCount = gProcessObjects.Maps.Count
+
+		gEventProgress.RaiseProgressBegin("Refreshing Levels", pMapCount, 2, True)
+
+		If pMapCount > 0 Then
+			Try
+				' Opened before any save so a cancel can restore every map saved since.
+				objRollback.InitiateRollbackSession("Refresh Levels")
+				Dim LevelPropertyName As String = RegistryInterface.ReadValue(Registry.CurrentUser, _
+						"SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "AutoLevel Property Name", "ProcessLevel")
+				For Each objMap As Map In gProcessObjects.Maps
+					For Each objNode As Node In objMap.Nodes
+						Try
+							' Compared as lowercase text, so a value differing only in case is
+							' left as is.
+							If objNode.Properties(LevelPropertyName).Value.ToString.ToLower <> objNode.Level.ToString.ToLower Then
+
+								objMap.AddUpdateCustomPropertyLoadTimeAction(objNode.MatchingReference, _
+								LevelPropertyName, objNode.Level.ToString, 0)
+
+							End If
+						Catch
+
+						End Try
+
+					Next
+					' Checked before saving, so when cancelled the current map's queued updates
+					' are not saved.
+					If gEventProgress.Cancelled Then Exit For
+					objMap.SaveLoadTimeActions()
+					gEventProgress.RaiseProgressIncrement("Completed " & objMap.FullPathAndFileName, 3, Nothing)
+				Next
+			Catch ex As Exception
+				gEventProgress.RaiseUnanticipatedException("An error occurred when refreshing levels.", ex)
+			Finally
+				If gEventProgress.Cancelled Then
+					gEventProgress.RaiseProgressEnd("Refresh Level cancelled by user.", 2, False)
+					' Undoes the maps already saved since the session began.
+					objRollback.RestoreRollback()
+				Else
+					gEventProgress.RaiseProgressEnd("Completed Refresh Levels", 2, False)
+				End If
+				gEventProgress.CancelCompleted()
+				objRollback.TerminateRollbackSession()
+			End Try
+		Else
+			gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Refreshing Levels.", 2)
+		End If
+		gEventProgress.CancelCompleted()
+	End Sub
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class ctlPIPSmall
+
+End Class
