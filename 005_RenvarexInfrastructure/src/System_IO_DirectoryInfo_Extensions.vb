@@ -87,7 +87,13 @@ Public Module System_IO_DirectoryInfo_Extensions
                 strRemoteName = Space$(255)
                 lBufferSize = 255
                 ' If the drive is not mapped or the call fails, the result stays empty.
-                If NativeMethods.WNetGetConnection32(strLocalName, strRemoteName, lBufferSize) = NativeMethods.NO_ERROR Then
+                ' Where MPR.DLL does not exist (not Windows) no drive is mapped.
+                Dim lResult As Integer = -1
+                Try
+                    lResult = NativeMethods.WNetGetConnection32(strLocalName, strRemoteName, lBufferSize)
+                Catch exNoDll As DllNotFoundException
+                End Try
+                If lResult = NativeMethods.NO_ERROR Then
                     ' The remote name ends at the first null character, and the rest of the buffer
                     ' is padding. With Z: mapped to \\host\share, Z:\Reports\Q1 gives
                     ' \\host\share\Reports\Q1.
