@@ -717,6 +717,86 @@ Friend Class AssemblyConstants
         trIDCmdLineRefreshProcessMetrics = 4022
         trIDCmdLineResetLibraryFiles = 4023
 
+        'frmMain menu captions (numbers as the c_mintmnu constants of frmMain)
+        trIdMnuFileCaption = 1002
+        trIdMnuDatabaseCaption = 1006
+        trIdMnuXMLHierarchy = 1008
+        trIdMnuFileExitCaption = 1010
+        trIdMnuViewCaption = 1011
+        trIdMnuMultiMapCaption = 1019
+        trIdMnuMultiMapRefreshCaption = 1021
+        trIdMnuToolsCaption = 1030
+        trIdMnuToolsOptionCaption = 1031
+        trIdMnuHelpCaption = 1032
+        trIdMnuHelpAboutCaption = 1034
+        trIdMnuToolsRunTaskFileCaption = 1039
+        trIdMnuExportCaption = 1062
+        trIdMnuHTMLWizardCaption = 1063
+        trIdMnuAEHelpCaption = 1067
+        trIdMnuCheckUpdateCaption = 1068
+        trIdMnuSupportHome = 1072
+        trIdMnuFAQs = 1073
+        trIdMnuEditCaption = 1076
+        trIdMnuEditReplaceHyperlinkCaption = 1077
+        trIdMnuViewRefreshCaption = 1079
+        trIdMnuEditReplaceDataCaption = 1080
+        trIdMnuEditReplaceShapeCaption = 1081
+        trIdMnuExcelXML = 1082
+        trIdMnuSingleExcelXML = 1083
+        trIdMnuImport = 1084
+        trIdMnuGenerateMapsFromXMLCatalogue = 1085
+        trIdMnuRefreshExcelHierarchy = 1086
+        trIdMnuRefreshVisioFiles = 1087
+        trIdMnuActivationStatus = 1502
+        trIdMnuGenerateNextLevelCaption = 1503
+        trIdMnuGenerateProcessHierarchyCaption = 1504
+        trIdMnuXMLCatalogue = 1505
+        trIdMnuProjectXML = 1506
+        trIdMnuEditInMappingEdition = 1507
+        trIdMnuPrintInMappingEdition = 1508
+        trIdMnuRemoveFromList = 1509
+        trIdMnuSelectAll = 1510
+        trIdMnuDeleteallOffPageConnectors = 1511
+
+        'frmMain tool bar tool tips
+        trIdO14HReplaceHyperlinkToolTipString = 1201
+        trIdO14HReplaceDataToolTipString = 1202
+        trIDO15HOptionsToolTipString = 1203
+        trIDO15hMappingOptionsToolTipString = 1204
+        trIDO15hRefreshOffPageConnectorsToolTipString = 1205
+        trIDO15hGenerateNextLevelToolTipString = 1206
+        trIDO15hGenerateProcessHierarchyToolTipString = 1207
+        trIDO15hExportToDatabaseToolTipString = 1208
+        trIDO15HExportToHTMLToolTipString = 1209
+        trIDO15hExportToXMLHierarchyToolTipString = 1210
+        trIDO15hExportToXMLCatalogueToolTipString = 1211
+        trIDO15hExportToProjectToolTipString = 1212
+        trIDO15HOtherReportToolTipString = 1213
+        trIDO15HHelpToolTipString = 1214
+        trIDO15HCheckForUpdatesToolTipString = 1215
+        trIdO18HNewVisioProcessToolTipString = 1216
+        trIDO19hNewExcelProcessToolTipString = 1217
+        trIdO4HReplaceShapesToolTipString = 1218
+        trIDO301GeneratePlanningChartToolTipString = 1219
+        trIDO303ExportToMultipleExcelToolTipString = 1220
+        trIDO303ExportToSingleExcelToolTipString = 1221
+        trIDO303ExportToVisioToolTipString = 1222
+        trIDO303ImportXMLCatalogueToolTipString = 1223
+        trIDO303ImportXMLExcelToolTipString = 1224
+        trIdO303ImportPropertiesToolTipString = 1225
+        trIDO303ImportXMLFromVSDVisioToolTipString = 1226
+
+        'messages
+        trIdo2DScr1Info5pt2Caption = 2240
+        trIdDRMValidMapFileMsg = 2487
+        trIDMainMsgAProcessObjectsNotInstalled = 2605
+        trIdO4HMapsDocumentsMissingMsg = 2606
+        trIdO15HSelectMapsMsg = 2607
+        trIdExportNoMapsOpenMsg = 2611
+        trIdExportNoMapsLoadedMsg = 2671
+        trMapsNotAvailable = 2757
+        trNoMapsLoaded = 2758
+
     End Enum
 
 #End Region

@@ -42,7 +42,7 @@ Public Class E2EGenerator
                 If IsFileWritable(value) Then
                     mstrFileName = value
                 Else
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trcError)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             Else
@@ -50,7 +50,7 @@ Public Class E2EGenerator
                 If IsPathWritable(strPath) Then
                     mstrFileName = value
                 Else
-                    gEventProgress.ReportEvent("The path '" & GetPath(value) & "' is not accessible or could not be created. Please select another file.", ProcessNavigatorConstants.enumMessageType.trcError)
+                    gEventProgress.ReportEvent("The path '" & GetPath(value) & "' is not accessible or could not be created. Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             End If
@@ -119,7 +119,7 @@ Public Class E2EGenerator
                     End If
                     gProcessObjects.E2EDiagrams.CreateNewMapWithMMoaPLTA(strFullPathAndFileName, strTempFileName, mstrLayoutStyle)
                     gProcessObjects.E2EDiagrams.BeginVisioScope(strFullPathAndFileName)
-                    gEventProgress.RaiseProgressIncrement("Created " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.prsSucceeded, Nothing)
+                    gEventProgress.RaiseProgressIncrement("Created " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                 Catch objTRO As TemplateReadOnlyException
                     objE2EDiagram = Nothing
                     strSummary = "The End-to-End Process Diagram could not be created."
@@ -152,7 +152,7 @@ Public Class E2EGenerator
                 blnVisioWasRunning = gProcessObjects.IsVisioRunning
                 ' File-change processing is suspended while the diagram is generated and restored
                 ' in Finally. Identity verification run mode leaves it untouched.
-                If Not (ProcessNavigatorSupport.RunMode = enumRunMode.trIdentityVerification) Then gfrmMainMDI.ProcessFileChanges = False
+                If Not (ProcessNavigatorSupport.RunMode = enumRunMode.trWindowsNonUserInteractive) Then gfrmMainMDI.ProcessFileChanges = False
                 objE2EDiagram = CreateE2EFile(FullPathAndFileName)
             Catch objCOMException As System.Runtime.InteropServices.COMException
                 ' Only this error code is reported as a Visio responsiveness problem. Any other
@@ -174,9 +174,9 @@ Public Class E2EGenerator
             ' Runs on success, failure and cancellation alike, so progress always ends and the
             ' cancel request is always acknowledged.
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Generate End-to-End Process Diagram cancelled by user.", ProcessNavigatorConstants.MessageStatus.prsSucceeded, False)
+                gEventProgress.RaiseProgressEnd("Generate End-to-End Process Diagram cancelled by user.", ProcessNavigatorConstants.MessageStatus.trLow, False)
             Else
-                gEventProgress.RaiseProgressEnd("Completed generating the End-to-End Process Diagram", ProcessNavigatorConstants.MessageStatus.prsSucceeded, False)
+                gEventProgress.RaiseProgressEnd("Completed generating the End-to-End Process Diagram", ProcessNavigatorConstants.MessageStatus.trLow, False)
             End If
             gEventProgress.CancelCompleted()
             If blnLeaveChartOpen = False Then
@@ -188,7 +188,7 @@ Public Class E2EGenerator
                     End If
                 End If
             End If
-            If Not (ProcessNavigatorSupport.RunMode = enumRunMode.trIdentityVerification) Then gfrmMainMDI.ProcessFileChanges = True
+            If Not (ProcessNavigatorSupport.RunMode = enumRunMode.trWindowsNonUserInteractive) Then gfrmMainMDI.ProcessFileChanges = True
         End Try
     End Sub
     Private Function GetOrCreateE2EDiagramPage(ByVal objE2EDiagram As E2EDiagram) As E2EDiagramPage

@@ -47,7 +47,7 @@ Public NotInheritable Class FixStencils
         Dim fullFileName As String = vbNullString
         While Not gEventProgress.Cancelled AndAlso i < fullFileNames.Count
             fullFileName = fullFileNames(i)
-            gEventProgress.RaiseDisplayProgressMessage(String.Format("Processing '{0}'", fullFileName), ProcessNavigatorConstants.MessageStatus.Status)
+            gEventProgress.RaiseDisplayProgressMessage(String.Format("Processing '{0}'", fullFileName), ProcessNavigatorConstants.MessageStatus.trLow)
             Try
                 Using [file] As FixStencils.FixStencilsFile = FixStencils.FixStencilsFile.CreateInstance(fullFileName)
                     ' The attribute is a node of the template document, so setting it changes what
@@ -56,7 +56,7 @@ Public NotInheritable Class FixStencils
                     drawingWindowPageAttribute.Value = CStr([file].GetFirstForegroundPageId())
                     [file].UpdateWindowsSection(templateWindowsXmlDocument)
                 End Using
-                gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", fullFileName), ProcessNavigatorConstants.MessageStatus.Status, Nothing)
+                gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", fullFileName), ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
             Catch ex As DataAccessException
                 gEventProgress.RaiseAnticipatedExceptionFromString("Error while re-attaching stencils.", ex.Message)
             End Try
@@ -90,7 +90,7 @@ Public NotInheritable Class FixStencils
         Public Shared Function CreateInstance(ByVal fileName As String) As FixStencilsFile
             ' A registered version above 2010 selects the package format with the 2012 namespace.
             ' Otherwise the single-file XML format with the 2003 namespace is used.
-            If VisioSupport.GetRegisteredVisioVersion() > VisioSupport.VisioVersion.Version2010 Then
+            If VisioSupport.GetRegisteredVisioVersion() > VisioSupport.enumVisioVersion.trVisio2010 Then
                 Return New OpenPackageConventionFixStencilsFile(fileName)
             Else
                 Return New DataDiagramFixStencilsFile(fileName)
@@ -107,7 +107,7 @@ Public NotInheritable Class FixStencils
             Dim windowsXmlDocument As XmlDocument
             Dim namespaceManager As XmlNamespaceManager
             Dim pageIdAttribute As XmlAttribute
-            gEventProgress.RaiseDisplayProgressMessage(String.Format("Extracting window information from '{0}'", FileName), ProcessNavigatorConstants.MessageStatus.Status)
+            gEventProgress.RaiseDisplayProgressMessage(String.Format("Extracting window information from '{0}'", FileName), ProcessNavigatorConstants.MessageStatus.trLow)
             windowsXmlDocument = GetWindowsXmlDocument()
             namespaceManager = New XmlNamespaceManager(windowsXmlDocument.NameTable)
             namespaceManager.AddNamespace("v", VisioNamespace)
@@ -169,7 +169,7 @@ Public NotInheritable Class FixStencils
             Dim windowPart As PackagePart = Nothing
             Dim windowsXmlDocument As XmlDocument = Nothing
             Try
-                windowPart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisioDocumentPart)
+                windowPart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisDocument)
                 windowPart = windowPart.GetPartByRelationshipType(System_IO_Packaging_Extensions.RelativeRelationship.VisioWindowsPart)
                 windowsXmlDocument = windowPart.GetXMLDocumentFromPart()
             Catch ex As Exception
@@ -186,8 +186,8 @@ Public NotInheritable Class FixStencils
 
         Public Overrides Function GetFirstForegroundPageId() As Integer
             Try
-                Dim documentPart As PackagePart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisioDocumentPart)
-                documentPart = documentPart.GetPartByRelationshipType(System_IO_Packaging_Extensions.RelativeRelationship.VisioPagesPart)
+                Dim documentPart As PackagePart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisDocument)
+                documentPart = documentPart.GetPartByRelationshipType(System_IO_Packaging_Extensions.RelativeRelationship.DocumentPages)
                 Dim documentXmlDocument As XmlDocument = documentPart.GetXMLDocumentFromPart()
                 Dim namespaceManager As New XmlNamespaceManager(documentXmlDocument.NameTable)
                 namespaceManager.AddNamespace("v", "http://schemas.microsoft.com/office/visio/2012/main")
@@ -207,7 +207,7 @@ Public NotInheritable Class FixStencils
 
         Public Overrides Sub UpdateWindowsSection(ByVal windowsXmlDocument As XmlDocument)
             Try
-                Dim windowPart As PackagePart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisioDocumentPart)
+                Dim windowPart As PackagePart = _package.GetPartByRelationshipType(System_IO_Packaging_Extensions.RootRelationship.VisDocument)
                 windowPart = windowPart.GetPartByRelationshipType(System_IO_Packaging_Extensions.RelativeRelationship.VisioWindowsPart)
                 windowPart.WriteXmlToPart(windowsXmlDocument, Nothing, False)
             Catch ex As Exception

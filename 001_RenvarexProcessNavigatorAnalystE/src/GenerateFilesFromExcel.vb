@@ -47,7 +47,7 @@ Public Class GenerateFilesFromExcel
             ' Only the outermost call creates the processed-map set and suspends file-change
             ' handling. The recursive calls for subfolders share both.
             mencProcessedFiles = New Encyclopaedia
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                 gfrmMainMDI.ProcessFileChanges = False
             End If
         End If
@@ -237,7 +237,7 @@ Public Class GenerateFilesFromExcel
         If mlngLevel = 0 Then
 
             ' Reset the run mode
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                 gfrmMainMDI.ProcessFileChanges = True
             End If
 
@@ -381,7 +381,7 @@ Public Class GenerateFilesFromExcel
 
             If mlngLevel2 = 0 Then
                 mencProcessedFiles = New Encyclopaedia
-                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                     gfrmMainMDI.ProcessFileChanges = False
                 End If
             End If
@@ -532,7 +532,7 @@ Public Class GenerateFilesFromExcel
 
             End If
 
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                 gfrmMainMDI.ProcessFileChanges = True
             End If
 
@@ -616,7 +616,7 @@ Public Class GenerateFilesFromExcel
 
             ' The change is queued on the element's map and written when that map's load-time
             ' actions are saved.
-            objConsoleMapElement.ParentMap.AddUpdateCustomPropertyLoadTimeAction(newProperty.strMatchingReference, newProperty.strPropertyName, newProperty.strNewValue, ProcessNavigatorConstants.enumVisioDataTypes.clng_DEFAULT)
+            objConsoleMapElement.ParentMap.AddUpdateCustomPropertyLoadTimeAction(newProperty.strMatchingReference, newProperty.strPropertyName, newProperty.strNewValue, ProcessNavigatorConstants.enumVisioDataTypes.trString)
 
         End If
 
@@ -711,7 +711,7 @@ Public Class GenerateFilesFromExcel
     ''' </summary>
     Private Sub PerformExternalDrillDowns(ByVal encProcessedFiles As Encyclopaedia)
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.ProcessFileChanges = False
         End If
 
@@ -725,7 +725,7 @@ Public Class GenerateFilesFromExcel
             Dim enc As Encyclopaedia = Nothing
             ' A snapshot is taken only in interactive mode. Otherwise enc stays Nothing and no
             ' revert is attempted.
-            If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.cnstRunModeInteractive Then
+            If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trNormal Then
                 enc = gfrmMainMDI.SnapshotLoadedFiles()
             End If
 
@@ -800,7 +800,7 @@ Public Class GenerateFilesFromExcel
 
             ' After a cancel, the loaded files are not reverted to the snapshot.
             If Not gEventProgress.Cancelled Then
-                If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.cnstRunModeInteractive Then
+                If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trNormal Then
                     ' Restore the set of loaded files to the initial condition
                     gfrmMainMDI.RevertLoadStatusToSnapshot(enc)
                 End If
@@ -812,7 +812,7 @@ Public Class GenerateFilesFromExcel
             gProcessObjects.CloseVisio()
         End If
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.cnstRunModeDaemon Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.ProcessFileChanges = True
         End If
 
@@ -845,7 +845,7 @@ Public Class GenerateFilesFromExcel
 
         objSourceActivity = objSourcePage.Activities(objExternalDDItem.SourceUniqueID)
 
-        trDD = New trInterface(gProcessObjects, ProcessNavigatorConstants.enumCallingApplication.cnstCallingAppConsole)
+        trDD = New trInterface(gProcessObjects, ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
         objSourceActivity.MapPage.Show(True)
         trDD.DrillDown(objSourceActivity)
         trDD.Dispose()

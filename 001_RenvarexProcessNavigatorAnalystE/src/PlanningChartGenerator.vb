@@ -54,7 +54,7 @@ Public Class PlanningChartGenerator
                 If FileSupport.IsFileWritable(value) Then
                     mstrFileName = value
                 Else  ' existing file but not writable
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.msgEXCEPTION)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             Else  'filename is to be created
@@ -62,7 +62,7 @@ Public Class PlanningChartGenerator
                 If FileSupport.IsPathWritable(pathExists) Then
                     mstrFileName = value
                 Else
-                    gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(value) & "' is not accessible or could not be created. Please select another file.", ProcessNavigatorConstants.enumMessageType.msgEXCEPTION)
+                    gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(value) & "' is not accessible or could not be created. Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             End If
@@ -91,7 +91,7 @@ Public Class PlanningChartGenerator
         If Not Cancelled Then
             Try
                 objPlanningChartNew = gProcessObjects.PlanningCharts.CreateOrOpenPlanningChart(strFileName)
-                gEventProgress.RaiseProgressIncrement("Created " & strFileName, ProcessNavigatorConstants.MessageStatus.stsDOCUMENT, Nothing)
+                gEventProgress.RaiseProgressIncrement("Created " & strFileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
             Catch ex As Renvarex.ProcessNavigator.Common.ProcessObjects.TemplateReadOnlyException
                 objPlanningChartNew = Nothing
                 gEventProgress.RaiseAnticipatedExceptionFromString("The Planning Chart could not be created.",
@@ -116,11 +116,11 @@ Public Class PlanningChartGenerator
 
                 ' File-change processing is switched off while generating and restored in the
                 ' Finally block, but only outside task pane mode.
-                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.rmTASKPANE Then gfrmMainMDI.ProcessFileChanges = False
+                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
 
                 Dim colMaps As Collection(Of Renvarex.ProcessNavigator.Common.ProcessObjects.Node) = gProcessObjects.Maps.Nodes
 
-                gEventProgress.RaiseDisplayProgressMessage("Gathering Planning Chart Data", ProcessNavigatorConstants.MessageStatus.stsDOCUMENT)
+                gEventProgress.RaiseDisplayProgressMessage("Gathering Planning Chart Data", ProcessNavigatorConstants.MessageStatus.trLow)
 
                 ' Keep a sorted ArrayList of all chartable shapes rather than a Collection of all chart instances.
                 Dim arlNodesBySortKey As New ArrayList
@@ -135,7 +135,7 @@ Public Class PlanningChartGenerator
                         Try
                             blnPlanInclude = CBool(objProperties.Item("PlanInclude").Value)
                         Catch ex As Exception
-                            gEventProgress.RaiseDisplayProgressMessage("PlanInclude does not convert to a Boolean so it is assumed to be True.", ProcessNavigatorConstants.MessageStatus.stsDOCUMENT)
+                            gEventProgress.RaiseDisplayProgressMessage("PlanInclude does not convert to a Boolean so it is assumed to be True.", ProcessNavigatorConstants.MessageStatus.trLow)
                         End Try
 
                         If blnPlanInclude Then
@@ -162,7 +162,7 @@ Public Class PlanningChartGenerator
 
                     gEventProgress.RaiseProgressBegin("Generating the Planning Chart",
                                                    arlNodesBySortKey.Count,
-                                                   ProcessNavigatorConstants.MessageStatus.stsDOCUMENT, True)
+                                                   ProcessNavigatorConstants.MessageStatus.trLow, True)
 
                     strChartFile = FullPathAndFileName
                     objPlanningChartNew = CreatePlanningChartFile(strChartFile)
@@ -227,14 +227,14 @@ Public Class PlanningChartGenerator
                                 Next
 
                             End If
-                            gEventProgress.RaiseProgressIncrement(objNode.Name, ProcessNavigatorConstants.MessageStatus.stsDOCUMENT, Nothing)
+                            gEventProgress.RaiseProgressIncrement(objNode.Name, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 
                         Next intNode
 
                     End If
 
                     If Not Cancelled AndAlso objPlanningChartNew IsNot Nothing Then
-                        gEventProgress.RaiseDisplayProgressMessage("Saving", ProcessNavigatorConstants.MessageStatus.stsDOCUMENT)
+                        gEventProgress.RaiseDisplayProgressMessage("Saving", ProcessNavigatorConstants.MessageStatus.trLow)
                         objPlanningChartNew.Save()
                     End If
 
@@ -260,9 +260,9 @@ Public Class PlanningChartGenerator
         Finally
 
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Generate Planning Chart cancelled by user.", ProcessNavigatorConstants.MessageStatus.stsDOCUMENT, False)
+                gEventProgress.RaiseProgressEnd("Generate Planning Chart cancelled by user.", ProcessNavigatorConstants.MessageStatus.trLow, False)
             Else
-                gEventProgress.RaiseProgressEnd("Completed generating the Planning Chart", ProcessNavigatorConstants.MessageStatus.stsDOCUMENT, False)
+                gEventProgress.RaiseProgressEnd("Completed generating the Planning Chart", ProcessNavigatorConstants.MessageStatus.trLow, False)
             End If
 
             gEventProgress.CancelCompleted()
@@ -277,7 +277,7 @@ Public Class PlanningChartGenerator
                 End If
             End If ' Only close the view if it wasn't open on entry
 
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.rmTASKPANE Then gfrmMainMDI.ProcessFileChanges = True
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
 
         End Try
 

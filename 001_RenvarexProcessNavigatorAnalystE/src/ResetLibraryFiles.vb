@@ -48,17 +48,17 @@ Public Class ResetLibraryFiles
                 FindLockedAndApprovedFiles()
 
                 If m_colLockedInPrelive.Count > 0 Then
-                    gEventProgress.RaiseDisplayProgressMessage(CStr(m_colLockedInPrelive.Count) & " locked files found in Prelive, unlocking...", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage(CStr(m_colLockedInPrelive.Count) & " locked files found in Prelive, unlocking...", ProcessNavigatorConstants.MessageStatus.trMedium)
                     ProcessLockedPreliveFiles()
                 Else
-                    gEventProgress.RaiseDisplayProgressMessage("No locked files found in the Prelive", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("No locked files found in the Prelive", ProcessNavigatorConstants.MessageStatus.trMedium)
                 End If
 
                 If m_colApprovedInPrelive.Count > 0 Then
-                    gEventProgress.RaiseDisplayProgressMessage(CStr(m_colApprovedInPrelive.Count) & " approved files found in Prelive, checking for Live version...", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage(CStr(m_colApprovedInPrelive.Count) & " approved files found in Prelive, checking for Live version...", ProcessNavigatorConstants.MessageStatus.trMedium)
                     ProcessApprovedPreliveFiles()
                 Else
-                    gEventProgress.RaiseDisplayProgressMessage("No approved files found in the Prelive", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("No approved files found in the Prelive", ProcessNavigatorConstants.MessageStatus.trMedium)
                 End If
 
                 ' Runs last because it repoints MultiMapRoot to Live and reloads
@@ -75,13 +75,13 @@ Public Class ResetLibraryFiles
     Private Sub FindLockedAndApprovedFiles()
         ProcessNavigatorSupport.MultiMapRoot = m_strPreliveMapStoreRoot
         ' The maps list form is only touched when not running silently.
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.rmSilent Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.InitialiseMapsList()
         End If
 
         LoadDocuments()
         For Each objMap As Map In gProcessObjects.Maps
-            If objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.lsLockedByAnotherUser Then
+            If objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess Then
                 m_colLockedInPrelive.Add(objMap)
             End If
 
@@ -98,7 +98,7 @@ Public Class ResetLibraryFiles
 
         For Each objMap As Map In m_colLockedInPrelive
             Try
-                gEventProgress.RaiseDisplayProgressMessage("Adding unlock LTA to " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                gEventProgress.RaiseDisplayProgressMessage("Adding unlock LTA to " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                 ' Report-only mode reports the map but neither adds nor saves the load-time
                 ' action.
@@ -106,7 +106,7 @@ Public Class ResetLibraryFiles
                     objMap.AddUnLockForApprovalLoadTimeAction()
                     objMap.SaveLoadTimeActions()
                 Else
-                    gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, LTA has not been added", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, LTA has not been added", ProcessNavigatorConstants.MessageStatus.trMedium)
                 End If
 
             Catch ex As Exception
@@ -130,12 +130,12 @@ Public Class ResetLibraryFiles
             ' overwritten.
             If Not FileSupport.FileExists(strLiveMapFullPathAndFileName) Then
                 Try
-                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strLiveMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strLiveMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                     If Not m_bolReportOnly Then
                         FileSupport.CopyFile(objMap.FullPathAndFileName, strLiveMapFullPathAndFileName)
                     Else
-                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
 
                 Catch ex As Exception
@@ -149,7 +149,7 @@ Public Class ResetLibraryFiles
     Private Sub ProcessLiveFiles()
 
         ProcessNavigatorSupport.MultiMapRoot = m_strLiveMapStoreRoot
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.rmSilent Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.InitialiseMapsList()
         End If
 
@@ -165,12 +165,12 @@ Public Class ResetLibraryFiles
             ' skip the other.
             If Not FileSupport.FileExists(strSandpitMapFullPathAndFileName) Then
                 Try
-                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strSandpitMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strSandpitMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                     If Not m_bolReportOnly Then
                         FileSupport.CopyFile(objMap.FullPathAndFileName, strSandpitMapFullPathAndFileName)
                     Else
-                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
 
                 Catch ex As Exception
@@ -180,12 +180,12 @@ Public Class ResetLibraryFiles
 
             If Not FileSupport.FileExists(strPreliveMapFullPathAndFileName) Then
                 Try
-                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strPreliveMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                    gEventProgress.RaiseDisplayProgressMessage("Copying " & objMap.FullPathAndFileName & " to " & strPreliveMapFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                     If Not m_bolReportOnly Then
                         FileSupport.CopyFile(objMap.FullPathAndFileName, strPreliveMapFullPathAndFileName)
                     Else
-                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.mssInfoLevel2)
+                        gEventProgress.RaiseDisplayProgressMessage("ReportOnly mode, copy has not taken place", ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
 
                 Catch ex As Exception
@@ -200,7 +200,7 @@ Public Class ResetLibraryFiles
 
         ProcessNavigatorSupport.MultiMapRoot = m_strPreliveMapStoreRoot
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.rmSilent Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.InitialiseMapsList()
         End If
         LoadDocuments()

@@ -216,13 +216,13 @@ Partial Public Class SimulateAndAggregate
                 Dim strPCRFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.Year & datNow.Month & datNow.Day & " " & datNow.Hour & datNow.Minute & datNow.Second & ".docx"
                 Dim strPDFFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.Year & datNow.Month & datNow.Day & " " & datNow.Hour & datNow.Minute & datNow.Second & ".pdf"
 
-                gEventProgress.RaiseDisplayProgressMessage("Writing Process Comparison Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.Information)
+                gEventProgress.RaiseDisplayProgressMessage("Writing Process Comparison Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.trLow)
 
                 'Archive the old PDF
                 If FileSupport.FileExists(strPDFFileName) Then
                     ' The old file is copied, not moved; PCR.pdf itself is overwritten by the save
                     ' below. A failed archive is reported, but the save still goes ahead.
-                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPDFFileName & " to " & strPDFFileNameWithDate, ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPDFFileName & " to " & strPDFFileNameWithDate, ProcessNavigatorConstants.MessageStatus.trLow)
                     Try
                         FileSupport.CopyFile(strPDFFileName, strPDFFileNameWithDate)
                     Catch ex As Exception
@@ -232,7 +232,7 @@ Partial Public Class SimulateAndAggregate
 
                 'Archive the old Word
                 If FileSupport.FileExists(strPCRFileName) Then
-                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPCRFileName & " to " & strPCRFileNameWithDate, ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPCRFileName & " to " & strPCRFileNameWithDate, ProcessNavigatorConstants.MessageStatus.trLow)
                     Try
                         FileSupport.CopyFile(strPCRFileName, strPCRFileNameWithDate)
                     Catch ex As Exception
@@ -244,7 +244,7 @@ Partial Public Class SimulateAndAggregate
                 mobjPCR.UpdateFields()
                 ' UpdateFields runs before either save so that the table of contents is filled in
                 ' both the Word and PDF output.
-                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPCRFileName, ProcessNavigatorConstants.MessageStatus.Information)
+                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPCRFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                 Try
                     mobjPCR.Save(strPCRFileName, SaveFormat.Docx)
                 Catch ex As Exception
@@ -257,7 +257,7 @@ Partial Public Class SimulateAndAggregate
                         gEventProgress.RaiseAnticipatedExceptionFromString("Cannot save Process Comparison Report to Word. Is file already open?", "File Save Error")
                     End Try
                 End Try
-                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPDFFileName, ProcessNavigatorConstants.MessageStatus.Information)
+                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPDFFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                 Try
                     mobjPCR.Save(strPDFFileName, SaveFormat.Pdf)
                 Catch ex As Exception

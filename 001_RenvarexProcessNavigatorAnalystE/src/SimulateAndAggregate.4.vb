@@ -20,7 +20,7 @@ Partial Public Class SimulateAndAggregate
         ApplyPathRank(objStartDeliverables)
 
 
-        gEventProgress.RaiseDisplayProgressMessage("Simulating E2EP from " & objE2EP.StartPointID & " to " & objE2EP.EndPointID, Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+        gEventProgress.RaiseDisplayProgressMessage("Simulating E2EP from " & objE2EP.StartPointID & " to " & objE2EP.EndPointID, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
 
         ' This must be set before SimulateTriggers, since SimulateComplexPath reads and extends
         ' mobjE2EP.ExecutionPaths.
@@ -42,7 +42,7 @@ Partial Public Class SimulateAndAggregate
             Try
                 If gEventProgress.Cancelled = False Then
                     '--speed track for status monitoring
-                    gEventProgress.RaiseDisplayProgressMessage("Simulation Commencing for " & objStartDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Simulation Commencing for " & objStartDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
                     '--reset frequencies for next trigger
                     For Each objElement As ElementBase In gProcessObjects.AllElements(False, False)
                         ' Counts from the previous trigger are cleared here so they are not added
@@ -57,9 +57,9 @@ Partial Public Class SimulateAndAggregate
                         ' Frequencies are reported and aggregated only when every run finished
                         ' without the three-failure stop.
                         If SimulateComplexPath(objStartDeliverable) Then
-                            gEventProgress.RaiseDisplayProgressMessage("With respect to Trigger " & objStartDeliverable.Name & " on Map " & objStartDeliverable.ContainingNode.Name & " in file " & FileSupport.GetRelativePathFromMMR(objStartDeliverable.ParentMap.FullPathAndFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+                            gEventProgress.RaiseDisplayProgressMessage("With respect to Trigger " & objStartDeliverable.Name & " on Map " & objStartDeliverable.ContainingNode.Name & " in file " & FileSupport.GetRelativePathFromMMR(objStartDeliverable.ParentMap.FullPathAndFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
 
-                            gEventProgress.RaiseDisplayProgressMessage("the relative frequencies of occurrence are 1 apart from the following:   (if none shown then all objects happen once)", Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+                            gEventProgress.RaiseDisplayProgressMessage("the relative frequencies of occurrence are 1 apart from the following:   (if none shown then all objects happen once)", Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
 
                             For Each objElement As ElementBase In gProcessObjects.AllElements(True, False)
                                 If objElement.SimCumulativePassedTokensAllRuns.Count > 0 Then
@@ -68,7 +68,7 @@ Partial Public Class SimulateAndAggregate
                                     ' no tokens keep the 0 set above.
                                     Dim dblRelativeFreq As Double = objElement.SimCumulativePassedTokensAllRuns.Count / SimulationRuns
                                     objElement.SimFrequencyOfOccurrence = dblRelativeFreq
-                                    If dblRelativeFreq <> 1 Then gEventProgress.RaiseDisplayProgressMessage(dblRelativeFreq.ToString & " for " & objElement.Name & " on Map " & objStartDeliverable.ContainingNode.Name & " in file " & FileSupport.GetRelativePathFromMMR(objStartDeliverable.ParentMap.FullPathAndFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+                                    If dblRelativeFreq <> 1 Then gEventProgress.RaiseDisplayProgressMessage(dblRelativeFreq.ToString & " for " & objElement.Name & " on Map " & objStartDeliverable.ContainingNode.Name & " in file " & FileSupport.GetRelativePathFromMMR(objStartDeliverable.ParentMap.FullPathAndFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
                                 End If
                             Next
                             Call Aggregate(objStartDeliverable)
@@ -83,7 +83,7 @@ Partial Public Class SimulateAndAggregate
                 objE2EP.IsInfinite = True
             End Try
 
-            gEventProgress.RaiseProgressIncrement("Simulation complete for " & objStartDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.Information, " End-to-End Processes")
+            gEventProgress.RaiseProgressIncrement("Simulation complete for " & objStartDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, " End-to-End Processes")
         Next
     End Sub
 
@@ -98,7 +98,7 @@ Partial Public Class SimulateAndAggregate
         ' Runs stop after SimulationRuns, after a run sets blnReturn to False, or once 100
         ' execution paths exist.
         While intRun < SimulationRuns And blnReturn And mobjE2EP.ExecutionPaths.Count < 100
-            gEventProgress.RaiseDisplayProgressMessage("Simulation " & intRun + 1, Common.Helper.ProcessNavigatorConstants.MessageStatus.Progress)
+            gEventProgress.RaiseDisplayProgressMessage("Simulation " & intRun + 1, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
 
             SimInitialiseRun()          'this initialises the relevant SimProperties and clears the queue
             colTokenPasses = New Collection(Of TokenPass)
@@ -255,7 +255,7 @@ Partial Public Class SimulateAndAggregate
             ' reported once per 50 runs and only while the simulation is still succeeding.
             Math.DivRem(CLng(intRun), 50L, lngRunNavigator)
             If blnReturn And lngRunNavigator = 0 Then
-                gEventProgress.RaiseProgressIncrement(intRun & " runs complete", Common.Helper.ProcessNavigatorConstants.MessageStatus.Information, Nothing)
+                gEventProgress.RaiseProgressIncrement(intRun & " runs complete", Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
             End If
 
         End While

@@ -50,7 +50,7 @@ Partial Public Class SimulateAndAggregate
                 'Add a new worksheet to the Excel object
                 objWorkbook.Worksheets.Add(strTitle)
 
-                gEventProgress.RaiseDisplayProgressMessage("Writing worksheet " & strTitle, MessageStatus.General)
+                gEventProgress.RaiseDisplayProgressMessage("Writing worksheet " & strTitle, MessageStatus.trLow)
                 objWorksheet = objWorkbook.Worksheets.Item(strTitle)
 
                 Dim lngColNumber As Integer = 0
@@ -85,7 +85,7 @@ Partial Public Class SimulateAndAggregate
                             .Cells(lngRowNumber, 2).PutValue(objElementBase.MultiMapRank)
                             .Cells(lngRowNumber, 3).PutValue(objElementBase.ElementTypeString)
                             .Cells(lngRowNumber, 4).PutValue(DirectCast(objElementBase, ShapeBase).Properties("ValueAdded").Value)
-                            If objElementBase.ElementType = ShapeType.SimpleTask Or objElementBase.ElementType = ShapeType.SimpleEvent Then
+                            If objElementBase.ElementType = ShapeType.trActivity Or objElementBase.ElementType = ShapeType.trActivity Then
                                 intActivityCounter = intActivityCounter + 1
                                 ' This counter is separate from lngRowNumber, so the checklist
                                 ' holds only SimpleTask and SimpleEvent rows with no gaps. It
@@ -146,7 +146,7 @@ Partial Public Class SimulateAndAggregate
                         strTitle = "Pathway " & lngCounter & " detail"
                         objWorkbook.Worksheets.Add(strTitle)
 
-                        gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.General)
+                        gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.trLow)
                         Dim expWorksheet As Aspose.Cells.Worksheet
                         expWorksheet = objWorkbook.Worksheets(strTitle)
                         lngRowNumber = 0
@@ -172,7 +172,7 @@ Partial Public Class SimulateAndAggregate
 
                                 ' AND_Join elements get no row, so they add nothing to the
                                 ' pathway totals.
-                                If Not objElementBase.ElementType = ShapeType.AND_Join Then
+                                If Not objElementBase.ElementType = ShapeType.trRelationship Then
                                     lngRowNumber = lngRowNumber + 1
                                     Dim strObject As String = objElementBase.ConnectName
                                     .Cells(lngRowNumber, 0).PutValue(strObject)
@@ -277,7 +277,7 @@ Partial Public Class SimulateAndAggregate
                     'Add a new worksheet to the Excel object
                     objWorkbook.Worksheets.Add(strTitle)
 
-                    gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.General)
+                    gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.trLow)
                     Dim expWorksheet As Aspose.Cells.Worksheet
                     expWorksheet = objWorkbook.Worksheets.Item(strTitle)
 
@@ -310,7 +310,7 @@ Partial Public Class SimulateAndAggregate
                 'Add a new worksheet to the Excel object
                 objWorkbook.Worksheets.Add(strTitle)
 
-                gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.General)
+                gEventProgress.RaiseDisplayProgressMessage("Writing path worksheet " & strTitle, MessageStatus.trLow)
                 Dim diffWorksheet As Aspose.Cells.Worksheet
                 diffWorksheet = objWorkbook.Worksheets(strTitle)
                 For intCounter5 As Integer = 0 To objTopPathways.Count - 1
@@ -330,7 +330,7 @@ Partial Public Class SimulateAndAggregate
                 ' overwrites the earlier file.
                 Dim strPathDetailname As String = "From " & objE2EP.StartPointID & " to " & strEndPointID & ".xlsx"
                 Dim strPathDetailFilePath = ProcessStatusReportFolder() & "\" & strPathDetailname
-                gEventProgress.RaiseDisplayProgressMessage("Saving detailed model to " & strPathDetailFilePath, MessageStatus.General)
+                gEventProgress.RaiseDisplayProgressMessage("Saving detailed model to " & strPathDetailFilePath, MessageStatus.trLow)
                 Try
                     objWorkbook.Save(strPathDetailFilePath, Aspose.Cells.SaveFormat.Xlsx)
                 Catch ex As Exception

@@ -495,7 +495,7 @@ Partial Public Class SimulateAndAggregate
     Private Function TimeFactorToConvertToHours(objElement As ElementBase, strPropertyName As String) As Double
         Dim factor As Double = 1.0
         Dim strUnitsPropertyname As String
-        If objElement.ElementType <> ShapeType.Relationship Then
+        If objElement.ElementType <> ShapeType.trRelationship Then
             ' Only TotalEffort and WaitTime have a units property mapped here.
             If strPropertyName.ToLower = "totaleffort" Then strUnitsPropertyname = "TimeUnitsEffort" Else If strPropertyName.ToLower = "waittime" Then strUnitsPropertyname = "TimeUnitsWaitTime"
             Try

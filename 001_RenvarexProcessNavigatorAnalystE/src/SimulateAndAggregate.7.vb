@@ -72,7 +72,7 @@ Partial Public Class SimulateAndAggregate
             gEventProgress.RaiseAnticipatedExceptionFromString(strMessage, "Probabilities sum To greater Then 100%, simulation cannot proceed.")
             ValidateProperties = False
           Else
-            gEventProgress.RaiseDisplayProgressMessage(strMessage & vbNewLine & "Probabilities sum To less than 100%. The remaining " & CStr((1 - dblTotalProbability) * 100) & "% will be automatically apportioned.", ProcessNavigatorConstants.MessageStatus.prnMessageOK)
+            gEventProgress.RaiseDisplayProgressMessage(strMessage & vbNewLine & "Probabilities sum To less than 100%. The remaining " & CStr((1 - dblTotalProbability) * 100) & "% will be automatically apportioned.", ProcessNavigatorConstants.MessageStatus.trLow)
             Dim lngUnspecifiedBranches As Integer
             lngUnspecifiedBranches = 0
             For Each objRelationship As Relationship In objDecision.SimRelationshipsOut
@@ -132,15 +132,15 @@ Partial Public Class SimulateAndAggregate
       SimInitialiseAggregation()
 
       If blnWriteVerticallyAggregatedValuesToMap Then 'TouchedBySimulation is used on-map to show pathways 
-        gEventProgress.RaiseProgressBegin("Vertical Aggregation In Progress", gProcessObjects.Maps.NodesAtLevel(objSingleStartPoint.Level).Count, ProcessNavigatorConstants.MessageStatus.prnMessageOK, True)
+        gEventProgress.RaiseProgressBegin("Vertical Aggregation In Progress", gProcessObjects.Maps.NodesAtLevel(objSingleStartPoint.Level).Count, ProcessNavigatorConstants.MessageStatus.trLow, True)
         For Each objNode As Node In gProcessObjects.Maps.NodesAtLevel(objSingleStartPoint.Level)
           AggregateVertically(objNode)
-          gEventProgress.RaiseProgressIncrement(objNode.Name, ProcessNavigatorConstants.MessageStatus.prnMessageOK, " Maps")
+          gEventProgress.RaiseProgressIncrement(objNode.Name, ProcessNavigatorConstants.MessageStatus.trLow, " Maps")
         Next
-        gEventProgress.RaiseProgressEnd("Vertical Aggregation Complete", ProcessNavigatorConstants.MessageStatus.prnMessageOK, False)
+        gEventProgress.RaiseProgressEnd("Vertical Aggregation Complete", ProcessNavigatorConstants.MessageStatus.trLow, False)
       End If
 
-      gEventProgress.RaiseDisplayProgressMessage("Horizontal Aggregation In Progress For " & objSingleStartPoint.Name, ProcessNavigatorConstants.MessageStatus.prnMessageOK)
+      gEventProgress.RaiseDisplayProgressMessage("Horizontal Aggregation In Progress For " & objSingleStartPoint.Name, ProcessNavigatorConstants.MessageStatus.trLow)
       AggregateHorizontally2(objSingleStartPoint)
 
     End If
@@ -162,7 +162,7 @@ Partial Public Class SimulateAndAggregate
         If objElement.ElementType = objProperty.Shapetype Then
           If objElement.SimTouchedBySimulation Then
             If objElement.Level = objSingleStartPoint.Level Then
-              If objElement.ElementType <> ProcessNavigatorConstants.ShapeType.prnTextbox Then
+              If objElement.ElementType <> ProcessNavigatorConstants.ShapeType.trNonRenvarexShape Then
                 Select Case objProperty.AggregationMethod.ToUpper
                   Case "SUM", "AVERAGE"
                     dblAggregate = dblAggregate + TimeNormalisedPropertyValue(objElement, objProperty.Name) * objElement.SimFrequencyOfOccurrence
@@ -214,7 +214,7 @@ Partial Public Class SimulateAndAggregate
     Next
 
     For Each objStartDeliverable As ElementBase In colE2EStartDeliverables
-      gEventProgress.RaiseDisplayProgressMessage("Applying Path Rank", ProcessNavigatorConstants.MessageStatus.prnMessageOK)
+      gEventProgress.RaiseDisplayProgressMessage("Applying Path Rank", ProcessNavigatorConstants.MessageStatus.trLow)
       objStartDeliverable.SimPathRank = 1
       SimRecursePaths(objStartDeliverable, objStartDeliverable)
     Next
@@ -417,7 +417,7 @@ Partial Public Class SimulateAndAggregate
     ' Clearing the flag on the way back lets other paths revisit this shape. While it is on the
     ' current path, a loop back to it is not followed.
     objRootShape.SimRecursed = False
-    gEventProgress.RaiseDisplayProgressMessage(objRootShape.Name & " Path Rank: " & CStr(objRootShape.SimPathRank), ProcessNavigatorConstants.MessageStatus.prnMessageOK)
+    gEventProgress.RaiseDisplayProgressMessage(objRootShape.Name & " Path Rank: " & CStr(objRootShape.SimPathRank), ProcessNavigatorConstants.MessageStatus.trLow)
 
   End Sub
 

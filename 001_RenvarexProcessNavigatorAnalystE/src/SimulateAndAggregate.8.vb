@@ -28,7 +28,7 @@ Partial Public Class SimulateAndAggregate
         End If
 
 
-        gEventProgress.RaiseDisplayProgressMessage("Aggregating " & objRootNode.Name, ProcessNavigatorConstants.MessageStatus.Information)
+        gEventProgress.RaiseDisplayProgressMessage("Aggregating " & objRootNode.Name, ProcessNavigatorConstants.MessageStatus.trLow)
 
         Try
             'Child first
@@ -86,7 +86,7 @@ Partial Public Class SimulateAndAggregate
                         Continue For
                     End If
 
-                    If objVisioShape.ElementType = ProcessNavigatorConstants.ShapeType.NodeHeader Then
+                    If objVisioShape.ElementType = ProcessNavigatorConstants.ShapeType.trNode Then
                         Continue For
                     End If
 

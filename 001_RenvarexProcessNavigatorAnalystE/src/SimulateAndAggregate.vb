@@ -213,7 +213,7 @@ Partial Public Class SimulateAndAggregate
             intProcessCount = gProcessObjects.Maps.E2EPs.Count
             ' Progress steps are processes times runs divided by 50, truncated. For example, 3
             ' processes at 1000 runs give 60 steps. Fewer than 50 runs in total gives 0 steps.
-            gEventProgress.RaiseProgressBegin("Simulation In Progress", CInt(Truncate((intProcessCount * SimulationRuns) / 50)), ProcessNavigatorConstants.MessageStatus.Information, True)
+            gEventProgress.RaiseProgressBegin("Simulation In Progress", CInt(Truncate((intProcessCount * SimulationRuns) / 50)), ProcessNavigatorConstants.MessageStatus.trLow, True)
 
 
             ' The header is written before moving to the body bookmarks, because the builder
@@ -407,8 +407,8 @@ Partial Public Class SimulateAndAggregate
                     Dim strSummaryFileName As String = ProcessStatusReportFolder() & "\Metrics Model.xlsx"
                     Dim strPSRFileName As String = ProcessStatusReportFolder() & "\PSR.docx"
                     Dim strPSRPDFFileName As String = ProcessStatusReportFolder() & "\PSR.pdf"
-                    gEventProgress.RaiseDisplayProgressMessage("Saving Process Status Reports to " & ProcessStatusReportFolder(), ProcessNavigatorConstants.MessageStatus.Information)
-                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strPSRFileName, ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Saving Process Status Reports to " & ProcessStatusReportFolder(), ProcessNavigatorConstants.MessageStatus.trLow)
+                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strPSRFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                     ' The save is retried once after the user is asked to close the file. A
                     ' second failure is reported, and the next file is still attempted.
                     Try
@@ -421,7 +421,7 @@ Partial Public Class SimulateAndAggregate
                             gEventProgress.RaiseAnticipatedExceptionFromString("Cannot save Process Status Report to Word.", "File Save Error")
                         End Try
                     End Try
-                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strPSRPDFFileName, ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strPSRPDFFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                     Try
                         mobjPSR.Save(strPSRPDFFileName, Aspose.Words.SaveFormat.Pdf)
                     Catch ex As Exception
@@ -432,7 +432,7 @@ Partial Public Class SimulateAndAggregate
                             gEventProgress.RaiseAnticipatedExceptionFromString("Cannot save Process Status Report to PDF.", "File Save Error")
                         End Try
                     End Try
-                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strSummaryFileName, ProcessNavigatorConstants.MessageStatus.Information)
+                    gEventProgress.RaiseDisplayProgressMessage("Saving " & strSummaryFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                     Try
                         mobjSummaryWorkbook.Save(strSummaryFileName, Aspose.Cells.SaveFormat.Xlsx)
                     Catch ex As Exception
@@ -447,7 +447,7 @@ Partial Public Class SimulateAndAggregate
                 ' Runs whether or not reports are created, as long as the run was not
                 ' cancelled.
                 Persist()
-                gEventProgress.RaiseProgressEnd("Completed Simulation Runs", ProcessNavigatorConstants.MessageStatus.Information, False)
+                gEventProgress.RaiseProgressEnd("Completed Simulation Runs", ProcessNavigatorConstants.MessageStatus.trLow, False)
 
             End If 'Not cancelled
         Else 'Property validation failed

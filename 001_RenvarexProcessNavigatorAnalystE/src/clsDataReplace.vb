@@ -41,7 +41,7 @@ Public Class clsDataReplace
             ' A map pending approval gets no progress increment, so the progress count can end
             ' below the map count.
             If Not objMap.UndergoingApproval Then
-                gEventProgress.RaiseDisplayProgressMessage("Processing " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage("Processing " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                 If encSelectedActivityProps.Count > 0 Then
                     objElementCollection = objMap.Activities
@@ -62,7 +62,7 @@ Public Class clsDataReplace
                 End If
 
                 SaveLoadTimeActions(objMap)
-                gEventProgress.RaiseProgressIncrement("Processed " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseProgressIncrement("Processed " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
             Else
                 gEventProgress.RaiseAnticipatedExceptionFromString(String.Format("Could not replace data in the map ""{0}""", objMap.FullPathAndFileName), "This map is pending approval and cannot be changed.")
             End If
@@ -102,7 +102,7 @@ Public Class clsDataReplace
 
         ' File-change processing on the main form is off for the whole run and is turned back on
         ' at the end. In interactive service mode the main form is not touched.
-        If RunMode <> ProcessNavigatorConstants.enumRunMode.trServiceInteractive Then
+        If RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.ProcessFileChanges = False
         End If
 
@@ -126,13 +126,13 @@ Public Class clsDataReplace
             ReplaceCollectionProperties(objMap, objElementCollection, encPropertyName, blnMatchCase, strSearchFor, strReplaceWith, blnForceCreate, strNodes, strChangeFlagProperty)
             SaveLoadTimeActions(objMap)
 
-            gEventProgress.RaiseProgressIncrement("Processed " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+            gEventProgress.RaiseProgressIncrement("Processed " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
             DoEvents()
 
             intCount += 1
         Loop
 
-        If RunMode <> ProcessNavigatorConstants.enumRunMode.trServiceInteractive Then
+        If RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             gfrmMainMDI.ProcessFileChanges = True
         End If
 
@@ -167,14 +167,14 @@ Public Class clsDataReplace
                 Dim strMessageToDisplay As String = Nothing
                 ' A return value outside these three cases leaves the message as Nothing.
                 Select Case enumProcessInformationFileReturn
-                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trSaveLoadTimeActions_SuccessfulWithChanges
+                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trLoadTimeActionsSaved
                         strMessageToDisplay = "Saved changes to " & objMap.FullPathAndFileName
-                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trSaveLoadTimeActions_SuccessfulNoChanges
+                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trNoLoadTimeActions
                         strMessageToDisplay = "No changes required to " & objMap.FullPathAndFileName
-                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trSaveLoadTimeActions_Failed
+                    Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trErrorSavingLoadTimeActions
                         strMessageToDisplay = "Could not save changes to " & objMap.FullPathAndFileName
                 End Select
-                gEventProgress.RaiseDisplayProgressMessage(strMessageToDisplay, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage(strMessageToDisplay, ProcessNavigatorConstants.MessageStatus.trMedium)
             End If
         End If
     End Sub
@@ -221,7 +221,7 @@ Public Class clsDataReplace
             If blnChanged Then
 
                 'Check the properties of the element
-                gEventProgress.RaiseDisplayProgressMessage("Investigating the properties for the Node " & objCurrentElement.Name, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage("Investigating the properties for the Node " & objCurrentElement.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                 Dim objProperties As Properties = objCurrentElement.Properties
 
                 'Replace Properties of the element according to the specified 

@@ -785,11 +785,11 @@ Friend Class clsDatabase
 			docMaps = mdlMain.gProcessObjects.Maps
 
 			If docMaps Is Nothing Then
-				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsOpenMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trEventError)
+				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsOpenMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 				Exit Function
 			End If
 			If docMaps.Count < 1 Then
-				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsLoadedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trEventError)
+				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsLoadedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 				Exit Function
 			End If
 			
@@ -810,7 +810,7 @@ Friend Class clsDatabase
 			mblnErrorWhileUpdating = False
 			' The progress total is the number of deliverables, nodes and activities; each item
 			' processed adds one step.
-			gEventProgress.RaiseProgressBegin("Beginning Export To Database", lngItemsToExport, Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation, True)
+			gEventProgress.RaiseProgressBegin("Beginning Export To Database", lngItemsToExport, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, True)
 			cncDatabase = New Catalog
 			fOk = ValidateDataBaseFile(cncDatabase)
 			If fOk Then
@@ -834,7 +834,7 @@ Friend Class clsDatabase
 								End Try
 								
 								If Not objDeliverable Is Nothing Then
-									gEventProgress.RaiseProgressIncrement(objDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation, Nothing)
+									gEventProgress.RaiseProgressIncrement(objDeliverable.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 									If Not UpdateDeliverable(cncDatabase, objDeliverable) Then
 										fErrorWhileUpdating = True
 									End If
@@ -868,7 +868,7 @@ Friend Class clsDatabase
 									End Try
 									
 									If Not objNode Is Nothing Then
-										gEventProgress.RaiseProgressIncrement(objNode.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation, Nothing)
+										gEventProgress.RaiseProgressIncrement(objNode.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 										If Not UpdateNode(cncDatabase, objNode) Then
 											fErrorWhileUpdating = True
 										End If
@@ -897,7 +897,7 @@ Friend Class clsDatabase
 										End Try
 										
 										If Not objActivity Is Nothing Then
-											gEventProgress.RaiseProgressIncrement(objActivity.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation, Nothing)
+											gEventProgress.RaiseProgressIncrement(objActivity.Name, Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 											If Not UpdateActivity(cncDatabase, objActivity) Then
 												fErrorWhileUpdating = True
 											End If
@@ -923,7 +923,7 @@ Friend Class clsDatabase
 						gEventProgress.CancelCompleted()
 					Catch objException As Exception
 					End Try
-					gEventProgress.RaiseDisplayProgressMessage(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportCancelledMsg), Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation)
+					gEventProgress.RaiseDisplayProgressMessage(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportCancelledMsg), Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
 				Else
 					If mblnUsingOldDatabaseFile Then
 						Try
@@ -940,9 +940,9 @@ Friend Class clsDatabase
 						gEventProgress.RaiseUnanticipatedException(strMessage, objException)
 					End Try
 					If fErrorWhileUpdating Then
-						gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportUnCompletedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trEventError)
+						gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportUnCompletedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 					Else
-						gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportCompletedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trEventUserInfo)
+						gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdclsDBExportCompletedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trMessage)
 					End If
 				End If
 			End If
@@ -954,7 +954,7 @@ Friend Class clsDatabase
 			' instance can export once.
 			mcolMainTable = Nothing
 			mcolRelationsTable = Nothing
-			gEventProgress.RaiseProgressEnd("Finished Export To Database", Common.Helper.ProcessNavigatorConstants.MessageStatus.trInformation, False)
+			gEventProgress.RaiseProgressEnd("Finished Export To Database", Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, False)
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		End Try
 	End Function

@@ -25,13 +25,13 @@ Public Class clsExport
 
             Try
                 strExportDescription = GetExportDescription(enumExportFormat)
-                If RunMode <> ProcessNavigatorConstants.enumRunMode.trServiceInteractive Then
+                If RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                     gfrmMainMDI.ProcessFileChanges = False
                 End If
 
                 ' The progress range is the combined count, and each exported document adds one
                 ' step.
-                gEventProgress.RaiseProgressBegin(strExportDescription, intExportDocuments, ProcessNavigatorConstants.MessageStatus.trMinorProcess, True)
+                gEventProgress.RaiseProgressBegin(strExportDescription, intExportDocuments, ProcessNavigatorConstants.MessageStatus.trMedium, True)
                 ' Visio is started only if it was not already running, and the Finally block
                 ' closes it only in that case.
                 blnVisioWasRunning = gProcessObjects.IsVisioRunning
@@ -39,27 +39,27 @@ Public Class clsExport
                     gProcessObjects.StartVisio()
                 End If
 
-                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.Maps.Count() & " maps", ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.Maps.Count() & " maps", ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objMap As Map In gProcessObjects.Maps
                     ' After a cancel the loops still run, but every remaining document is skipped
                     ' without a progress step.
                     If Not gEventProgress.Cancelled Then
                         objMap.Export(enumExportFormat)
-                        gEventProgress.RaiseProgressIncrement(objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                        gEventProgress.RaiseProgressIncrement(objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
                 Next objMap
-                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.ProcessHierarchies.Count() & " hierarchies", ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.ProcessHierarchies.Count() & " hierarchies", ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objProcessHierarchy As ProcessHierarchy In gProcessObjects.ProcessHierarchies
                     If Not gEventProgress.Cancelled Then
                         objProcessHierarchy.Export(enumExportFormat)
-                        gEventProgress.RaiseProgressIncrement(objProcessHierarchy.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                        gEventProgress.RaiseProgressIncrement(objProcessHierarchy.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
                 Next objProcessHierarchy
-                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.PlanningCharts.Count() & " planning charts", ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseDisplayProgressMessage("Exporting " & gProcessObjects.PlanningCharts.Count() & " planning charts", ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objPlanningChart As PlanningChart In gProcessObjects.PlanningCharts
                     If Not gEventProgress.Cancelled Then
                         objPlanningChart.Export(enumExportFormat)
-                        gEventProgress.RaiseProgressIncrement(objPlanningChart.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                        gEventProgress.RaiseProgressIncrement(objPlanningChart.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
                     End If
                 Next objPlanningChart
 
@@ -71,17 +71,17 @@ Public Class clsExport
                 If enumExportFormat = ProcessNavigatorConstants.ExportFormats.trVisio And Not blnVisioWasRunning Then
                     gProcessObjects.CloseVisio()
                 End If
-                If RunMode <> ProcessNavigatorConstants.enumRunMode.trServiceInteractive Then
+                If RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                     gfrmMainMDI.ProcessFileChanges = True
                 End If
-                gEventProgress.RaiseProgressEnd("Completed " & strExportDescription, ProcessNavigatorConstants.MessageStatus.trMinorProcess)
+                gEventProgress.RaiseProgressEnd("Completed " & strExportDescription, ProcessNavigatorConstants.MessageStatus.trMedium)
 
             End Try
 
         Else
             'If no maps are selected to export, raise an error to the user,
             'otherwise, the dialog remains open and the user thinks something is going on.
-            gEventProgress.ReportEvent("At least one map must be selected before exporting", ProcessNavigatorConstants.enumMessageType.trWarning)
+            gEventProgress.ReportEvent("At least one map must be selected before exporting", ProcessNavigatorConstants.enumMessageType.trException)
         End If
     End Sub
 
@@ -94,7 +94,7 @@ Public Class clsExport
 
             Case ProcessNavigatorConstants.ExportFormats.trVisio
                 strExportDescrivePtion = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToVisio)
-            Case ProcessNavigatorConstants.ExportFormats.trExcel
+            Case ProcessNavigatorConstants.ExportFormats.trMultipleExcel
                 strExportDescrivePtion = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToMultipleExcel)
         End Select
 

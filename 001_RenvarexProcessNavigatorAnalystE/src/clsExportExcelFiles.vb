@@ -19,7 +19,7 @@ Public Class clsExportExcelFiles
         Dim strSaveError As String
 
         If intMapsCount > 0 Then
-            gEventProgress.RaiseProgressBegin("Exporting to single Excel file", intMapsCount, ProcessNavigatorConstants.MessageStatus.trMinorProcess, True)
+            gEventProgress.RaiseProgressBegin("Exporting to single Excel file", intMapsCount, ProcessNavigatorConstants.MessageStatus.trMedium, True)
             Try
                 Dim objStream As Stream
                 sfdialog = New SaveFileDialog
@@ -78,7 +78,7 @@ Public Class clsExportExcelFiles
             'If no maps are selected to export, raise an error to the user,
             'otherwise, the dialog remains open and the user thinks something is going on.
 
-            gEventProgress.ReportEvent("At least one map  must be selected before exporting to Excel", ProcessNavigatorConstants.enumMessageType.trWarning)
+            gEventProgress.ReportEvent("At least one map  must be selected before exporting to Excel", ProcessNavigatorConstants.enumMessageType.trException)
 
         End If
     End Sub

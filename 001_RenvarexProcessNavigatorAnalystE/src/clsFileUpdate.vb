@@ -92,7 +92,7 @@ Friend Class clsFileUpdate
            rollbackActions.InitiateRollbackSession("Replace Hyperlink")
            ' Outside standalone mode, the main window stops reacting to file changes while this
            ' run writes to the maps. It is switched back on after the loop.
-           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                gfrmMainMDI.ProcessFileChanges = False
            End If
 
@@ -134,7 +134,7 @@ Friend Class clsFileUpdate
                            End If
                            If blnMapNotUpdated = True Or blnFind = True Then
 
-                               gEventProgress.RaiseDisplayProgressMessage("Replacing " & strFind & " in " & strFileName & " with " & strReplace, ProcessNavigatorConstants.MessageStatus.lngSuccessful)
+                               gEventProgress.RaiseDisplayProgressMessage("Replacing " & strFind & " in " & strFileName & " with " & strReplace, ProcessNavigatorConstants.MessageStatus.trLow)
 
                                ' The file is opened ReadWrite. Using disposes the interface even
                                ' if adding or saving the action throws.
@@ -146,7 +146,7 @@ Friend Class clsFileUpdate
                            Else
                                ' A file without strFind is reported as a warning, not an error,
                                ' and is not opened for writing.
-                               Call gEventProgress.RaiseDisplayProgressMessage("No changes required to " & strFileName, ProcessNavigatorConstants.MessageStatus.lngWarning)
+                               Call gEventProgress.RaiseDisplayProgressMessage("No changes required to " & strFileName, ProcessNavigatorConstants.MessageStatus.trLow)
 
 
                            End If
@@ -193,7 +193,7 @@ Friend Class clsFileUpdate
                End If 'gEventProgress.Cancelled = False
            Next 'lngCount
 
-           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                gfrmMainMDI.ProcessFileChanges = True
            End If
            rollbackActions.TerminateRollbackSession()
@@ -225,7 +225,7 @@ Friend Class clsFileUpdate
            Dim rollbackActions As New clsRollback
 
            rollbackActions.InitiateRollbackSession("Replace Shape")
-           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                gfrmMainMDI.ProcessFileChanges = False
            End If
 
@@ -237,7 +237,7 @@ Friend Class clsFileUpdate
 
            ' The last argument enables cancel for the progress display. The total equals the
            ' number of maps, and the Finally below increments once per file.
-           gEventProgress.RaiseProgressBegin("Replacing shapes", colFilesToBeUpdated.Count, ProcessNavigatorConstants.MessageStatus.lngSuccessful, True)
+           gEventProgress.RaiseProgressBegin("Replacing shapes", colFilesToBeUpdated.Count, ProcessNavigatorConstants.MessageStatus.trLow, True)
 
            For Each strFileName In colFilesToBeUpdated
                'Does NOT check out the source file. They should already be checked out.
@@ -297,14 +297,14 @@ Friend Class clsFileUpdate
                Finally
                    ' Runs for every file, whether skipped, failed or changed, so the progress
                    ' count always advances.
-                   gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.lngSuccessful, Nothing)
+                   gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator", "Replace Shapes", "")
                End Try
            Next strFileName
-           gEventProgress.RaiseProgressEnd("Completed replacing shapes", ProcessNavigatorConstants.MessageStatus.lngSuccessful, False)
+           gEventProgress.RaiseProgressEnd("Completed replacing shapes", ProcessNavigatorConstants.MessageStatus.trLow, False)
            gEventProgress.CancelCompleted()
 
-           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+           If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                gfrmMainMDI.ProcessFileChanges = True
            End If
            rollbackActions.TerminateRollbackSession()
@@ -401,7 +401,7 @@ Friend Class clsFileUpdate
 
            Try
                rollbackActions.InitiateRollbackSession("Format Shape")
-               If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+               If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                    gfrmMainMDI.ProcessFileChanges = False
                End If
                ' Read once before the loop. Visio is closed once after all maps, and only if it
@@ -411,7 +411,7 @@ Friend Class clsFileUpdate
                    colFilesToBeUpdated.Add(objItem.FullPathAndFileName)
                Next
 
-               gEventProgress.RaiseProgressBegin("Formatting shapes", colFilesToBeUpdated.Count, ProcessNavigatorConstants.MessageStatus.lngSuccessful, True)
+               gEventProgress.RaiseProgressBegin("Formatting shapes", colFilesToBeUpdated.Count, ProcessNavigatorConstants.MessageStatus.trLow, True)
 
                ' After a cancel, the remaining files are skipped but still counted by the
                ' Finally, so the progress reaches its total.
@@ -467,7 +467,7 @@ Friend Class clsFileUpdate
                        strError = "There was a problem when trying to update the format of '" & strFileName & "'."
                        Call gEventProgress.RaiseUnanticipatedException(strError, exOther)
                    Finally
-                       gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.lngSuccessful, Nothing)
+                       gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                    End Try
                Next
 
@@ -481,14 +481,14 @@ Friend Class clsFileUpdate
                ' Runs even after an unexpected error, so the progress end, cancel completion and
                ' file-change processing always happen.
                If gEventProgress.Cancelled = True Then
-                   gEventProgress.RaiseProgressEnd("Formatting shapes cancelled by user", ProcessNavigatorConstants.MessageStatus.lngSuccessful, False)
+                   gEventProgress.RaiseProgressEnd("Formatting shapes cancelled by user", ProcessNavigatorConstants.MessageStatus.trLow, False)
                    rollbackActions.RestoreRollback()
                Else
-                   gEventProgress.RaiseProgressEnd("Completed formatting shapes", ProcessNavigatorConstants.MessageStatus.lngSuccessful, False)
+                   gEventProgress.RaiseProgressEnd("Completed formatting shapes", ProcessNavigatorConstants.MessageStatus.trLow, False)
                End If
 
                gEventProgress.CancelCompleted()
-               If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.Standalone) Then
+               If (ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive) Then
                    gfrmMainMDI.ProcessFileChanges = True
                End If
                rollbackActions.TerminateRollbackSession()
@@ -719,16 +719,16 @@ Friend Class clsFileUpdate
                        If FileSupport.IsPathWithinPath(strSource, ProcessNavigatorSupport.MultiMapRoot(True), True) = True Then
                            lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trValid
                        Else
-                           lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trOutsideMultiMapPath
+                           lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trFolderNotInMultiMapRoot
                        End If
                    Else
-                       lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trNotReadable
+                       lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trFolderNotReadable
                    End If
                Else
-                   lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trDoesNotExist
+                   lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trFolderDoesNotExist
                End If
            Else
-               lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trIsRootPath
+               lngEvalResult = ProcessNavigatorConstants.enumPathValidation.trFolderNotSpecified
            End If
            ValidateSourceFolder = lngEvalResult
        End Function

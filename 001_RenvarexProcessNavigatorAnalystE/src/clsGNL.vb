@@ -74,7 +74,7 @@ Public Class clsGNL
                 ' The extension is upper-cased before it is compared with the registered Visio
                 ' document extension.
                 If UCase(FileSupport.GetExtension(Value)) <> VisioSupport.GetRegisteredVisioDocExtension(False, "") Then
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsNotVisioFile), ProcessNavigatorConstants.enumMessageType.trMsgDialogWarning)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsNotVisioFile), ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFullPathAndFileName = ""
                     Exit Property
                 End If
@@ -97,7 +97,7 @@ Public Class clsGNL
                 End If
                 If FileSupport.FileExists(Value) Then
                     If Not FileSupport.IsFileWritable(Value) Then
-                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trMsgDialogWarning)
+                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trException)
                         mstrFullPathAndFileName = ""
                     Else
                         mstrFullPathAndFileName = Value
@@ -108,12 +108,12 @@ Public Class clsGNL
                     If FileSupport.IsPathWritable(strPath) Then
                         mstrFullPathAndFileName = Value
                     Else
-                        gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(Value) & "' is not accessible or could not be created. Please select another file,", ProcessNavigatorConstants.enumMessageType.trMsgDialogWarning)
+                        gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(Value) & "' is not accessible or could not be created. Please select another file,", ProcessNavigatorConstants.enumMessageType.trException)
                         mstrFullPathAndFileName = ""
                     End If
                 End If
             Else
-                gEventProgress.ReportEvent("Please select a file.", ProcessNavigatorConstants.enumMessageType.trMsgDialogWarning)
+                gEventProgress.ReportEvent("Please select a file.", ProcessNavigatorConstants.enumMessageType.trException)
                 mstrFullPathAndFileName = ""
             End If
         End Set
@@ -143,17 +143,17 @@ Public Class clsGNL
             Try
                 ' File-change processing is switched off for the whole run and switched back on in
                 ' the outer Finally. Neither happens in IDE run mode.
-                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trIDE Then gfrmMainMDI.ProcessFileChanges = False
+                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
                 ' The total is 3 fixed steps ("Created page", "Laying out shapes", "Saving") plus
                 ' 7 per selected page: back button, activity, shadow, hyperlink, sub-address,
                 ' inputs, and the "Completed" step in the Finally. For 4 pages that is 3 + 28 =
                 ' 31. Outputs raise no step of their own, so adding a step anywhere in the page
                 ' body means changing the 7 here and at 167.
-                gEventProgress.RaiseProgressBegin("Generating Next Level", 3 + MapPages.Count * 7, ProcessNavigatorConstants.MessageStatus.trOPT, True)
+                gEventProgress.RaiseProgressBegin("Generating Next Level", 3 + MapPages.Count * 7, ProcessNavigatorConstants.MessageStatus.trLow, True)
                 ' The target path is stored in the registry only while the run is in progress; it
                 ' is cleared again at 381.
                 RegistryInterface.WriteValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator", "Generate Next Level Target", FullPathAndFileName)
-                gEventProgress.RaiseDisplayProgressMessage("Creating " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trOPT)
+                gEventProgress.RaiseDisplayProgressMessage("Creating " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                 'First we set up the target within which to place the new map
                 If gProcessObjects.Maps.IsLoaded(FullPathAndFileName) Then
                     gProcessObjects.Maps.Delete(FullPathAndFileName)
@@ -178,14 +178,14 @@ Public Class clsGNL
                 ' Finally still runs after this Exit Sub, so the registry value and
                 ' ProcessFileChanges are still reset.
                 If objMap Is Nothing Then
-                    gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trOPT, False)
-                    gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLErrorAndAbortMsg), c_mstrFile, FullPathAndFileName), ProcessNavigatorConstants.enumMessageType.trMsgDialogWarning)
+                    gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trLow, False)
+                    gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLErrorAndAbortMsg), c_mstrFile, FullPathAndFileName), ProcessNavigatorConstants.enumMessageType.trException)
                     Exit Sub
                 End If
                 Dim objNewPage As MapPage
                 ' Every activity from every source map is placed on this single target page.
                 objNewPage = objMap.GetTemplateTargetPage(PageName)
-                gEventProgress.RaiseProgressIncrement("Created page " & PageName, ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                gEventProgress.RaiseProgressIncrement("Created page " & PageName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                 intWorkCompleted += 1
                 'Now we cycle through each Map that has an entry in the Collection
                 For Each objGNLMap As GNLMap In GNLMaps
@@ -212,24 +212,24 @@ Public Class clsGNL
                                     vsi = VisioFileInterface.GetVisioFileInterface(objGNLMap.FullPathAndFileName, IO.FileAccess.ReadWrite, False)
                                     vtpi = New LoadTimeProcessingInterface(CType(vsi, SolutionXmlFileInterface))
 
-                                    gEventProgress.RaiseDisplayProgressMessage(objGNLMap.FullPathAndFileName & ":" & objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trOPT)
+                                    gEventProgress.RaiseDisplayProgressMessage(objGNLMap.FullPathAndFileName & ":" & objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trLow)
                                     'create a link back to the map page on the original map
                                     Dim strBackLink As String
                                     ' The back link is a relative path between the two map files,
                                     ' so it depends on where the files sit relative to each other.
                                     strBackLink = FileSupport.GetRelativePath(objMapPage.ParentMap.FullPathAndFileName, objNewPage.ParentMap.FullPathAndFileName(True), Nothing)
                                     vtpi.AddBackButton(0.9, 0.8, strBackLink, objNewPage.Name, objMapPage.Node.UniqueID)
-                                    gEventProgress.RaiseProgressIncrement("Added Back Button", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Added Back Button", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
 
                                     'create a new activity to cover the page on the new map
                                     objNewActivity = objNewPage.CreateActivity(objMapPage.Node.Name, -999999.0, -999999.0)
-                                    gEventProgress.RaiseProgressIncrement("Creating an Activity for " & objMapPage.Node.Name, ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Creating an Activity for " & objMapPage.Node.Name, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
 
                                     'Add a Shadow to the Activity
                                     If CBool(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator", "Auto Add Shadow", True)) Then objNewActivity.Properties("Shadow").Value = "TRUE"
-                                    gEventProgress.RaiseProgressIncrement("Created shadow", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Created shadow", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
 
                                     'and now set up the information which allows it to drilldown back to the original page
@@ -238,10 +238,10 @@ Public Class clsGNL
                                         strBackLink = FileSupport.GetRelativePath(objNewPage.ParentMap.FullPathAndFileName, objMapPage.ParentMap.FullPathAndFileName, Nothing)
                                         objNewActivity.HyperlinkAddress = strBackLink
                                     End If
-                                    gEventProgress.RaiseProgressIncrement("Set Hyperlink", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Set Hyperlink", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
                                     objNewActivity.HyperlinkSubAddress = objMapPage.Name
-                                    gEventProgress.RaiseProgressIncrement("Set sub-address", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Set sub-address", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
 
                                     'first the Inputs into the new Activity
@@ -310,7 +310,7 @@ Public Class clsGNL
                                         Loop
                                         colDeliverables = Nothing
                                     End If
-                                    gEventProgress.RaiseProgressIncrement("Connected Inputs", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Connected Inputs", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
                                     'then the outputs
                                     colDeliverables = objMapPage.PageOutputs
@@ -368,13 +368,13 @@ Public Class clsGNL
                                 Finally
                                     ' This step is raised even when the page failed, which keeps
                                     ' it the seventh step counted per page.
-                                    gEventProgress.RaiseProgressIncrement("Completed " & objGNLMap.FullPathAndFileName & ":" & objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                                    gEventProgress.RaiseProgressIncrement("Completed " & objGNLMap.FullPathAndFileName & ":" & objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                                     intWorkCompleted += 1
                                 End Try
                             End If
                         Next
                         If vtpi IsNot Nothing Then
-                            gEventProgress.RaiseDisplayProgressMessage("Saving " & objGNLMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trOPT)
+                            gEventProgress.RaiseDisplayProgressMessage("Saving " & objGNLMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                             Try
                                 vtpi.Save(vsi)
                                 vsi.Dispose()
@@ -393,15 +393,15 @@ Public Class clsGNL
                         ' validation, 14 steps were raised and 7 blank ones are added here.
                         Dim lngRemainingWork As Integer = intTotalPageMapWork - (intWorkCompleted - intPageWorkCompleted)
                         For lngCount As Integer = 1 To lngRemainingWork
-                            gEventProgress.RaiseProgressIncrement("", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                            gEventProgress.RaiseProgressIncrement("", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                         Next
                         intWorkCompleted += lngRemainingWork
                     End Try
                 Next
                 If Not blnCancel Then
-                    gEventProgress.RaiseProgressIncrement("Laying out shapes", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                    gEventProgress.RaiseProgressIncrement("Laying out shapes", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                     objNewPage.LayoutShapes()
-                    gEventProgress.RaiseProgressIncrement("Saving", ProcessNavigatorConstants.MessageStatus.trOPT, Nothing)
+                    gEventProgress.RaiseProgressIncrement("Saving", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                     objNewPage.ParentMap.Save()
                 Else
                     blnCancel = True
@@ -413,13 +413,13 @@ Public Class clsGNL
                 Dim strMessage As String = "Generate Next Level has been aborted." & Environment.NewLine & _
                                           "An Activity could not be created. Check whether an Activity master exists on either the main or Document stencil in the Renvarex Noun-Verb template."
                 gEventProgress.RaiseAnticipatedExceptionFromString(strMessage, "")
-                gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trOPT, False)
+                gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trLow, False)
                 Exit Sub
             Catch exDMNF As DeliverableMasterNotFoundException
                 Dim strMessage As String = "Generate Next Level has been aborted." & Environment.NewLine & _
                                           "A Deliverable could not be created. Check whether a Deliverable master exists on either the main or Document stencil in the Renvarex Noun-Verb template."
                 gEventProgress.RaiseAnticipatedExceptionFromString(strMessage, "")
-                gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trOPT, False)
+                gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trLow, False)
                 Exit Sub
             Catch exCom As System.Runtime.InteropServices.COMException
                 ' Only this error code is reported as Visio not responding. Every other COM error
@@ -439,13 +439,13 @@ Public Class clsGNL
         Finally
             ' The final message depends on gEventProgress.Cancelled rather than blnCancel.
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Generate Next Level cancelled by user.", ProcessNavigatorConstants.MessageStatus.trOPT, False)
+                gEventProgress.RaiseProgressEnd("Generate Next Level cancelled by user.", ProcessNavigatorConstants.MessageStatus.trLow, False)
             Else
-                gEventProgress.RaiseProgressEnd("Completed generating the next level.", ProcessNavigatorConstants.MessageStatus.trOPT, False)
+                gEventProgress.RaiseProgressEnd("Completed generating the next level.", ProcessNavigatorConstants.MessageStatus.trLow, False)
             End If
             gEventProgress.CancelCompleted()
             RegistryInterface.WriteValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator", "Generate Next Level Target", "")
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trIDE Then gfrmMainMDI.ProcessFileChanges = True
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
         End Try
         Exit Sub
     End Sub

@@ -29,7 +29,7 @@ Public Class clsInherit
 
             ' The progress total is the map count. Each processed map adds one step; maps after a
             ' cancel add none.
-            gEventProgress.RaiseProgressBegin("Refreshing Property Inheritance", CInt(gProcessObjects.Maps.Count), ProcessNavigatorConstants.MessageStatus.MSG_STAT, True)
+            gEventProgress.RaiseProgressBegin("Refreshing Property Inheritance", CInt(gProcessObjects.Maps.Count), ProcessNavigatorConstants.MessageStatus.trLow, True)
 
             ' Set all elements to HasInherited = False
             InitialiseInheritance()
@@ -53,11 +53,11 @@ Public Class clsInherit
                             Inherit(objNode, _nodeInheritablePropertiesList)
                         End If
                     Next
-                    gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(objMap.FullPathAndFileName), ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                    gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(objMap.FullPathAndFileName), ProcessNavigatorConstants.MessageStatus.trLow)
 
                 End If
             Next
-            gEventProgress.RaiseProgressEnd("Completed Property Inheritance", ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+            gEventProgress.RaiseProgressEnd("Completed Property Inheritance", ProcessNavigatorConstants.MessageStatus.trLow)
             ' This runs whether or not the user cancelled. On cancel, the rollback below runs
             ' after these properties are persisted.
             PersistProperties()
@@ -69,7 +69,7 @@ Public Class clsInherit
             rb = Nothing
         Else
             gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before inheriting Properties.",
-                                                    ProcessNavigatorConstants.enumMessageType.Warning)
+                                                    ProcessNavigatorConstants.enumMessageType.trException)
         End If
     End Sub
 

@@ -50,14 +50,14 @@ Public Class clsOpc
             ' File-change processing in the main window is switched off while maps are rewritten
             ' and switched back on after the Try block. gfrmMainMDI is only touched when not
             ' running externally.
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
 
             mobjMaps = gProcessObjects.Maps
 
             If mobjMaps Is Nothing Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trException)
             ElseIf mobjMaps.Count = 0 Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trException)
             Else
                 ' The pairs are read once for the whole run, not per map.
                 colSourceKey = mobjMaps.MatchedDeliverablePairs
@@ -69,7 +69,7 @@ Public Class clsOpc
                     ProcessLockedFileException(gProcessObjects.Maps.Item(objPackagingException.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objPackagingException.IOException)
                     objSolutionUtility.Add(objPackagingException.FullPathAndFileName, objPackagingException.FullPathAndFileName)
                 Next
-                gEventProgress.RaiseProgressBegin("Refreshing Off-page Connectors", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, True)
+                gEventProgress.RaiseProgressBegin("Refreshing Off-page Connectors", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMedium, True)
                 ' The session starts before any file is opened, so every save in the loop falls
                 ' inside it.
                 objRollback.InitiateRollbackSession("Refresh Off-page Connectors")
@@ -136,7 +136,7 @@ Public Class clsOpc
                                                     If objCurrentDeliverable.ParentMap.FullPathAndFileName = objOutMap.FullPathAndFileName Then
                                                         Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trDeliverableOutputsToOther, intMatchedDeliverablePair.ToString(), objMatchedDeliverable.ParentMap.FullPathAndFileName, objMatchedDeliverable.MapPage.Name, objCurrentDeliverable.UniqueID)
                                                         gEventProgress.RaiseDisplayProgressMessage("Added input connector to " & objCurrentDeliverable.Name & " in " & objCurrentDeliverable.ParentMap.FullPathAndFileName _
-                                                                   & " in page " & objCurrentDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress)
+                                                                   & " in page " & objCurrentDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                                                     End If
                                                 Catch ex As Exception
                                                     gEventProgress.RaiseUnanticipatedException("Could not add off page connectors for the deliverable " & objCurrentDeliverable.Name, ex)
@@ -147,7 +147,7 @@ Public Class clsOpc
                                                         Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trDeliverableInputsFromOther, intMatchedDeliverablePair.ToString(), objCurrentDeliverable.ParentMap.FullPathAndFileName, _
                                                             objCurrentDeliverable.MapPage.Name, objMatchedDeliverable.UniqueID)
                                                         gEventProgress.RaiseDisplayProgressMessage("Added output connector to " & objMatchedDeliverable.Name & " in " & objMatchedDeliverable.ParentMap.FullPathAndFileName _
-                                                                   & " in page " & objMatchedDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress)
+                                                                   & " in page " & objMatchedDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                                                     End If
                                                 Catch ex As Exception
                                                     gEventProgress.RaiseUnanticipatedException("Could not add off page connectors for the deliverable " & objMatchedDeliverable.Name, ex)
@@ -178,7 +178,7 @@ Public Class clsOpc
                                     ' The file is released before the next map is opened.
                                     objOutVisio.Dispose()
                                     objOutVisio = Nothing
-                                    gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                                    gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                                 End Try
                             End If
                         End If
@@ -191,16 +191,16 @@ Public Class clsOpc
             ' On cancel the rollback session is restored; without cancel the saves stand even if
             ' some maps failed. CancelCompleted and TerminateRollbackSession run on both paths.
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Refresh Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Refresh Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                 objRollback.RestoreRollback()
             Else
-                gEventProgress.RaiseProgressEnd("Completed Refreshing Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Completed Refreshing Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
             End If
             gEventProgress.CancelCompleted()
             objRollback.TerminateRollbackSession()
         End Try
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = True
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
 
     End Sub
 
@@ -232,18 +232,18 @@ Public Class clsOpc
         Dim objRollback As clsRollback
 
         Try
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
             mobjMaps = gProcessObjects.Maps
 
             If mobjMaps Is Nothing Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trException)
             ElseIf mobjMaps.Count = 0 Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trException)
             ElseIf mobjMaps.Count > 0 Then
                 objRollback = New clsRollback
                 objRollback.InitiateRollbackSession("Refresh Off-page Connectors")
 
-                gEventProgress.RaiseProgressBegin("Adding Refresh Off-page Connectors Load Time Actions where needed", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, True)
+                gEventProgress.RaiseProgressBegin("Adding Refresh Off-page Connectors Load Time Actions where needed", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMedium, True)
                 ' We need to populate the cache for matched deliverable pairs so that the 
                 ' the function Deliverable.UpdateOPCs can process quickly.
                 mobjMaps.MatchedMapPagesByDelTypeCache.Generate()
@@ -303,9 +303,9 @@ Public Class clsOpc
                     If Not blnSkipFile Then
                         Try
                             Select Case objOutMap.SaveLoadTimeActions()
-                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trSaveChangesRan : strMessage = "Saved changes to " & strResult
-                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trLoadTimeActionBlockRemainedUnmodified : strMessage = "No changes required to " & strResult
-                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trErrorWhileSavingChanged : strMessage = "Could not save changes to " & strResult
+                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trLoadTimeActionsSaved : strMessage = "Saved changes to " & strResult
+                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trNoLoadTimeActions : strMessage = "No changes required to " & strResult
+                                Case ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trErrorSavingLoadTimeActions : strMessage = "Could not save changes to " & strResult
                             End Select
                         Catch eioEx As System.IO.IOException
                             blnSkipFile = True
@@ -314,7 +314,7 @@ Public Class clsOpc
                     End If
                     ' An increment is raised for every map reached in this pass, including skipped
                     ' ones.
-                    gEventProgress.RaiseProgressIncrement(" " & strMessage, ProcessNavigatorConstants.MessageStatus.trMessageStatusFinished, Nothing)
+                    gEventProgress.RaiseProgressIncrement(" " & strMessage, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                 Next o
             End If
 
@@ -326,16 +326,16 @@ Public Class clsOpc
             ' available.
             If mobjMaps IsNot Nothing Then mobjMaps.MatchedMapPagesByDelTypeCache.Clear()
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Refresh Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Refresh Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                 If Not objRollback Is Nothing Then objRollback.RestoreRollback()
             Else
-                gEventProgress.RaiseProgressEnd("Completed Refreshing Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Completed Refreshing Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
             End If
             gEventProgress.CancelCompleted()
             If Not objRollback Is Nothing Then objRollback.TerminateRollbackSession()
         End Try
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = True
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
 
     End Sub
 
@@ -360,15 +360,15 @@ Public Class clsOpc
         Dim objRollback As clsRollback
 
         Try
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
             mobjMaps = gProcessObjects.Maps
 
             If mobjMaps Is Nothing Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), ProcessNavigatorConstants.enumMessageType.trException)
             ElseIf mobjMaps.Count = 0 Then
-                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trErrorMessage)
+                Call gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), ProcessNavigatorConstants.enumMessageType.trException)
             Else
-                gEventProgress.RaiseProgressBegin("Deleting Off-page Connectors", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, True)
+                gEventProgress.RaiseProgressBegin("Deleting Off-page Connectors", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMedium, True)
 
                 If mobjMaps.Count > 0 Then
                     objRollback = New clsRollback
@@ -419,7 +419,7 @@ Public Class clsOpc
                                     objOutProcessor = Nothing
                                     objOutVisio.Dispose()
                                     objOutVisio = Nothing
-                                    gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                                    gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                                 End Try
                             End If
                         End If
@@ -432,16 +432,16 @@ Public Class clsOpc
             gEventProgress.RaiseUnanticipatedException("Could not delete off page connectors.", ex)
         Finally
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Delete Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Delete Off-Page Connectors cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                 If Not objRollback Is Nothing Then objRollback.RestoreRollback()
             Else
-                gEventProgress.RaiseProgressEnd("Completed Deleting Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMessageStatusInProgress, Nothing)
+                gEventProgress.RaiseProgressEnd("Completed Deleting Off-page Connectors", ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
             End If
             gEventProgress.CancelCompleted()
             If Not objRollback Is Nothing Then objRollback.TerminateRollbackSession()
         End Try
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trRunningExternally Then gfrmMainMDI.ProcessFileChanges = True
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
 
     End Sub
 

@@ -18,7 +18,7 @@ Public Class clsProcessHierarchy
                     mstrFileName = Value
                 Else
                     ' File is read-only
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.Warning)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDGNLFileIsReadOnly), ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             Else
@@ -30,7 +30,7 @@ Public Class clsProcessHierarchy
                 Else
                     ' File's parent folder is invalid or inaccessible
                     gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(Value) & "' is not accessible or could not be created. Please select another file.",
-                                            ProcessNavigatorConstants.enumMessageType.Warning)
+                                            ProcessNavigatorConstants.enumMessageType.trException)
                     mstrFileName = ""
                 End If
             End If
@@ -59,7 +59,7 @@ Public Class clsProcessHierarchy
             ' Create new Process Hierarchy file.
             Try
                 objProcessHierarchy = gProcessObjects.ProcessHierarchies.CreateOrOpenProcessHierarchy(strFileName)
-                gEventProgress.RaiseProgressIncrement("Created " & strFileName, ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                gEventProgress.RaiseProgressIncrement("Created " & strFileName, ProcessNavigatorConstants.MessageStatus.trLow)
             Catch exTemplate As TemplateReadOnlyException
                 objProcessHierarchy = Nothing
                 gEventProgress.RaiseAnticipatedExceptionFromString("The process hierarchy could not be created.",
@@ -103,12 +103,12 @@ Public Class clsProcessHierarchy
                 blnVisioAlreadyRunning = gProcessObjects.IsVisioRunning
                 ' Outside the console process hierarchy mode, file change processing is paused
                 ' here. The Finally block resumes it on every path.
-                If Not ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.ConsoleApp_ProcessHierarchy Then gfrmMainMDI.ProcessFileChanges = False
+                If Not ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
                 colMapPages = gProcessObjects.Maps.MapPages
 
                 ' The total is the page count plus 2. For example, 5 pages give 7, one of the
                 ' extra steps being the file creation increment.
-                gEventProgress.RaiseProgressBegin("Generating the Process Hierarchy", colMapPages.Count + 2, ProcessNavigatorConstants.MessageStatus.MSG_STAT, True)
+                gEventProgress.RaiseProgressBegin("Generating the Process Hierarchy", colMapPages.Count + 2, ProcessNavigatorConstants.MessageStatus.trLow, True)
                 strHierarchyFileName = FullPathAndFileName
                 If Not Cancelled Then
                     ' Loop through all maps in the maps collection, using only those that are toplevel maps with leaf nodes.
@@ -148,7 +148,7 @@ Public Class clsProcessHierarchy
                                             ' ArgumentException on a duplicate key, and that
                                             ' exception reaches the outer handler.
                                             colProcesses.Add(objProcess, objProcess.UniqueID)
-                                            gEventProgress.RaiseDisplayProgressMessage("Laying out shapes", ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                                            gEventProgress.RaiseDisplayProgressMessage("Laying out shapes", ProcessNavigatorConstants.MessageStatus.trLow)
                                             ' Layout is rerun after each process is added.
                                             objCurrentPage.LayoutShapes()
                                         End If
@@ -156,7 +156,7 @@ Public Class clsProcessHierarchy
                                 End If
                             End If
                         End If
-                        gEventProgress.RaiseProgressIncrement(objMapPage.Name, ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                        gEventProgress.RaiseProgressIncrement(objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trLow)
                         intMapPageIndex += 1
                     Loop
 
@@ -172,7 +172,7 @@ Public Class clsProcessHierarchy
                                 objRootProcess.Delete()
                                 objCurrentPage.CenterDrawing()
                                 If Not Cancelled Then
-                                    gEventProgress.RaiseDisplayProgressMessage("Saving", ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                                    gEventProgress.RaiseDisplayProgressMessage("Saving", ProcessNavigatorConstants.MessageStatus.trLow)
                                     objHierarchy.Save()
                                 End If
                             End If
@@ -216,12 +216,12 @@ Public Class clsProcessHierarchy
 
             ' The progress end and CancelCompleted run on every path, including errors.
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Generate Process Hierarchy cancelled by user.", ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                gEventProgress.RaiseProgressEnd("Generate Process Hierarchy cancelled by user.", ProcessNavigatorConstants.MessageStatus.trLow)
             Else
-                gEventProgress.RaiseProgressEnd("Completed generating the Process Hierarchy", ProcessNavigatorConstants.MessageStatus.MSG_STAT)
+                gEventProgress.RaiseProgressEnd("Completed generating the Process Hierarchy", ProcessNavigatorConstants.MessageStatus.trLow)
             End If
             gEventProgress.CancelCompleted()
-            If Not ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.ConsoleApp_ProcessHierarchy Then gfrmMainMDI.ProcessFileChanges = True
+            If Not ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
         End Try
     End Sub
 

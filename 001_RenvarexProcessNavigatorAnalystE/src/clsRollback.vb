@@ -36,7 +36,7 @@ Public Class clsRollback
                 mstrLabel = strLabel
 
                 ' Save a copy of the existing multi-map root
-                gEventProgress.RaiseDisplayProgressMessage("Creating Rollback Set prior to " & strLabel, MessageStatus.InformationMessage)
+                gEventProgress.RaiseDisplayProgressMessage("Creating Rollback Set prior to " & strLabel, MessageStatus.trLow)
 
 
                 ' Backup the current multi map up to this point in time
@@ -84,7 +84,7 @@ Public Class clsRollback
     Public Sub RestoreRollback()
         If mbolRollbackEnabled Then
             ' First prune the rollback.
-            gEventProgress.RaiseDisplayProgressMessage("Restoring Rollback Set", MessageStatus.InformationMessage)
+            gEventProgress.RaiseDisplayProgressMessage("Restoring Rollback Set", MessageStatus.trLow)
 
             ' Pruning first means only files that changed since the set was made are copied back.
             PruneRollback()
@@ -110,7 +110,7 @@ Public Class clsRollback
         If mbolRollbackEnabled Then
 
             ' Prune the rollback before we inform anyone else - whether we are deleting it or saving it
-            gEventProgress.RaiseDisplayProgressMessage("Closing Rollback Session", MessageStatus.StatusMessage)
+            gEventProgress.RaiseDisplayProgressMessage("Closing Rollback Session", MessageStatus.trMedium)
 
             ' The default is True, which deletes the whole set. Otherwise the set is pruned and
             ' kept until PurgeRollbacks removes it.
@@ -135,7 +135,7 @@ Public Class clsRollback
         If mbolRollbackEnabled Then
             Dim strFolderName As String = ""
             Try
-                gEventProgress.RaiseDisplayProgressMessage("Purging Old Rollback Sets", MessageStatus.InformationMessage)
+                gEventProgress.RaiseDisplayProgressMessage("Purging Old Rollback Sets", MessageStatus.trLow)
 
                 Dim dirRollbackdir As New System.IO.DirectoryInfo(ProcessNavigatorSupport.RollbacksRoot(True))
 

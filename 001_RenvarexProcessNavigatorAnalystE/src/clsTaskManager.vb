@@ -29,9 +29,9 @@ Friend Class clsTaskManager
 
         'ExportToHTML
         colExportToHTMLArgumentDefinitions = New Collection
-        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentTargetRoot, InputArgValidator.enumEntityType.trFolder, True), c_mstrHTMLTaskArgumentTargetRoot)
+        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentTargetRoot, InputArgValidator.enumEntityType.trExistingWritablePath, True), c_mstrHTMLTaskArgumentTargetRoot)
         colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentBackup, InputArgValidator.enumEntityType.trBoolean, True), c_mstrHTMLTaskArgumentBackup)
-        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentBackupRoot, InputArgValidator.enumEntityType.trFolderName, True), c_mstrHTMLTaskArgumentBackupRoot)
+        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentBackupRoot, InputArgValidator.enumEntityType.trHTMLBackupRoot, True), c_mstrHTMLTaskArgumentBackupRoot)
         colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentAddHeaderFooter, InputArgValidator.enumEntityType.trBoolean, True), c_mstrHTMLTaskArgumentAddHeaderFooter)
         colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentHeaderPage, InputArgValidator.enumEntityType.trString, False), c_mstrHTMLTaskArgumentHeaderPage)
         colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentFooterPage, InputArgValidator.enumEntityType.trString, False), c_mstrHTMLTaskArgumentFooterPage)
@@ -42,7 +42,7 @@ Friend Class clsTaskManager
         colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentUseVisio2002MouseOver, InputArgValidator.enumEntityType.trBoolean, True), c_mstrHTMLTaskArgumentUseVisio2002MouseOver)
         ' Marked as required, but trFileOrFolder entries are never reported as missing. An
         ' absent FileName means all documents are exported.
-        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentFileName, InputArgValidator.enumEntityType.trFileOrFolder, True), c_mstrHTMLTaskArgumentFileName)
+        colExportToHTMLArgumentDefinitions.Add(New ValidationItem(c_mstrHTMLTaskArgumentFileName, InputArgValidator.enumEntityType.trOptionalReadableFile, True), c_mstrHTMLTaskArgumentFileName)
 
         'InsertMultiMap
         colSetMultiMapArgumentDefinitions = New Collection
@@ -52,23 +52,23 @@ Friend Class clsTaskManager
 
         'ExportToXMLHierarchy
         colXMLHierarchyArgumentDefinitions = New Collection
-        colXMLHierarchyArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colXMLHierarchyArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
 
         'ExportToXMLCatalogue
         colXMLCatalogueArgumentDefinitions = New Collection
-        colXMLCatalogueArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colXMLCatalogueArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
         colXMLCatalogueArgumentDefinitions.Add(New ValidationItem(c_mstrExportToXMLCatalogueTaskArgumentGenerateListOfHTML, InputArgValidator.enumEntityType.trBoolean, False), c_mstrExportToXMLCatalogueTaskArgumentGenerateListOfHTML)
 
         'ExportToProject
         colProjectArgumentDefinitions = New Collection
-        colProjectArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
-        colProjectArgumentDefinitions.Add(New ValidationItem(c_mstrApplyTransformTaskArgumentVersion, InputArgValidator.enumEntityType.trNumericString, False), c_mstrApplyTransformTaskArgumentVersion)
+        colProjectArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
+        colProjectArgumentDefinitions.Add(New ValidationItem(c_mstrApplyTransformTaskArgumentVersion, InputArgValidator.enumEntityType.trOptionalString, False), c_mstrApplyTransformTaskArgumentVersion)
 
         'ApplyXSLTTransform
         colApplyTransformArgumentDefinitions = New Collection
-        colApplyTransformArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trFile, True), "Source")
-        colApplyTransformArgumentDefinitions.Add(New ValidationItem(c_mstrApplyTransformTaskArgumentTransform, InputArgValidator.enumEntityType.trFile, True), c_mstrApplyTransformTaskArgumentTransform)
-        colApplyTransformArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colApplyTransformArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trExistingReadableFile, True), "Source")
+        colApplyTransformArgumentDefinitions.Add(New ValidationItem(c_mstrApplyTransformTaskArgumentTransform, InputArgValidator.enumEntityType.trExistingReadableFile, True), c_mstrApplyTransformTaskArgumentTransform)
+        colApplyTransformArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
 
         'ReplaceHyperlinks
         colReplaceHyperlinksArgumentDefinitions = New Collection
@@ -86,8 +86,8 @@ Friend Class clsTaskManager
         colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceHyperlinksReplaceWith, InputArgValidator.enumEntityType.trString, False), c_mstrReplaceHyperlinksReplaceWith)
         colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceHyperlinksMatchCase, InputArgValidator.enumEntityType.trBoolean, True), c_mstrReplaceHyperlinksMatchCase)
         colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceDataForceCreate, InputArgValidator.enumEntityType.trBoolean, True), c_mstrReplaceDataForceCreate)
-        colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceDataNodes, InputArgValidator.enumEntityType.trNumericString, False), c_mstrReplaceDataNodes)
-        colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceDataChangeFlagProperty, InputArgValidator.enumEntityType.trNumericString, False), c_mstrReplaceDataChangeFlagProperty)
+        colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceDataNodes, InputArgValidator.enumEntityType.trOptionalString, False), c_mstrReplaceDataNodes)
+        colReplaceDataArgumentDefinitions.Add(New ValidationItem(c_mstrReplaceDataChangeFlagProperty, InputArgValidator.enumEntityType.trOptionalString, False), c_mstrReplaceDataChangeFlagProperty)
 
         'ImportProperties
         colImportPropertiesArgumentDefinitions = New Collection
@@ -99,22 +99,22 @@ Friend Class clsTaskManager
 
         'ExportToPlanningChart
         colPlanningChartArgumentDefinitions = New Collection
-        colPlanningChartArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colPlanningChartArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
         colPlanningChartArgumentDefinitions.Add(New ValidationItem(c_mstrExportToPlanningChartTaskArgumentStartYear, InputArgValidator.enumEntityType.trString, True), c_mstrExportToPlanningChartTaskArgumentStartYear)
         colPlanningChartArgumentDefinitions.Add(New ValidationItem(c_mstrExportToPlanningChartTaskArgumentEndYear, InputArgValidator.enumEntityType.trString, True), c_mstrExportToPlanningChartTaskArgumentEndYear)
         colPlanningChartArgumentDefinitions.Add(New ValidationItem(c_mstrExportToPlanningChartTaskArgumentRowRecurrence, InputArgValidator.enumEntityType.trBoolean, True), c_mstrExportToPlanningChartTaskArgumentRowRecurrence)
 
         'ExportToProcessHierarchy
         colProcessHierarchyArgumentDefinitions = New Collection
-        colProcessHierarchyArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colProcessHierarchyArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
 
         'ExportToExport
         colExcelSingleFileArgumentDefinitions = New Collection
-        colExcelSingleFileArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colExcelSingleFileArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
 
         'ImportFromCatalogue
         colImportFromCatalogueFileArgumentDefinitions = New Collection
-        colImportFromCatalogueFileArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trFile, True), "Source")
+        colImportFromCatalogueFileArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trExistingReadableFile, True), "Source")
 
         'SetScopeByInclude
         colSetScopeByIncludeArgumentDefinitions = New Collection
@@ -126,7 +126,7 @@ Friend Class clsTaskManager
 
         'GenerateSinglePageModel
         colGenerateSinglePageModelArgumentDefinitions = New Collection
-        colGenerateSinglePageModelArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trFileName, True), "Target")
+        colGenerateSinglePageModelArgumentDefinitions.Add(New ValidationItem("Target", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Target")
 
         'ChangeOverallApprovalStatus
         colChangeOverallApprovalStatusArgumentDefinitions = New Collection
@@ -148,18 +148,18 @@ Friend Class clsTaskManager
 
         'Synchronise Data Manager
         colSynchroniseDataManagerArgumentDefinitions = New Collection
-        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trFileName, True), "Source")
+        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem("Source", InputArgValidator.enumEntityType.trExistingPathCreatableWritableFile, True), "Source")
         ' These trNumericString entries are exempt from the existence check, so a task file
         ' may leave them out.
-        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentMatchingMethod, InputArgValidator.enumEntityType.trNumericString, True), c_mstrSynchroniseDataManagerTaskArgumentMatchingMethod)
-        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentDirectionOverride, InputArgValidator.enumEntityType.trNumericString, True), c_mstrSynchroniseDataManagerTaskArgumentDirectionOverride)
-        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentAlternateTextColumnName, InputArgValidator.enumEntityType.trNumericString, True), c_mstrSynchroniseDataManagerTaskArgumentAlternateTextColumnName)
+        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentMatchingMethod, InputArgValidator.enumEntityType.trOptionalString, True), c_mstrSynchroniseDataManagerTaskArgumentMatchingMethod)
+        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentDirectionOverride, InputArgValidator.enumEntityType.trOptionalString, True), c_mstrSynchroniseDataManagerTaskArgumentDirectionOverride)
+        colSynchroniseDataManagerArgumentDefinitions.Add(New ValidationItem(c_mstrSynchroniseDataManagerTaskArgumentAlternateTextColumnName, InputArgValidator.enumEntityType.trOptionalString, True), c_mstrSynchroniseDataManagerTaskArgumentAlternateTextColumnName)
 
         'ResetLibraryFiles
         colResetLibraryFilesArgumentDefinitions = New Collection
-        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentSandpitRoot, InputArgValidator.enumEntityType.trFolder, True), c_mstrResetLibraryFilesTaskArgumentSandpitRoot)
-        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentPreliveRoot, InputArgValidator.enumEntityType.trFolder, True), c_mstrResetLibraryFilesTaskArgumentPreliveRoot)
-        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentLiveRoot, InputArgValidator.enumEntityType.trFolder, True), c_mstrResetLibraryFilesTaskArgumentLiveRoot)
+        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentSandpitRoot, InputArgValidator.enumEntityType.trExistingWritablePath, True), c_mstrResetLibraryFilesTaskArgumentSandpitRoot)
+        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentPreliveRoot, InputArgValidator.enumEntityType.trExistingWritablePath, True), c_mstrResetLibraryFilesTaskArgumentPreliveRoot)
+        colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentLiveRoot, InputArgValidator.enumEntityType.trExistingWritablePath, True), c_mstrResetLibraryFilesTaskArgumentLiveRoot)
         colResetLibraryFilesArgumentDefinitions.Add(New ValidationItem(c_mstrResetLibraryFilesTaskArgumentReportOnly, InputArgValidator.enumEntityType.trBoolean, True), c_mstrResetLibraryFilesTaskArgumentReportOnly)
 
     End Sub
@@ -469,29 +469,29 @@ Friend Class clsTaskManager
                                         PublicationEventSource.Log.ProcessingTaskSetStop(strTaskSetName)
                                         gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineFinishedTaskSet), "%TaskSet%", strTaskSetName, 1, -1, CompareMethod.Text))
                                     Else
-                                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskSetNotFound), "%TaskSet%", strTaskSetName, 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trError)
+                                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskSetNotFound), "%TaskSet%", strTaskSetName, 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                                     End If
                                 Else
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoTaskSetTags))
                                 End If
                             Else
-                                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoTaskSetsTag), ProcessNavigatorConstants.enumMessageType.trError)
+                                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoTaskSetsTag), ProcessNavigatorConstants.enumMessageType.trException)
                             End If
                         Else
-                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoProcessNavigatorTag), ProcessNavigatorConstants.enumMessageType.trError)
+                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoProcessNavigatorTag), ProcessNavigatorConstants.enumMessageType.trException)
                         End If
                     Else
                         Dim strMessage As String
                         strMessage = GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineXMLParseError)
                         strMessage = Replace(strMessage, "%ErrorMessage%", xmlParseException.Message, 1, -1, CompareMethod.Text)
                         strMessage = Replace(strMessage, "%ErrorLine%", CStr(xmlParseException.LineNumber), 1, -1, CompareMethod.Text)
-                        gEventProgress.ReportEvent(strMessage, ProcessNavigatorConstants.enumMessageType.trError)
+                        gEventProgress.ReportEvent(strMessage, ProcessNavigatorConstants.enumMessageType.trException)
                     End If
                 Else
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskFileNotFound), ProcessNavigatorConstants.enumMessageType.trError)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskFileNotFound), ProcessNavigatorConstants.enumMessageType.trException)
                 End If
             Else
-                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoTaskSetSpecified), ProcessNavigatorConstants.enumMessageType.trError)
+                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingCommandLineAutomation) & GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineNoTaskSetSpecified), ProcessNavigatorConstants.enumMessageType.trException)
             End If
             ' Reported on every path that does not throw, including after the error branches
             ' above.
@@ -499,10 +499,10 @@ Friend Class clsTaskManager
         Catch expXmlParseException As System.Xml.XmlException
             gEventProgress.ReportEvent("The Task Definition File " & strTaskFileName & " is not valid XML." & Environment.NewLine & _
                                         expXmlParseException.Message, _
-                                       ProcessNavigatorConstants.enumMessageType.trError)
+                                       ProcessNavigatorConstants.enumMessageType.trException)
         Catch exp As Exception
             gEventProgress.ReportEvent(exp.Message, _
-                                       ProcessNavigatorConstants.enumMessageType.trError)
+                                       ProcessNavigatorConstants.enumMessageType.trException)
         End Try
     End Sub
 
@@ -565,7 +565,7 @@ Friend Class clsTaskManager
         Dim intCount As Integer
 
         'Do my activation test now, at the task set level.
-        With Interface2.Activation
+        With ActivationManager.Activation
             ' And evaluates both operands, so CheckServerActivation is always read, even for a
             ' GoldMaster. Changing this to AndAlso would skip that read.
             If Not .GoldMaster And Not .CheckServerActivation Then
@@ -637,35 +637,35 @@ Friend Class clsTaskManager
                                 ' Only some task types are gated by licence. A task that fails
                                 ' the check is reported as an error and skipped, and the set
                                 ' continues.
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ExportToXMLHierarchy, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLHierarchy, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToXMLHierarchy))
                                     ProcessExportToXMLHierarchyTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrExportToXMLCatalogue, c_mstrExportToXMLCatalogueLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ExportToXMLCatalogue, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLCatalogue, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToXMLCatalogue))
                                     ProcessExportToXMLCatalogueTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrExportToProject, c_mstrExportToProjectLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ExportToProject, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToProject, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToProject))
                                     ProcessExportToProjectTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrApplyTransform, c_mstrApplyTransformLong
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsApplyTransform))
                                 ProcessApplyTransformTask(enc)
                             Case c_mstrReplaceHyperlinks, c_mstrReplaceHyperlinksLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ReplaceHyperlinks, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceHyperlink, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsReplaceHyperlinks))
                                     ProcessReplaceHyperlinksTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrSetIntranet, c_mstrSetIntranetLong
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsSetIntranet))
@@ -674,25 +674,25 @@ Friend Class clsTaskManager
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsRefreshExcelFiles))
                                 ProcessRefreshExcelFilesTask(enc)
                             Case c_mstrReplaceData, c_mstrReplaceDataLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ReplaceData, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceData, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsReplaceData))
                                     ProcessReplaceDataTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrGeneratePlanningChart, c_mstrGeneratePlanningChartLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ExportToPlanningChart, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GeneratePlanningChart, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToPlanningChart))
                                     ProcessExportToPlanningChartTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrGenerateProcessHierarchy, c_mstrGenerateProcessHierarchyLong
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ExportToProcessHierarchy, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GenerateProcessHierarchy, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToProcessHierarchy))
                                     ProcessExportToProcessHierarchyTask(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrUpgradeWithoutSave
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsUpgradeWithoutSave))
@@ -713,11 +713,11 @@ Friend Class clsTaskManager
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsExportToMultipleExcel))
                                 ProcessExportToMultipleExcel()
                             Case c_mstrImportFromCatalogue
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_ImportFromCatalogue, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ImportFromXMLCatalogue, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsImportFromCatalogue))
                                     ProcessImportFromCatalogue(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrImportExcelFiles, c_mstrImportExcelFilesLong
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineTaskIsImportExcelFiles))
@@ -741,11 +741,11 @@ Friend Class clsTaskManager
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineChangeOverallApprovalStatus))
                                 ProcessChangeOverallApprovalStatus(enc)
                             Case c_mstrSimulate
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_Simulate, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ProcessMetrics, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineSimulate))
                                     ProcessSimulate()
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrLoadAllMaps
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineLoadAllMaps))
@@ -760,19 +760,19 @@ Friend Class clsTaskManager
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineDisplayProperties))
                                 ProcessDisplayProperties(enc)
                             Case c_mstrSynchroniseDataManager
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_SynchroniseDataManager, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.DataManager, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineSynchroniseDataManager))
                                     ProcessSynchroniseDataManager(enc)
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrRefreshProcessMetrics
                                 ' This task is gated by the same functional area as SIMULATE.
-                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.trFA_Simulate, mActivationType) Then
+                                If ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ProcessMetrics, mActivationType) Then
                                     gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineRefreshProcessMetrics))
                                     ProcessRefreshMetricsServerLevel()
                                 Else
-                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trError)
+                                    gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrResetLibraryFiles
                                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineLockForApproval))
@@ -867,13 +867,13 @@ Friend Class clsTaskManager
         Dim savedMMR As String = ProcessNavigatorSupport.MultiMapRoot(True)
 
         'Set MMR to each child level folder/Loop start
-        gEventProgress.RaiseDisplayProgressMessage("Initialise Simulation Objects", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+        gEventProgress.RaiseDisplayProgressMessage("Initialise Simulation Objects", ProcessNavigatorConstants.MessageStatus.trLow)
 
         'List of Simulates
         Dim simList As New Collection(Of SimulateAndAggregate)
 
         'Set MMR to
-        gEventProgress.RaiseDisplayProgressMessage("Set Multi-map Root " & savedMMR, ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+        gEventProgress.RaiseDisplayProgressMessage("Set Multi-map Root " & savedMMR, ProcessNavigatorConstants.MessageStatus.trLow)
         Dim currentMMR As New IO.DirectoryInfo(ProcessNavigatorSupport.MultiMapRoot(True))
         ' Only direct subfolders are listed, and the list is taken once before the loop, so
         ' folders created during the run are not visited.
@@ -881,9 +881,9 @@ Friend Class clsTaskManager
 
         ' Steps that use gfrmMainMDI are skipped in server automation run mode, here and in
         ' the later blocks.
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             'Turn Process File Changes off
-            gEventProgress.RaiseDisplayProgressMessage("Turn off Process File Changes", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+            gEventProgress.RaiseDisplayProgressMessage("Turn off Process File Changes", ProcessNavigatorConstants.MessageStatus.trLow)
             ' This is turned back on only at the end of the method. An exception thrown
             ' outside the per-folder Try, for example from LoadDocuments, leaves it off.
             gfrmMainMDI.ProcessFileChanges = False
@@ -897,20 +897,20 @@ Friend Class clsTaskManager
 
         For Each subDir As IO.DirectoryInfo In subDirList
             'Set MMR to
-            gEventProgress.RaiseDisplayProgressMessage("Set MMR to " & subDir.FullName, ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+            gEventProgress.RaiseDisplayProgressMessage("Set MMR to " & subDir.FullName, ProcessNavigatorConstants.MessageStatus.trLow)
             ' The root is switched before LoadDocuments so that each pass loads the maps under
             ' that subfolder.
             ProcessNavigatorSupport.MultiMapRoot(True) = subDir.FullName
 
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                 'Initialise Maps List
-                gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+                gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List", ProcessNavigatorConstants.MessageStatus.trLow)
                 gfrmMainMDI.InitialiseMapsList()
             End If
 
 
             'Load Documents
-            gEventProgress.RaiseDisplayProgressMessage("Load Documents", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+            gEventProgress.RaiseDisplayProgressMessage("Load Documents", ProcessNavigatorConstants.MessageStatus.trLow)
             LoadDocuments()
 
             ' A failure in one folder is reported and the loop moves on to the next. The
@@ -923,9 +923,9 @@ Friend Class clsTaskManager
                 simToBe.SimEntryPoint(False)
                 simList.Add(simToBe) 'Add to collection.
 
-                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                     'Select/Uncheck all Maps
-                    gEventProgress.RaiseDisplayProgressMessage("Select and Uncheck All Maps", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+                    gEventProgress.RaiseDisplayProgressMessage("Select and Uncheck All Maps", ProcessNavigatorConstants.MessageStatus.trLow)
                     ListViewSelectAndCheckAll(gfrmMainMDI.lvwMaps, False)
                 End If
 
@@ -940,9 +940,9 @@ Friend Class clsTaskManager
         'Set MMR back to
         ProcessNavigatorSupport.MultiMapRoot(True) = savedMMR
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             'Initialise Maps List
-            gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List 2", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+            gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List 2", ProcessNavigatorConstants.MessageStatus.trLow)
             gfrmMainMDI.InitialiseMapsList()
 
             'Select/Uncheck all Maps
@@ -954,7 +954,7 @@ Friend Class clsTaskManager
 
         'Invoke the code that generates the report
         Dim simReport As New SimulateAndAggregate
-        gEventProgress.RaiseDisplayProgressMessage("Generate Reports", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+        gEventProgress.RaiseDisplayProgressMessage("Generate Reports", ProcessNavigatorConstants.MessageStatus.trLow)
         ' Both reports are built from the same list of per-folder simulations.
         simReport.SimReportPCR(simList)
         simReport.SimReportPTR(simList)
@@ -962,9 +962,9 @@ Friend Class clsTaskManager
         'Set MMR back to
         ProcessNavigatorSupport.MultiMapRoot(True) = savedMMR
 
-        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             'Initialise Maps List
-            gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List 3", ProcessNavigatorConstants.MessageStatus.trMSInitialiseSimulation)
+            gEventProgress.RaiseDisplayProgressMessage("Initialise Maps List 3", ProcessNavigatorConstants.MessageStatus.trLow)
             gfrmMainMDI.InitialiseMapsList()
 
             'Turn Process File Changes back on()
@@ -1077,9 +1077,9 @@ Friend Class clsTaskManager
     Private Sub ProcessRefreshExcelFilesTask(ByRef encTaskAttributes As Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia)
         Dim genFilesFromExcel As GenerateFilesFromExcel
         Dim strTargetPath As String
-        Dim i2 As Interface2
+        Dim i2 As ActivationManager
 
-        i2 = New Interface2(trInterface.enumProducts.trAnalystEdition)
+        i2 = New ActivationManager(trInterface.enumProducts.trAnalystEdition)
 
         strTargetPath = CStr(encTaskAttributes(UCase("Target")))
 
@@ -1096,11 +1096,11 @@ Friend Class clsTaskManager
 
         Dim genFilesFromExcel As GenerateFilesFromExcel
         Dim strTargetPath As String
-        Dim i2 As Interface2
+        Dim i2 As ActivationManager
 
-        i2 = New Interface2(trInterface.enumProducts.trAnalystEdition)
+        i2 = New ActivationManager(trInterface.enumProducts.trAnalystEdition)
 
-        If i2.GetOptionPackStatus(Interface2.enumOptionPacks.gEP_ExcelToPNImportExport) Then
+        If i2.GetOptionPackStatus(ActivationManager.enumOptionPacks.trAEExcelInterface) Then
             ' The Target attribute is not read. The folder comes from the most recent
             ' SETMULTIMAPROOT task run by this instance, and it is Nothing if no such task has
             ' run yet. A task set therefore needs to set the multi-map root before
@@ -1111,7 +1111,7 @@ Friend Class clsTaskManager
             genFilesFromExcel = New GenerateFilesFromExcel
             genFilesFromExcel.ProcessDataExportOfSourceWorkbook(strTargetPath)
         Else
-            gEventProgress.ReportEvent("Refresh Excel Files did not proceed because the current license does not include this option pack.", ProcessNavigatorConstants.enumMessageType.trError)
+            gEventProgress.ReportEvent("Refresh Excel Files did not proceed because the current license does not include this option pack.", ProcessNavigatorConstants.enumMessageType.trException)
 
         End If
 
@@ -1191,7 +1191,7 @@ Friend Class clsTaskManager
             LoadDocuments()
             clsExportToProject.ExportToProject(strTargetFile)
         Else
-            gEventProgress.ReportEvent("Export to Project did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trError)
+            gEventProgress.ReportEvent("Export to Project did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trException)
         End If
     End Sub
 
@@ -1233,7 +1233,7 @@ Friend Class clsTaskManager
 
 
         Else
-            gEventProgress.ReportEvent("Export to Excel did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trError)
+            gEventProgress.ReportEvent("Export to Excel did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
     End Sub
@@ -1256,7 +1256,7 @@ Friend Class clsTaskManager
             e2eGD.FullPathAndFileName = strTargetFile
             e2eGD.GenerateE2EDiagram(False)
         Else
-            gEventProgress.ReportEvent("Generate Single Page Model did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trError)
+            gEventProgress.ReportEvent("Generate Single Page Model did not proceed because the Target attribute was missing", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
     End Sub
@@ -1267,7 +1267,7 @@ Friend Class clsTaskManager
 
         LoadDocuments()
         export = New clsExport
-        export.Export(ProcessNavigatorConstants.ExportFormats.trXLS)
+        export.Export(ProcessNavigatorConstants.ExportFormats.trMultipleExcel)
     End Sub
 
     Private Sub ProcessExportToVisio()
@@ -1275,7 +1275,7 @@ Friend Class clsTaskManager
 
         LoadDocuments()
         export = New clsExport
-        export.Export(ProcessNavigatorConstants.ExportFormats.trVSD)
+        export.Export(ProcessNavigatorConstants.ExportFormats.trVisio)
     End Sub
 
     ''' <summary>
@@ -1490,13 +1490,13 @@ Friend Class clsTaskManager
                 ' an absent or empty value, means import.
                 Select Case strDirectionOverride
                     Case "0"
-                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trImportNewOnly
+                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trToVisioOnly
                     Case "1"
-                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trExport
+                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trToExcelOnly
                     Case "2"
-                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trImportAndExport
+                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trBiDirectional
                     Case Else
-                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trImport
+                        dmSync.DirectionOverride = ProcessNavigatorConstants.enumDMSyncDirection.trToVisioOnly
                 End Select
 
                 dmSync.Synchronise()
@@ -1681,7 +1681,7 @@ Friend Class clsTaskManager
                     PublicationEventSource.Log.SettingMultiMapRoot(strNewFolder)
 
                     ProcessNavigatorSupport.MultiMapRoot(True) = strNewFolder
-                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trServerAutomation Then
+                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                         gfrmMainMDI.InitialiseMapsList()
                     End If
                 End If
@@ -1689,7 +1689,7 @@ Friend Class clsTaskManager
             Catch expPathTooLong As PathTooLongException
                 gEventProgress.ReportEvent("The Multi-Map root " & strNewFolder & " is too long and cannot be set. " & _
                                            "Command Line Automation will continue with the existing path.", _
-                                           ProcessNavigatorConstants.enumMessageType.trError)
+                                           ProcessNavigatorConstants.enumMessageType.trException)
 
             End Try
         End If
@@ -1884,7 +1884,7 @@ Friend Class clsTaskManager
                 Select Case vi.EntityType
                     ' The extension list is applied only to the header and footer page
                     ' arguments, and only when they are declared as trFileWithExtension.
-                    Case InputArgValidator.enumEntityType.trFileWithExtension
+                    Case InputArgValidator.enumEntityType.trExistingReadableTypedFile
                         Select Case vi.Name
                             Case c_mstrHTMLTaskArgumentHeaderPage, c_mstrHTMLTaskArgumentFooterPage
                                 ivValidator.Extension = "txt;htm;html"
@@ -1892,9 +1892,9 @@ Friend Class clsTaskManager
                 End Select
                 With ivValidator
                     .Validate()
-                    If .StatusCode <> ProcessNavigatorConstants.enumPNPrecheckManagerErrorStatuses.trNoError Then
+                    If .StatusCode <> InputArgValidator.enumStatusCodes.trOK Then
                         blnOK = False
-                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingTask) & .FailureDescription, ProcessNavigatorConstants.enumMessageType.trError)
+                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingTask) & .FailureDescription, ProcessNavigatorConstants.enumMessageType.trException)
                     End If
                 End With
             End If
@@ -1919,9 +1919,9 @@ Friend Class clsTaskManager
                 ' even when marked Required. So FileName, Version, MatchingMethod,
                 ' DirectionOverride and similar arguments are optional in practice, and the
                 ' task code has to cope when they are absent.
-                If Not .Contains(UCase(vi.Name)) And vi.EntityType <> Renvarex.ProcessNavigator.Common.Helper.InputArgValidator.enumEntityType.trFileOrFolder And vi.EntityType <> Renvarex.ProcessNavigator.Common.Helper.InputArgValidator.enumEntityType.trNumericString Then
+                If Not .Contains(UCase(vi.Name)) And vi.EntityType <> Renvarex.ProcessNavigator.Common.Helper.InputArgValidator.enumEntityType.trOptionalReadableFile And vi.EntityType <> Renvarex.ProcessNavigator.Common.Helper.InputArgValidator.enumEntityType.trOptionalString Then
                     If vi.Required Then
-                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingTask) & Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineArgNotSpecified), c_mstrArgumentSearchString, vi.Name, 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trError)
+                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineErrorProcessingTask) & Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineArgNotSpecified), c_mstrArgumentSearchString, vi.Name, 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                         blnOK = False
                     End If
                 End If
@@ -1955,6 +1955,6 @@ Friend Class clsTaskManager
     ''' Default used when ProcessTaskSet does not overwrite it. The field is per instance and
     ''' carries over between task sets on the same object.
     ''' </summary>
-    Private mActivationType As ActivationInfo.enumActivationType = ActivationInfo.enumActivationType.trDemoWebSite
+    Private mActivationType As ActivationInfo.enumActivationType = ActivationInfo.enumActivationType.NotApplicable
 
 End Class

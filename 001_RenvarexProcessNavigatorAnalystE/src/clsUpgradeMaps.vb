@@ -27,8 +27,8 @@ Friend Class clsUpgradeMaps
             blnAlreadyOpen = (gProcessObjects.IsVisioRunning)
 
             Select Case ProcessNavigatorSupport.RunMode
-                Case ProcessNavigatorConstants.enumRunMode.WebPublishingService, _
-                     ProcessNavigatorConstants.enumRunMode.ConversionService
+                Case ProcessNavigatorConstants.enumRunMode.trUnattended, _
+                     ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive
                     If blnAlreadyOpen Then
                         gEventProgress.ReportEvent( _
                             GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineHTMLVisioOpen))
@@ -51,14 +51,14 @@ Friend Class clsUpgradeMaps
                 If intTotalFiles > 0 Then
 
                     ' Disable mark as modified/saved events
-                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.ConversionService Then _
+                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then _
                                gfrmMainMDI.ProcessFileChanges = False
 
                     'Start things off
                     gEventProgress.RaiseProgressBegin( _
                          "Saving " & intTotalFiles & " files", _
                          intTotalFiles, _
-                         ProcessNavigatorConstants.MessageStatus.Information, _
+                         ProcessNavigatorConstants.MessageStatus.trLow, _
                          True)
 
 
@@ -67,7 +67,7 @@ Friend Class clsUpgradeMaps
 
                     ' Leave an instance the user already had open running.
                     If Not blnAlreadyOpen Then
-                        If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.WebPublishingService Then _
+                        If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended Then _
                             gEventProgress.ReportEvent( _
                             GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineHTMLVisioClosing))
                         gProcessObjects.CloseVisio()
@@ -84,7 +84,7 @@ Friend Class clsUpgradeMaps
                     strMessageHelp = "If so, close Visio and try the upgrade again."
                     gEventProgress.RaiseAnticipatedExceptionFromString(strMessageText, strMessageHelp)
                     ' The Finally block below raises a second progress end after this one.
-                    gEventProgress.RaiseProgressEnd("Failure Saving", ProcessNavigatorConstants.MessageStatus.Information, False)
+                    gEventProgress.RaiseProgressEnd("Failure Saving", ProcessNavigatorConstants.MessageStatus.trLow, False)
                 Case Else
                     gEventProgress.RaiseUnanticipatedException("Failure Saving", exCOM)
             End Select
@@ -97,13 +97,13 @@ Friend Class clsUpgradeMaps
             Else
                 gEventProgress.RaiseProgressEnd( _
                                 "End of Save", _
-                                ProcessNavigatorConstants.MessageStatus.Information, _
+                                ProcessNavigatorConstants.MessageStatus.trLow, _
                                 False)
             End If
             gEventProgress.CancelCompleted()
 
             ' re-enable mark as modified/saved events
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.ConversionService Then _
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then _
                     gfrmMainMDI.ProcessFileChanges = True
 
         End Try
@@ -129,7 +129,7 @@ Friend Class clsUpgradeMaps
         enumRunMode = ProcessNavigatorSupport.RunMode
         ' RunMode is restored only after the loop completes, not in a Finally block, so an
         ' exception escaping this method leaves it set to WebPublishingService.
-        ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.WebPublishingService
+        ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
 
         ' The paths are copied first, so the loop walks a fixed list rather than the collections
         ' it opens and closes documents through.
@@ -172,30 +172,30 @@ Friend Class clsUpgradeMaps
 
                             gEventProgress.RaiseDisplayProgressMessage( _
                                 "Saving " & strFileName, _
-                                ProcessNavigatorConstants.MessageStatus.Information)
+                                ProcessNavigatorConstants.MessageStatus.trLow)
 
                             ' This is set before the open attempt, so the Finally block calls
                             ' EndVisioScope even when BeginVisioScope failed.
                             isOpen = True
                             gEventProgress.RaiseDisplayProgressMessage( _
                                 "Loading " & strFileName & " in Visio", _
-                                ProcessNavigatorConstants.MessageStatus.Information)
+                                ProcessNavigatorConstants.MessageStatus.trLow)
 
                             ' Open
                             Try
                                 ' A document type matching none of these cases opens nothing, and
                                 ' the matching Select in Finally closes nothing.
                                 Select Case enumDocType
-                                    Case ProcessNavigatorConstants.enumPNDocumentType.enumPNMap
+                                    Case ProcessNavigatorConstants.enumPNDocumentType.trMap
                                         gProcessObjects.Maps.BeginVisioScope(strFileName)
                                         mobjDocument = gProcessObjects.Maps.Item(strFileName)
-                                    Case ProcessNavigatorConstants.enumPNDocumentType.enumPNProcessModel
+                                    Case ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
                                         gProcessObjects.ProcessHierarchies.BeginVisioScope(strFileName)
                                         mobjDocument = gProcessObjects.ProcessHierarchies.Item(strFileName)
-                                    Case ProcessNavigatorConstants.enumPNDocumentType.enumPNW6NDiagram
+                                    Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                                         gProcessObjects.PlanningCharts.BeginVisioScope(strFileName)
                                         mobjDocument = gProcessObjects.PlanningCharts.Item(strFileName)
-                                    Case ProcessNavigatorConstants.enumPNDocumentType.enumPNE2EDiagram
+                                    Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                                         gProcessObjects.E2EDiagrams.BeginVisioScope(strFileName)
                                         mobjDocument = gProcessObjects.E2EDiagrams.Item(strFileName)
                                 End Select
@@ -236,15 +236,15 @@ Friend Class clsUpgradeMaps
                         If isOpen Then
                             gEventProgress.RaiseDisplayProgressMessage( _
                                 "Closing file", _
-                                ProcessNavigatorConstants.MessageStatus.Information)
+                                ProcessNavigatorConstants.MessageStatus.trLow)
                             Select Case enumDocType
-                                Case ProcessNavigatorConstants.enumPNDocumentType.enumPNMap
+                                Case ProcessNavigatorConstants.enumPNDocumentType.trMap
                                     gProcessObjects.Maps.EndVisioScope(strFileName, blnSave, True, True)
-                                Case ProcessNavigatorConstants.enumPNDocumentType.enumPNProcessModel
+                                Case ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
                                     gProcessObjects.ProcessHierarchies.EndVisioScope(strFileName, blnSave, True, True)
-                                Case ProcessNavigatorConstants.enumPNDocumentType.enumPNW6NDiagram
+                                Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                                     gProcessObjects.PlanningCharts.EndVisioScope(strFileName, blnSave, True, True)
-                                Case ProcessNavigatorConstants.enumPNDocumentType.enumPNE2EDiagram
+                                Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                                     gProcessObjects.E2EDiagrams.EndVisioScope(strFileName, blnSave, True, True)
                             End Select
                         End If
@@ -274,7 +274,7 @@ Friend Class clsUpgradeMaps
 
             ' Progress advances once per file, whether or not that file succeeded. A cancelled run
             ' exits before reaching this line.
-            gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.Information, Nothing)
+            gEventProgress.RaiseProgressIncrement(strFileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 
         Next
 

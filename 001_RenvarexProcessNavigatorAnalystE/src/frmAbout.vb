@@ -141,6 +141,6 @@ Friend Class frmAbout
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(enumWebPage.AboutAPN, True)
+        ProcessNavigatorSupport.OpenWebPage(enumWebPage.trWebHelp, True)
     End Sub
 End Class

@@ -26,21 +26,21 @@ Public Class frmDataManager
     Public Property SyncDirection() As ProcessNavigatorConstants.enumDMSyncDirection
         Get
             If radBiDirectional.Checked Then
-                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.dmtwoWay
+                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.trBiDirectional
             ElseIf radToExcelOnly.Checked Then
-                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.dmtoExcelOnly
+                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.trToExcelOnly
             ElseIf radToVisioOnly.Checked Then
-                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.dmtoVisioOnly
+                SyncDirection = ProcessNavigatorConstants.enumDMSyncDirection.trToVisioOnly
             End If
         End Get
         Set(ByVal value As ProcessNavigatorConstants.enumDMSyncDirection)
             ' Values outside the three cases leave the selection unchanged.
             Select Case value
-                Case ProcessNavigatorConstants.enumDMSyncDirection.dmtwoWay
+                Case ProcessNavigatorConstants.enumDMSyncDirection.trBiDirectional
                     radBiDirectional.Checked = True
-                Case ProcessNavigatorConstants.enumDMSyncDirection.dmtoExcelOnly
+                Case ProcessNavigatorConstants.enumDMSyncDirection.trToExcelOnly
                     radToExcelOnly.Checked = True
-                Case ProcessNavigatorConstants.enumDMSyncDirection.dmtoVisioOnly
+                Case ProcessNavigatorConstants.enumDMSyncDirection.trToVisioOnly
                     radToVisioOnly.Checked = True
             End Select
         End Set
@@ -51,20 +51,20 @@ Public Class frmDataManager
     Public Property SyncConflict() As ProcessNavigatorConstants.enumDMSyncConflict
         Get
             If radExcelWins.Checked Then
-                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.dmexcel
+                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.trExcelWins
             ElseIf radVisioWins.Checked Then
-                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.dmvisio
+                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.trVisioWins
             ElseIf radNobodyWinsAndReport.Checked Then
-                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.dmReportOut
+                SyncConflict = ProcessNavigatorConstants.enumDMSyncConflict.trNeitherWinsAndReport
             End If
         End Get
         Set(ByVal value As ProcessNavigatorConstants.enumDMSyncConflict)
             Select Case value
-                Case ProcessNavigatorConstants.enumDMSyncConflict.dmexcel
+                Case ProcessNavigatorConstants.enumDMSyncConflict.trExcelWins
                     radExcelWins.Checked = True
-                Case ProcessNavigatorConstants.enumDMSyncConflict.dmReportOut
+                Case ProcessNavigatorConstants.enumDMSyncConflict.trNeitherWinsAndReport
                     radNobodyWinsAndReport.Checked = True
-                Case ProcessNavigatorConstants.enumDMSyncConflict.dmvisio
+                Case ProcessNavigatorConstants.enumDMSyncConflict.trVisioWins
                     radVisioWins.Checked = True
             End Select
         End Set
@@ -258,20 +258,20 @@ Public Class frmDataManager
         ' radBiDirectional_CheckedChanged.
         grpConflictResolution.Enabled = False
         Select Case gProcessObjects.DMSyncDirection
-            Case ProcessNavigatorConstants.enumDMSyncDirection.dmtwoWay
+            Case ProcessNavigatorConstants.enumDMSyncDirection.trBiDirectional
                 radBiDirectional.Checked = True
                 grpConflictResolution.Enabled = True
-            Case ProcessNavigatorConstants.enumDMSyncDirection.dmtoExcelOnly
+            Case ProcessNavigatorConstants.enumDMSyncDirection.trToExcelOnly
                 radToExcelOnly.Checked = True
-            Case ProcessNavigatorConstants.enumDMSyncDirection.dmtoVisioOnly
+            Case ProcessNavigatorConstants.enumDMSyncDirection.trToVisioOnly
                 radToVisioOnly.Checked = True
         End Select
         Select Case gProcessObjects.DMSyncConflict
-            Case ProcessNavigatorConstants.enumDMSyncConflict.dmexcel
+            Case ProcessNavigatorConstants.enumDMSyncConflict.trExcelWins
                 radExcelWins.Checked = True
-            Case ProcessNavigatorConstants.enumDMSyncConflict.dmvisio
+            Case ProcessNavigatorConstants.enumDMSyncConflict.trVisioWins
                 radVisioWins.Checked = True
-            Case ProcessNavigatorConstants.enumDMSyncConflict.dmReportOut
+            Case ProcessNavigatorConstants.enumDMSyncConflict.trNeitherWinsAndReport
                 radNobodyWinsAndReport.Checked = True
         End Select
     End Sub
@@ -301,11 +301,11 @@ Public Class frmDataManager
         objPropertyTypeNode = objPropertyNode.Nodes(strObjectName)
         Dim strDisplayType As String = "String"
         Select Case strPropertyType
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.boolean) : strDisplayType = "Boolean"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.currencyType) : strDisplayType = "Currency"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.dateDate) : strDisplayType = "Date"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.duration) : strDisplayType = "Duration"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.number) : strDisplayType = "Number"
+            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trBool) : strDisplayType = "Boolean"
+            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trCurrency) : strDisplayType = "Currency"
+            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trDate) : strDisplayType = "Date"
+            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trDuration) : strDisplayType = "Duration"
+            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trNumber) : strDisplayType = "Number"
         End Select
         If Not objPropertyTypeNode.Nodes.ContainsKey(strObjectName & ":" & strForm & ":" & strDisplayType) Then objPropertyTypeNode.Nodes.Add(strObjectName & ":" & strForm & ":" & strDisplayType, strForm & ":" & strDisplayType)
         tvwProperties.Sort()
@@ -327,15 +327,15 @@ Public Class frmDataManager
                 If chkIncludeInvisible.Checked Or objProp.Visible Then
                     Dim strDisplayType As String = "String"
                     Select Case objProp.VisioDataType
-                        Case ProcessNavigatorConstants.enumVisioDataTypes.boolean
+                        Case ProcessNavigatorConstants.enumVisioDataTypes.trBool
                             strDisplayType = "Boolean"
-                        Case ProcessNavigatorConstants.enumVisioDataTypes.currencyType
+                        Case ProcessNavigatorConstants.enumVisioDataTypes.trCurrency
                             strDisplayType = "Currency"
-                        Case ProcessNavigatorConstants.enumVisioDataTypes.dateDate
+                        Case ProcessNavigatorConstants.enumVisioDataTypes.trDate
                             strDisplayType = "Date"
-                        Case ProcessNavigatorConstants.enumVisioDataTypes.duration
+                        Case ProcessNavigatorConstants.enumVisioDataTypes.trDuration
                             strDisplayType = "Duration"
-                        Case ProcessNavigatorConstants.enumVisioDataTypes.number
+                        Case ProcessNavigatorConstants.enumVisioDataTypes.trNumber
                             strDisplayType = "Number"
                     End Select
                     If Not objPropertyNode.Nodes.ContainsKey(objElement.ElementTypeString & ":" & objProp.Name & ":" & strDisplayType) Then objPropertyNode.Nodes.Add(objElement.ElementTypeString & ":" & objProp.Name & ":" & strDisplayType, objProp.Name & ":" & strDisplayType)
@@ -544,7 +544,7 @@ Public Class frmDataManager
             End If
             ' strProblem stays Nothing only when all three checks pass.
             If Not strProblem Is Nothing Then
-                gEventProgress.ReportEvent(strProblem, ProcessNavigatorConstants.enumMessageType.emWARNING)
+                gEventProgress.ReportEvent(strProblem, ProcessNavigatorConstants.enumMessageType.trException)
             Else
                 Me.Hide()
                 bolOK = True
@@ -697,6 +697,6 @@ Public Class frmDataManager
         Next
     End Sub
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.pnDataMgrHomePage, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trDataManager, True)
     End Sub
 End Class

@@ -237,7 +237,7 @@ Public Class frmDataReplace
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
         Try
             'Display the appropriate WWW Page as requested:
-            ProcessNavigatorSupport.OpenWebPage(enumWebPage.ReplacingInformation, True)
+            ProcessNavigatorSupport.OpenWebPage(enumWebPage.trDataReplaceHelp, True)
         Catch excError As Exception
             ' Errors from opening the help page are reported through gEventProgress, not rethrown.
             gEventProgress.RaiseUnanticipatedException("An error occurred when trying to open the Help file.", excError)

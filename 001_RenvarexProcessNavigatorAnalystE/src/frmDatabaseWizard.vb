@@ -290,7 +290,7 @@ Friend Class frmDatabaseWizard
 				strInitialFolder = RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Database File Path", "")
 			End If
 
-	        strFileName = frmMain.DefInstance.GetFile("Save Database as", ProcessNavigatorConstants.trFileType.trProcessDatabase, ProcessNavigatorConstants.trDialogFlags.trDialogFlags_None, ProcessNavigatorConstants.trdlgType.trdlg_FileSave, strInitialFolder, True)
+	        strFileName = frmMain.DefInstance.GetFile("Save Database as", ProcessNavigatorConstants.trFileType.intDatabase, ProcessNavigatorConstants.trDialogFlags.intOkayIfExists, ProcessNavigatorConstants.trdlgType.intsave, strInitialFolder, True)
 
 	        If strFileName <> "" Then
 	            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Database File Path", strFileName)
@@ -300,7 +300,7 @@ Friend Class frmDatabaseWizard
 	                ' An existing read-only or hidden file is rejected and the field is cleared.
 	                ' The chosen path has already been stored as the last path by then.
 	                If (enmAttributes And (FileAttribute.ReadOnly Or FileAttribute.Hidden)) Then
-	                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DFileIsReadOnlyMsg), enumMessageType.msgInformation)
+	                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DFileIsReadOnlyMsg), enumMessageType.trMessage)
 	                    txtDatabaseFileName.Text = ""
 	                Else
 	                    txtDatabaseFileName.Text = strFileName
@@ -323,7 +323,7 @@ Friend Class frmDatabaseWizard
 		Try
 			Select Case intButton
 				Case c_mintHelpButtonIndex 'help 
-	                ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.tr_FaqsOrUpgrading, True)
+	                ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trDatabaseHelp, True)
 
 				Case c_mintCancelButtonIndex 'cancel
 					' Hide rather than Close leaves the instance usable for reading Cancelled.
@@ -353,10 +353,10 @@ Friend Class frmDatabaseWizard
 	                        strDBName = Trim(txtDatabaseFileName.Text & "")
 
 							If strDBName = "" Then
-								gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DValidFileNameMsg), enumMessageType.msgInformation)
+								gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DValidFileNameMsg), enumMessageType.trMessage)
 								txtDatabaseFileName.Focus()
 							ElseIf FileSupport.IsFileWritable(strDBName) = False Then
-	                            gEventProgress.ReportEvent("Invalid File Name or Target Location Cannot be Written to. Is the file already open in a session of Microsoft Access?", enumMessageType.msgInformation)
+	                            gEventProgress.ReportEvent("Invalid File Name or Target Location Cannot be Written to. Is the file already open in a session of Microsoft Access?", enumMessageType.trMessage)
 	                            txtDatabaseFileName.Focus()
 	                        Else
 	                            strDBFolder = FileSupport.GetExtension(Trim(txtDatabaseFileName.Text & ""))
@@ -412,7 +412,7 @@ Friend Class frmDatabaseWizard
 	                                        ' access.
 	                                        If FileSupport.PathIsDriveRoot(strDBFolder) Then
 												If Not FileSupport.IsPathWritable(strDBFolder) Then
-	                                                gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strDBFolder, enumMessageType.msgInformation)
+	                                                gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strDBFolder, enumMessageType.trMessage)
 	                                            Else
 	                                                Dim nextStep As enumStep = CurrentStep + 1
 	                                                SetStep(nextStep)
@@ -429,7 +429,7 @@ Friend Class frmDatabaseWizard
 	                                                End If
 	                                            Else
 	                                                If Not FileSupport.IsPathWritable(strDBFolder) Then
-	                                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strDBFolder, enumMessageType.msgInformation)
+	                                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strDBFolder, enumMessageType.trMessage)
 	                                                Else
 	                                                    Dim nextStep As enumStep = CurrentStep + 1
 	                                                    SetStep(nextStep)
@@ -449,7 +449,7 @@ Friend Class frmDatabaseWizard
 							'validate table names
 
 							If Not CheckForDuplicateTableNames() Then
-								gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DDuplicateTableNamesMsg), enumMessageType.msgInformation)
+								gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DDuplicateTableNamesMsg), enumMessageType.trMessage)
 							Else
 								If ValidateTableNames() Then
 	                                Dim nextStep As enumStep = CurrentStep + 1
@@ -500,7 +500,7 @@ Friend Class frmDatabaseWizard
 	                                ' behind even when Finish is refused.
 	                                blnContinue = ValidatePath(strBkUpFolder)
 	                                If blnContinue = False Then
-	                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strBkUpFolder, enumMessageType.msgInformation)
+	                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DNoAccess2FolderMsg) & vbTab & strBkUpFolder, enumMessageType.trMessage)
 	                                End If
 	                            End If
 	                        End If
@@ -519,7 +519,7 @@ Friend Class frmDatabaseWizard
 	                                    'disable the FINISH button
 	                                    'This will result in the database mdb being overwritten by the back up if we are not using a prefix which changes the name of the database
 	                                    blnContinue = False
-	                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DSameFoldersMsg), enumMessageType.msgInformation)
+	                                    gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIdO2DSameFoldersMsg), enumMessageType.trMessage)
 	                                End If
 	                            End If
 	                        End If
@@ -537,7 +537,7 @@ Friend Class frmDatabaseWizard
 	                            Dim previousStep As enumStep = enumStep.trStep1
 	                            SetStep(previousStep)
 	                            txtDatabaseFileName.Focus()
-	                            gEventProgress.ReportEvent(Replace(GetResourceString(enumResourceStringID.trIdclsDBLocationNoLongerAvailableMsg), "%PATH%", strDBName, , , vbTextCompare), enumMessageType.msgInformation)
+	                            gEventProgress.ReportEvent(Replace(GetResourceString(enumResourceStringID.trIdclsDBLocationNoLongerAvailableMsg), "%PATH%", strDBName, , , vbTextCompare), enumMessageType.trMessage)
 	                        Else
 	                            blnContinue = True
 	                        End If
@@ -783,7 +783,7 @@ Exit_Invalid:
 
 		If blnInvalidTableNames Then
             ' strTableName still holds the first failing name, which fills %TABLE% in the message.
-            gEventProgress.ReportEvent(Replace(GetResourceString(enumResourceStringID.trIdclsDBInvalidTableNameMsg), "%TABLE%", strTableName, , , vbTextCompare), enumMessageType.msgInformation)
+            gEventProgress.ReportEvent(Replace(GetResourceString(enumResourceStringID.trIdclsDBInvalidTableNameMsg), "%TABLE%", strTableName, , , vbTextCompare), enumMessageType.trMessage)
             ValidateTableNames = False
         Else
             ValidateTableNames = True

@@ -64,7 +64,7 @@ Public Class frmE2EGeneratorWizard
                 filename = VisioSupport.EnsureVisioVersionSpecifcFileExtension(CType(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last End-to-End Process Diagram Path", ""), String))
             End If
             ' The text box is read-only, so this dialog is the only way to set the target file.
-            txtFileName.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", ProcessNavigatorConstants.trFileType.ptVdx, 0, ProcessNavigatorConstants.trdlgType.ESB_Open_Type, filename)
+            txtFileName.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", ProcessNavigatorConstants.trFileType.intVisioVDXFiles, 0, ProcessNavigatorConstants.trdlgType.intOpen, filename)
             ' An empty result is not stored, so the previously remembered path is kept.
             If txtFileName.Text <> "" Then
                 RegistryInterface.WriteValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last End-to-End Process Diagram Path", txtFileName.Text)
@@ -86,12 +86,12 @@ Public Class frmE2EGeneratorWizard
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.E2e_Generator, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trE2EDiagramHelp, True)
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         If txtFileName.Text = "" Then
-            gEventProgress.ReportEvent("Please enter the target file name.", ProcessNavigatorConstants.enumMessageType.ptWarning)
+            gEventProgress.ReportEvent("Please enter the target file name.", ProcessNavigatorConstants.enumMessageType.trException)
         Else
             mobjE2ERoutesFinder.FullPathAndFileName = txtFileName.Text 'setting this property validates for reasonability and creates target document if it does not exist; if the property does not find this to be reasonable, it raises the warning event
             ' An empty value read back means the setter rejected the name, so the dialog stays

@@ -94,7 +94,7 @@ Public Class frmExportToProject
                 Try
                     Process.Start("Winproj.exe")
                 Catch ex As System.ComponentModel.Win32Exception
-                    gEventProgress.ReportEvent("Microsoft Project cannot be opened." & Environment.NewLine & "Check whether it is installed on this computer.", ProcessNavigatorConstants.enumMessageType.ErrorOccured)
+                    gEventProgress.ReportEvent("Microsoft Project cannot be opened." & Environment.NewLine & "Check whether it is installed on this computer.", ProcessNavigatorConstants.enumMessageType.trException)
                 End Try
             End If
             Me.Close()
@@ -106,7 +106,7 @@ Public Class frmExportToProject
     End Sub
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumWebPage.ExportToMSProject, True)
+        ProcessNavigatorSupport.OpenWebPage(Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumWebPage.trProjectHelp, True)
     End Sub
 
 End Class

@@ -21,9 +21,9 @@ Public Class frmFixStencils
         ' An empty box starts the browser in the version-specific template folder, with a
         ' separator appended; otherwise it starts from the current text.
         Dim sfile As String = frmMain.DefInstance.GetFile("Select the Template",
-                                            Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trFileType.Template,
-                                            ((Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trDialogFlags.AllowSubFolders) Or Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trDialogFlags.NoAddtoMrumenu),
-                                            Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trdlgType.OpenDlg,
+                                            Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trFileType.intVisioTemplates,
+                                            ((Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trDialogFlags.intOkayIfExists) Or Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trDialogFlags.intOkayIfExists),
+                                            Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.trdlgType.intOpen,
                                             If(String.IsNullOrEmpty(templateTextBox.Text),
                                                             EnsureTrailingString(Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorSupport.ProcessNavigatorVisioVersionSpecificTemplateFolder, IO.Path.DirectorySeparatorChar, StringComparison.Ordinal),
                                                             templateTextBox.Text),
@@ -62,15 +62,15 @@ Public Class frmFixStencils
             ' Any other document type leaves count at 0 and docType empty, so the dialog stays
             ' open.
             Select Case templateType
-                Case enumPNDocumentType.Maps
+                Case enumPNDocumentType.trMap
                     ' A Maps template serves both maps and end to end diagrams, so both are
                     ' counted.
                     count = gProcessObjects.Maps.Count + gProcessObjects.E2EDiagrams.Count
                     docType = "maps / end to end diagrams"
-                Case enumPNDocumentType.ProcessHierarchies
+                Case enumPNDocumentType.trProcessHierarchy
                     count = gProcessObjects.ProcessHierarchies.Count
                     docType = "process hierarchies"
-                Case enumPNDocumentType.Charts
+                Case enumPNDocumentType.trPlanningChart
                     count = gProcessObjects.PlanningCharts.Count
                     docType = "planning charts"
             End Select

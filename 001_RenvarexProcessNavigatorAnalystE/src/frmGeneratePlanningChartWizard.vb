@@ -12,7 +12,7 @@ Public Class frmGeneratePlanningChartWizard
         ' The text box is read-only, so only Browse can fill it; an empty value means no file was
         ' picked.
         If txtFileName.Text = "" Then
-            gEventProgress.ReportEvent("Please enter the target file name.", ProcessNavigatorConstants.enumMessageType.trMsgPopup)
+            gEventProgress.ReportEvent("Please enter the target file name.", ProcessNavigatorConstants.enumMessageType.trMessage)
             Exit Sub
         End If
         Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -36,7 +36,7 @@ Public Class frmGeneratePlanningChartWizard
                 ' the file dialog.
                 sSavedFileName = VisioSupport.EnsureVisioVersionSpecifcFileExtension(CStr(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Planning Chart Path", "")))
             End If
-            txtFileName.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", trFileType.trFileVisio, trDialogFlags.none, ProcessNavigatorConstants.trdlgType.trdlgOpen, sSavedFileName, False)
+            txtFileName.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", trFileType.intVisioVDXFiles, trDialogFlags.intOkayIfExists, ProcessNavigatorConstants.trdlgType.intOpen, sSavedFileName, False)
             'verify that even a single change was made, and if there was an update, then save it. We don't want to create this entry
             'unless the user actually picked anything
             If txtFileName.Text <> "" Then RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Planning Chart Path", txtFileName.Text)
@@ -69,7 +69,7 @@ Public Class frmGeneratePlanningChartWizard
     End Property
 
     Private Sub cmdHelp_Click(sender As Object, e As EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(enumWebPage.tmplGeneratePlanningChart, True)
+        ProcessNavigatorSupport.OpenWebPage(enumWebPage.trPlanningChartHelp, True)
     End Sub
 
     Private Sub udStartYear_ValueChanged(sender As Object, e As EventArgs) Handles udStartYear.ValueChanged

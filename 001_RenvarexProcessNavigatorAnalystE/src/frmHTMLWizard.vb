@@ -463,23 +463,23 @@ Friend Class frmHTMLWizard
             ' Blank counts as valid, so an empty header passes even with header and footer ticked.
             ' Every other result fails, including NoPathSpecified. The raw text box value is
             ' checked here, while HeaderPage and UpdateRegistry use the trimmed value.
-            Case ProcessNavigatorConstants.enumPathValidation.PathOK, ProcessNavigatorConstants.enumPathValidation.Blank
+            Case ProcessNavigatorConstants.enumPathValidation.trValid, ProcessNavigatorConstants.enumPathValidation.trFileNotSpecified
                 blnOK = True
-            Case ProcessNavigatorConstants.enumPathValidation.PathDoesntExist
+            Case ProcessNavigatorConstants.enumPathValidation.trFileDoesNotExist
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgFileDoesNotExist)
                 ' CompareMethod.Text makes the placeholder match regardless of case, so
                 ' "%filetype%" in the resource string is replaced as well.
                 strMessageText = Replace(strMessageText, "%FileType%", "header", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.PathCantRead
+            Case ProcessNavigatorConstants.enumPathValidation.trFileNotReadable
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgPathNotReadable)
                 strMessageText = Replace(strMessageText, "%FileType%", "header", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.PathWrongType
+            Case ProcessNavigatorConstants.enumPathValidation.trFileWrongType
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgFileWrongType)
                 strMessageText = Replace(strMessageText, "%FileType%", "header", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.NoPathSpecified
+            Case ProcessNavigatorConstants.enumPathValidation.trFolderNotSpecified
         End Select
 
         If blnOK = False Then
@@ -500,21 +500,21 @@ Friend Class frmHTMLWizard
             ' Blank counts as valid, so an empty footer passes. Every other result, including
             ' NoPathSpecified, fails. The untrimmed text is validated, while FooterPage returns it
             ' trimmed.
-            Case ProcessNavigatorConstants.enumPathValidation.PathOK, ProcessNavigatorConstants.enumPathValidation.Blank
+            Case ProcessNavigatorConstants.enumPathValidation.trValid, ProcessNavigatorConstants.enumPathValidation.trFileNotSpecified
                 blnOK = True
-            Case ProcessNavigatorConstants.enumPathValidation.PathDoesntExist
+            Case ProcessNavigatorConstants.enumPathValidation.trFileDoesNotExist
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgFileDoesNotExist)
                 strMessageText = Replace(strMessageText, "%FileType%", "footer", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.PathCantRead
+            Case ProcessNavigatorConstants.enumPathValidation.trFileNotReadable
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgPathNotReadable)
                 strMessageText = Replace(strMessageText, "%FileType%", "footer", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.PathWrongType
+            Case ProcessNavigatorConstants.enumPathValidation.trFileWrongType
                 blnOK = False
                 strMessageText = GetResourceString(AssemblyConstants.enumResourceStringID.trIDO2HMsgFileWrongType)
                 strMessageText = Replace(strMessageText, "%FileType%", "footer", , , CompareMethod.Text)
-            Case ProcessNavigatorConstants.enumPathValidation.NoPathSpecified
+            Case ProcessNavigatorConstants.enumPathValidation.trFolderNotSpecified
         End Select
 
         If blnOK = False Then
@@ -602,7 +602,7 @@ Friend Class frmHTMLWizard
             Else
                 strFile = RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last HTML Footer Path", "")
             End If
-            strFile = frmMain.DefInstance.GetFile(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HFooterPageFileMsg), ProcessNavigatorConstants.trFileType.trRTFilter, ProcessNavigatorConstants.trDialogFlags.trSupportsNetwork, ProcessNavigatorConstants.trdlgType.trCommonOFN, strFile, False)
+            strFile = frmMain.DefInstance.GetFile(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HFooterPageFileMsg), ProcessNavigatorConstants.trFileType.intHTMLorTextFiles, ProcessNavigatorConstants.trDialogFlags.intOkayIfExists, ProcessNavigatorConstants.trdlgType.intOpen, strFile, False)
 
             If strFile <> "" Then
                 txtFooterPage.Text = strFile
@@ -627,7 +627,7 @@ Friend Class frmHTMLWizard
             Else
                 strFile = RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last HTML Header Path", "")
             End If
-            strFile = frmMain.DefInstance.GetFile(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HHeaderPageFileMsg), ProcessNavigatorConstants.trFileType.trRTFilter, ProcessNavigatorConstants.trDialogFlags.trSupportsNetwork, ProcessNavigatorConstants.trdlgType.trCommonOFN, strFile, False)
+            strFile = frmMain.DefInstance.GetFile(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HHeaderPageFileMsg), ProcessNavigatorConstants.trFileType.intHTMLorTextFiles, ProcessNavigatorConstants.trDialogFlags.intOkayIfExists, ProcessNavigatorConstants.trdlgType.intOpen, strFile, False)
 
             If strFile <> "" Then
                 txtHeaderpage.Text = strFile
@@ -654,7 +654,7 @@ Friend Class frmHTMLWizard
 
             Select Case Index
                 Case c_mlngHelpButtonIndex ' help
-                    ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trWebHelpO2HWizard, True)
+                    ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trHTMLHelp, True)
                 Case c_mlngCancelButtonIndex ' cancel
                     ' This is the only place mblnCancelled becomes True, so Finish leaves
                     ' Cancelled False. The form is hidden rather than closed, so the caller can

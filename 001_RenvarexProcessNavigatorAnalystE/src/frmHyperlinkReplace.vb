@@ -163,7 +163,7 @@ Friend Class frmHyperlinkReplace
         SelectText(txtReplace)
     End Sub
     Private Sub cmdHelp_Click(sender As Object, e As EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.HyperlinkReplace, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trHylerlinkReplaceHelp, True)
     End Sub
 #End Region
 

@@ -28,14 +28,14 @@ Partial Friend Class frmMain
             ' Every status, listed or not, leaves the item unchecked here. ListMap ticks loaded
             ' maps itself after calling this method, so that tick must stay after any call to it.
             Select Case intLoadStatus
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_NOT_LOADED, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_OPEN_REQUIRED, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_VALIDATION_FAILED, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOCKED_BY_OTHER_PROCESS, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_IN_READ, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_CIRCULARITY_ERROR, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_INVALID_FILE_TYPE, _
-                     ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PENDING_APPROVAL
+                Case ProcessNavigatorConstants.enumLoadStatus.trUnknown, _
+                     ProcessNavigatorConstants.enumLoadStatus.trOpenInVisio, _
+                     ProcessNavigatorConstants.enumLoadStatus.trInvalidMap, _
+                     ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess, _
+                     ProcessNavigatorConstants.enumLoadStatus.trReading, _
+                     ProcessNavigatorConstants.enumLoadStatus.trCircularityError, _
+                     ProcessNavigatorConstants.enumLoadStatus.trIncorrectFileExtension, _
+                     ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval
                     itmMap.Checked = False
 
                 Case Else
@@ -44,7 +44,7 @@ Partial Friend Class frmMain
             End Select
 
             Select Case intLoadStatus
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_INVALID_FILE_TYPE
+                Case ProcessNavigatorConstants.enumLoadStatus.trIncorrectFileExtension
                     ' With UseItemStyleForSubItems left True, the list view would ignore the
                     ' per-column colours set below.
                     itmMap.UseItemStyleForSubItems = False
@@ -69,68 +69,68 @@ Partial Friend Class frmMain
                     itmMap.SubItems(5).Text = "-"
 
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_NOT_LOADED
+                Case ProcessNavigatorConstants.enumLoadStatus.trUnknown
                     itmMap.SubItems(6).Text = mc_strNotLoaded
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.White
                     itmMap.SubItems(5).Text = "-"
                     itmMap.SubItems(6).ForeColor = Color.Black
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOADED_IN_VISIO, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOADED_NO_MAP_CONTENT
+                Case ProcessNavigatorConstants.enumLoadStatus.trPartial, ProcessNavigatorConstants.enumLoadStatus.trFull
                     itmMap.SubItems(6).Text = mc_strLoaded
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Green
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PENDING_APPROVAL
+                Case ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval
                     itmMap.SubItems(6).Text = "Pending Approval"
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Fuchsia
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_IN_READ
+                Case ProcessNavigatorConstants.enumLoadStatus.trReading
                     itmMap.SubItems(6).Text = mc_strReading
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Yellow
                     itmMap.SubItems(6).ForeColor = Color.Black
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PROCESS_HIERARCHY
+                Case ProcessNavigatorConstants.enumLoadStatus.trProcessHierarchy
                     itmMap.SubItems(6).Text = mc_strProcessHierarchy
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Teal
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_OPEN_REQUIRED
+                Case ProcessNavigatorConstants.enumLoadStatus.trOpenInVisio
                     itmMap.SubItems(6).Text = mc_strOpenInVisio
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.GreenYellow
                     itmMap.SubItems(6).ForeColor = Color.Black
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_VALIDATION_FAILED
+                Case ProcessNavigatorConstants.enumLoadStatus.trInvalidMap
                     itmMap.SubItems(6).Text = mc_strInvalidMap
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.IndianRed
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_CIRCULARITY_ERROR
+                Case ProcessNavigatorConstants.enumLoadStatus.trCircularityError
                     itmMap.SubItems(6).Text = mc_strCircularityError
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.IndianRed
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOCKED_BY_OTHER_PROCESS
+                Case ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess
                     itmMap.SubItems(6).Text = mc_strLockedByOtherProcess
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Firebrick
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PLANNING_CHART
+                Case ProcessNavigatorConstants.enumLoadStatus.trPlanningChart
                     itmMap.SubItems(6).Text = mc_strPlanningChart
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Teal
                     itmMap.SubItems(6).ForeColor = Color.White
 
-                Case ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_END_TO_END_PROCESS_DIAGRAM
+                Case ProcessNavigatorConstants.enumLoadStatus.trE2EDiagram
                     itmMap.SubItems(6).Text = mc_strE2EDiagram
                     itmMap.UseItemStyleForSubItems = False
                     itmMap.SubItems(6).BackColor = Color.Teal
@@ -239,10 +239,10 @@ Partial Friend Class frmMain
                 itmMap.SubItems(4).Text = FileSupport.GetFileDateModified(strMap)
 
                 Select Case gProcessObjects.GetPNDocumentType(strMap)
-                    Case ProcessNavigatorConstants.enumPNDocumentType.PN_DOCUMENT_MAP
+                    Case ProcessNavigatorConstants.enumPNDocumentType.trMap
 
                         'Sets Load Status
-                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOADED_IN_VISIO)
+                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trPartial)
 
                         With gProcessObjects.Maps.Item(strMap)
 
@@ -255,10 +255,10 @@ Partial Friend Class frmMain
                                 ' Pending approval takes precedence over PropertiesInitialised. If
                                 ' neither applies, the status stays LOADED_IN_VISIO from the call
                                 ' above.
-                                SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PENDING_APPROVAL)
+                                SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval)
 
                             ElseIf .PropertiesInitialised Then
-                                SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOADED_NO_MAP_CONTENT)
+                                SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trFull)
                             End If
 
                             ' Must come after the SetMapLoadStatus calls above, because each of
@@ -269,14 +269,14 @@ Partial Friend Class frmMain
 
                         End With
 
-                    Case ProcessNavigatorConstants.enumPNDocumentType.PN_DOCUMENT_PROCESS_HIERARCHY
-                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PROCESS_HIERARCHY)
+                    Case ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
+                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trProcessHierarchy)
 
-                    Case ProcessNavigatorConstants.enumPNDocumentType.PN_DOCUMENT_PLANNING_CHART
-                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_PLANNING_CHART)
+                    Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
+                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trPlanningChart)
 
-                    Case ProcessNavigatorConstants.enumPNDocumentType.PN_DOCUMENT_E2E_DIAGRAM
-                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_END_TO_END_PROCESS_DIAGRAM)
+                    Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
+                        SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trE2EDiagram)
 
                 End Select
 
@@ -362,10 +362,10 @@ Partial Friend Class frmMain
         itmMap.UseItemStyleForSubItems = False
 
         'Highlights file names in red if their file format doesn't suit the registered Visio version
-        If Not (enuRegisteredVisioVersion < VisioSupport.enumVisioVersion.VISIO_VERSION_2013 OrElse _
+        If Not (enuRegisteredVisioVersion < VisioSupport.enumVisioVersion.trVisio2013 OrElse _
                 String.Compare(strFileExtension, "VSDM", True) = 0 OrElse _
                 String.Compare(strFileExtension, "VSDX", True) = 0) OrElse _
-           (enuRegisteredVisioVersion < VisioSupport.enumVisioVersion.VISIO_VERSION_2013 AndAlso _
+           (enuRegisteredVisioVersion < VisioSupport.enumVisioVersion.trVisio2013 AndAlso _
             String.Compare(strFileExtension, "VDX", True) <> 0) Then
             itmMap.SubItems(1).ForeColor = Color.IndianRed
         End If
@@ -437,7 +437,7 @@ Partial Friend Class frmMain
             objE2EDiagram = gProcessObjects.E2EDiagrams.Item(strMap)
             SetMapLoadStatus(itmMap, objE2EDiagram.LoadStatus)
         ElseIf blnIsIncorrectFileType Then
-            SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_INVALID_FILE_TYPE)
+            SetMapLoadStatus(itmMap, ProcessNavigatorConstants.enumLoadStatus.trIncorrectFileExtension)
         End If
 
         ' Adds the full path as a hidden last subitem
@@ -483,16 +483,10 @@ Partial Friend Class frmMain
                                                                          Return
                                                                      End If
 
-                                                                     'Checks whether maps are to be loaded
-                                                                     If (options And ProcessObjectsLoadOptions.LoadMaps) = ProcessObjectsLoadOptions.LoadMaps Then
-                                                                         'Add the VDX to the VisioFileInterface.
-                                                                         gVisioFileInterface.AddDocument(strOpenedFile)
-                                                                     End If
-
-                                                                     ' When LoadMaps is set, the document is added to
-                                                                     ' gVisioFileInterface before the process objects
-                                                                     ' load it.
-                                                                     gProcessObjects.ProcessObjectsLoadVDX(strOpenedFile, options:=options)
+                                                                     ' The process objects read the file through its
+                                                                     ' VisioFileInterface and add it to the collection
+                                                                     ' of its document type.
+                                                                     gProcessObjects.ProcessObjectsLoadVDX(strOpenedFile)
                                                                  End Sub)
 
     End Sub
@@ -805,7 +799,7 @@ Partial Friend Class frmMain
                                                 "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Process Hierarchy Path", ""))
 
                 'Identifies where to save the Process Hierarchy VDX file
-                strFullPath = DefInstance.GetFile("Specify Target VDX File", ProcessNavigatorConstants.trFileType.PN_FILE_VDX, 0, ProcessNavigatorConstants.trdlgType.dlgSaveFile, strVDXPath, False)
+                strFullPath = DefInstance.GetFile("Specify Target VDX File", ProcessNavigatorConstants.trFileType.intVisioVDXFiles, 0, ProcessNavigatorConstants.trdlgType.intsave, strVDXPath, False)
 
                 ' An empty result from the dialog means the user cancelled, so nothing is written
                 ' to the registry. The path is saved before generation starts, so it is remembered

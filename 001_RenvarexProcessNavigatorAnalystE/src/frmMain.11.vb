@@ -13,15 +13,6 @@ Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents pnlMapsList As System.Windows.Forms.Panel
-    Friend WithEvents lvwMaps As System.Windows.Forms.ListView
-    Friend WithEvents lblMapControlConsol As System.Windows.Forms.Label
-    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
-#End Region
-
     ''' <summary>
     ''' Any value other than the program title gets the product prefix, so "Maps" is shown as
     ''' "Process Navigator - Maps". The program title itself is kept unprefixed.
@@ -165,7 +156,7 @@ Partial Friend Class frmMain
                 ProcessFileChanges = True
             End Try
         Else
-            gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Replacing Shapes.", ProcessNavigatorConstants.enumMessageType.Warning)
+            gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Replacing Shapes.", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
         gEventProgress.CancelCompleted()
@@ -229,12 +220,12 @@ Partial Friend Class frmMain
 
                     ' In NetworkServer run mode the flag is never touched here. In other modes it
                     ' is cleared only for the length of the generation.
-                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.NetworkServer _
+                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive _
                         Then gfrmMainMDI.ProcessFileChanges = False
 
                     GenerateFilesFromCatalogue(OpenFileDialog1.FileName, True)
 
-                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.NetworkServer _
+                    If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive _
                         Then gfrmMainMDI.ProcessFileChanges = True
                 End If
             End If
@@ -259,10 +250,10 @@ Partial Friend Class frmMain
         EnableInteraction(False)
 
         Try
-            gEventProgress.RaiseDisplayProgressMessage("Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.StatusBar)
+            gEventProgress.RaiseDisplayProgressMessage("Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.trLow)
             objImportFromXmlExcel = New GenerateFilesFromExcel
             objImportFromXmlExcel.GenerateFromExcel(MultiMapRoot(True))
-            gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.StatusBar)
+            gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.trLow)
 
         Catch ioex As IO.IOException
 
@@ -282,8 +273,8 @@ Partial Friend Class frmMain
         EnableInteraction(False)
         Try
 
-            gEventProgress.RaiseDisplayProgressMessage("Refreshing Visio VSD Files", ProcessNavigatorConstants.MessageStatus.StatusBar)
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.NetworkServer _
+            gEventProgress.RaiseDisplayProgressMessage("Refreshing Visio VSD Files", ProcessNavigatorConstants.MessageStatus.trLow)
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive _
                 Then gfrmMainMDI.ProcessFileChanges = False
             ' The inner Try handles a missing Multi-Map root on its own, so the "Completed" status
             ' is still shown after that warning. Other exceptions skip it and reach the outer
@@ -296,10 +287,10 @@ Partial Friend Class frmMain
             Finally
                 ' The flag is restored in Finally, so a failed or missing directory does not leave
                 ' it cleared.
-                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.NetworkServer _
+                If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive _
                     Then gfrmMainMDI.ProcessFileChanges = True
             End Try
-            gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Visio VSD Files", ProcessNavigatorConstants.MessageStatus.StatusBar)
+            gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Visio VSD Files", ProcessNavigatorConstants.MessageStatus.trLow)
 
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("General error when Refreshing Visio VSD Files.", ex)
@@ -329,7 +320,7 @@ Partial Friend Class frmMain
         EnableInteraction(False)
 
         Try
-            Export(ProcessNavigatorConstants.ExportFormats.Xml)
+            Export(ProcessNavigatorConstants.ExportFormats.trMultipleExcel)
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("General error when Exporting to Excel Files.", ex)
         End Try
@@ -366,15 +357,15 @@ Partial Friend Class frmMain
 
 #If COMMANDBARS <> 1 Then
 
-        Dim intfActivation As Interface2
+        Dim intfActivation As ActivationManager
         Dim ActivationInfo As ActivationInfo
 
-        intfActivation = New Interface2(trInterface.enumProducts.AnalystEdition)
+        intfActivation = New ActivationManager(trInterface.enumProducts.trAnalystEdition)
         intfActivation.ShowActivationStatus()
 
         ' Activation is read after ShowActivationStatus returns. Menu options are restricted only
         ' when the copy is neither a gold master nor under server activation.
-        ActivationInfo = Interface2.Activation
+        ActivationInfo = ActivationManager.Activation
 
         If Not ActivationInfo.GoldMaster And Not ActivationInfo.CheckServerActivation Then
             RestrictMenuOptionsForActivationType(ActivationInfo.ActivationType)
@@ -406,7 +397,7 @@ Partial Friend Class frmMain
                 gEventProgress.CancelCompleted()
 
             Else
-                gEventProgress.ReportEvent("There are no process maps loaded. Load at least one map before generating a Planning Chart.", ProcessNavigatorConstants.enumMessageType.Warning)
+                gEventProgress.ReportEvent("There are no process maps loaded. Load at least one map before generating a Planning Chart.", ProcessNavigatorConstants.enumMessageType.trException)
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Unanticipated exception generating Planning Chart.", ex)
@@ -430,7 +421,7 @@ Partial Friend Class frmMain
         EnableInteraction(False)
 
         Try
-            Export(ProcessNavigatorConstants.ExportFormats.Visio)
+            Export(ProcessNavigatorConstants.ExportFormats.trVisio)
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("General error when Exporting to Visio VSD Files.", ex)
         End Try
@@ -457,7 +448,7 @@ Partial Friend Class frmMain
 
     Private Sub sbarHelp_Click(sender As Object, e As EventArgs) Handles sbarHelp.Click
         Try
-            OpenWebPage(ProcessNavigatorConstants.enumWebPage.ProcessNavigatorForum, True)
+            OpenWebPage(ProcessNavigatorConstants.enumWebPage.trWebSupportForum, True)
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("An error occurred when attempting to open the Process Navigator Forum webpage.", ex)
         End Try
@@ -549,7 +540,7 @@ Partial Friend Class frmMain
                 End If
             Else
                 ' At least one loaded map is needed. Other diagram types are not counted here.
-                gEventProgress.ReportEvent("Please load at least one map before generating the diagram.", ProcessNavigatorConstants.enumMessageType.Information)
+                gEventProgress.ReportEvent("Please load at least one map before generating the diagram.", ProcessNavigatorConstants.enumMessageType.trMessage)
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("An error has occurred generating the model.", ex)

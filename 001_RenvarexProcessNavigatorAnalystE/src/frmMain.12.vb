@@ -61,7 +61,7 @@ Partial Friend Class frmMain
                 ' in the temp folder and opened with its associated program.
                 FileSupport.DeleteFile(FileSupport.GetTempFolder() + "\listofhtml.xml")
                 gProcessObjects.UpdateListOfHTML(FileSupport.GetTempFolder())
-                Process.Start(FileSupport.GetTempFolder() + "\listofhtml.xml")
+                System.Diagnostics.Process.Start(FileSupport.GetTempFolder() + "\listofhtml.xml")
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Unanticipated Exception Previewing Retained HTML", ex)
@@ -132,7 +132,7 @@ Partial Friend Class frmMain
 
         EnableVisio2013VSDMUpgrade()
 
-        Dim ai As ActivationInfo = Interface2.Activation
+        Dim ai As ActivationInfo = ActivationManager.Activation
         ' Menu restriction applies only to locally licensed copies, not to a gold master or a
         ' server-activated copy. And does not short-circuit, so CheckServerActivation runs even
         ' when GoldMaster is True.
@@ -148,16 +148,16 @@ Partial Friend Class frmMain
     ''' </summary>
     Private Sub RestrictMenuOptionsForActivationType(activationType As ActivationInfo.enumActivationType)
         'Create a new user Library
-        mnuNewExcel.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faUserLibrary, activationType)
+        mnuNewExcel.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.NewExcel, activationType)
         ' Each toolbar button follows the state of its matching menu item, so both are gated by
         ' the same licence area.
         tbarNewExcelProcess.Disabled = Not mnuNewExcel.Enabled
 
         'Generate Matching Rules
-        mnuGenerateMatchingRules.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faMatchingRules, activationType)
+        mnuGenerateMatchingRules.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GenerateMatchingRules, activationType)
 
         'Run Task File
-        mnuToolsRunTaskFile.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faRunTaskFile, activationType)
+        mnuToolsRunTaskFile.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.RunTaskSet, activationType)
         ' The Run Task File licence area also governs repeating the last task set, previewing
         ' retained HTML and reports.
         mnuToolsRepeatLastTaskSet.Enabled = mnuToolsRunTaskFile.Enabled
@@ -165,57 +165,57 @@ Partial Friend Class frmMain
         mnuReports.Enabled = mnuToolsRunTaskFile.Enabled
 
         'Generate E2E reports
-        mnuGenerateE2E.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faGenerateE2E, activationType)
+        mnuGenerateE2E.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GenerateE2E, activationType)
 
         'Generate Planning Chart
-        mnuGeneratePlanningChart.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faPlanningChart, activationType)
+        mnuGeneratePlanningChart.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GeneratePlanningChart, activationType)
         tbarGeneratePlanningChart.Disabled = Not mnuGeneratePlanningChart.Enabled
 
         'Database Export
-        mnuDatabase.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faDatabaseExport, activationType)
-        tbarExportToDatabase.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faDatabaseExport, activationType)
+        mnuDatabase.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToDatabase, activationType)
+        tbarExportToDatabase.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToDatabase, activationType)
         'Hierarchy Xml Export
-        mnuXMLHierarchy.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faHierarchyExport, activationType)
-        tbarExportToXMLHierarchy.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faHierarchyExport, activationType)
+        mnuXMLHierarchy.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLHierarchy, activationType)
+        tbarExportToXMLHierarchy.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLHierarchy, activationType)
 
         'Catalogue Xml Export
-        mnuXMLCatalogue.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faCatalogueExport, activationType)
-        tbarExportToXMLCatalogue.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faCatalogueExport, activationType)
+        mnuXMLCatalogue.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLCatalogue, activationType)
+        tbarExportToXMLCatalogue.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToXMLCatalogue, activationType)
 
         'MS Project1 Xml Export
-        mnuProjectXML.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faMSProjectExport, activationType)
-        tbarExportToProject.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faMSProjectExport, activationType)
+        mnuProjectXML.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToProject, activationType)
+        tbarExportToProject.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ExportToProject, activationType)
 
         'Generate Maps From XML Catalogue
-        mnuGenerateMapsFromXMLCatalogue2.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faCatalogueImport, activationType)
-        tbarImportFromXMLCatalogue.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faCatalogueImport, activationType)
+        mnuGenerateMapsFromXMLCatalogue2.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ImportFromXMLCatalogue, activationType)
+        tbarImportFromXMLCatalogue.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ImportFromXMLCatalogue, activationType)
 
         'Design Metrics
-        mnuProcessMetrics.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faDesignMetrics, activationType)
+        mnuProcessMetrics.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ProcessMetrics, activationType)
 
 
         'Data Managers
-        mnuDataManagers.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faDataManager, activationType)
+        mnuDataManagers.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.DataManager, activationType)
 
         'Process Info
-        mnuGenerateProcessHierarchy.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faProcessInfoGeneration, activationType)
-        tbarGenerateProcessHierarchy.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faProcessInfoGeneration, activationType)
-        mnuEditReplaceData.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faProcessInfoEdit, activationType)
-        tbarReplaceData.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faProcessInfoEdit, activationType)
+        mnuGenerateProcessHierarchy.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GenerateProcessHierarchy, activationType)
+        tbarGenerateProcessHierarchy.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.GenerateProcessHierarchy, activationType)
+        mnuEditReplaceData.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceData, activationType)
+        tbarReplaceData.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceData, activationType)
 
         'Hyperlinks
-        mnuEditReplaceHyperlink.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faHyperlinkReplace, activationType)
-        tbarReplaceHyperlinks.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faHyperlinkReplace, activationType)
+        mnuEditReplaceHyperlink.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceHyperlink, activationType)
+        tbarReplaceHyperlinks.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceHyperlink, activationType)
         'Graphic Library
-        mnuEditReplaceShape.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faGraphicLibrary, activationType)
-        tbarReplaceShapes.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.faGraphicLibrary, activationType)
+        mnuEditReplaceShape.Enabled = ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceShape, activationType)
+        tbarReplaceShapes.Disabled = Not ActivationInfo.IsValidForAgreementType(ActivationInfo.enumFunctionalArea.ReplaceShape, activationType)
     End Sub
 
 #End Region
 #Region "Menu Event Handlers"
 
     Private Sub mnuHelpGettingStarted_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpGettingStarted.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.wpGettingStarted, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trGettingStarted, True)
     End Sub
 
     Private Sub mnuFileSaveSelected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileSaveSelected.Click
@@ -251,7 +251,7 @@ Partial Friend Class frmMain
         Debug.Print(Now.ToString)
 
         Try
-            gEventProgress.RaiseProgressBegin("Saving files", lvwMaps.Items.Count, ProcessNavigatorConstants.MessageStatus.Information, True)
+            gEventProgress.RaiseProgressBegin("Saving files", lvwMaps.Items.Count, ProcessNavigatorConstants.MessageStatus.trLow, True)
             For Each lviMap As ListViewItem In lvwMaps.Items
                 ' Column 7 of each row holds the map path used for saving, lock checks and
                 ' progress text.
@@ -277,7 +277,7 @@ Partial Friend Class frmMain
                             ' map.
                             gEventProgress.RaiseUnanticipatedException("Unanticipated Exception saving " + strMapName, ex)
                         Finally
-                            gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strMapName), ProcessNavigatorConstants.MessageStatus.Information, Nothing)
+                            gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strMapName), ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                             Dim updateTime As DateTime
                             updateTime = Now
                             Dim intElapsedSeconds As Integer = 0
@@ -305,7 +305,7 @@ Partial Friend Class frmMain
         Finally
             ' This Finally always ends the progress that was begun above, even after an error or a
             ' cancel.
-            gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.Complete, True)
+            gEventProgress.RaiseProgressEnd("", ProcessNavigatorConstants.MessageStatus.trLow, True)
         End Try
 
         Debug.Print("Finished Save Maps")
@@ -325,9 +325,9 @@ Partial Friend Class frmMain
             objTaskManager.StartDateTime = Now
             ' The run mode is switched to task manager only for the duration of RunTasks and set
             ' back to GUI once it returns.
-            ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.rmTaskManager
+            ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
             objTaskManager.RunTasks()
-            ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.rmGUI
+            ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trNormal
         End If
     End Sub
 

@@ -19,8 +19,9 @@ Imports System.Linq
 Imports Renvarex.DataAccess
 Imports mdlMain
 Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorSupport
+Imports Renvarex.ProcessNavigator.Common.Helper.FileSupport
 Imports Renvarex.DataAccess.ProcessObjectsMappingEditionExtraAdjacentProperties
-Imports AssemblyConstants
+Imports Renvarex.ProcessNavigator.AnalystEdition.AssemblyConstants
 Imports Renvarex.DataAccess.frmExcelImport
 Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
 Imports Renvarex.DataAccess.ProcessObjectsBase
@@ -46,7 +47,7 @@ Partial Friend Class frmMain
 
             ' File-change processing is suspended while files are created and moved, and restored
             ' in the outer Finally. In AutomationActivation mode it is left untouched both times.
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.AutomationActivation Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
             Dim ep = gfrmMainMDI.SnapshotLoadedFiles
             Dim UndergoingApproval As New Collection(Of String)
             ' Every map under the root is loaded just for the approval check. The Finally puts the
@@ -86,19 +87,19 @@ Partial Friend Class frmMain
                 ' file-change processing.
                 If frm.ShowDialog <> DialogResult.OK OrElse frm.MapsToUpgrade.Count <= 0 Then Return
 
-                gEventProgress.RaiseProgressBegin("Upgrading maps to Visio 2013-2016 " & strVSDM, frm.MapsToUpgrade.Count, Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, True)
+                gEventProgress.RaiseProgressBegin("Upgrading maps to Visio 2013-2016 " & strVSDM, frm.MapsToUpgrade.Count, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, True)
 
                 ' Recorded so that Visio is closed at the end only if it was not already running
                 ' before the upgrade.
                 Dim bolWasRunning As Boolean = gProcessObjects.IsVisioRunning
                 Select Case ProcessNavigatorSupport.RunMode
-                    Case ProcessNavigatorConstants.enumRunMode.AnalystEdition, ProcessNavigatorConstants.enumRunMode.AutomationActivation
+                    Case ProcessNavigatorConstants.enumRunMode.trUnattended, ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive
                         If bolWasRunning Then
                             gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioOpen))
                         Else
                             gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioNotFound))
                         End If
-                    Case ProcessNavigatorConstants.enumRunMode.InteractionEditing
+                    Case ProcessNavigatorConstants.enumRunMode.trNormal
                         'Nothing.
                     Case Else
                         'Nothing.
@@ -106,7 +107,7 @@ Partial Friend Class frmMain
 
 
                 For Each VDXFileName In frm.MapsToUpgrade
-                    gEventProgress.RaiseDisplayProgressMessage("Processing '" & VDXFileName & "'", Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+                    gEventProgress.RaiseDisplayProgressMessage("Processing '" & VDXFileName & "'", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
                     Dim strVSDMFileName = IO.Path.ChangeExtension(VDXFileName, strVSDM.ToLower)
 
                     ' Upgrade when no VSDM exists, when the overwrite option is Always, or when it
@@ -133,7 +134,7 @@ Partial Friend Class frmMain
                         strVSDM2003 = strVSDM2003.Replace(strOldFileName, strNewFileName)
 
 
-                        gEventProgress.RaiseDisplayProgressMessage(String.Format("Creating '{0}'", strVSDMFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+                        gEventProgress.RaiseDisplayProgressMessage(String.Format("Creating '{0}'", strVSDMFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
                         gProcessObjects.SaveAsWithSolutionXML(VDXFileName, strVSDMFileName, strVSDM2003, True)
 
                         If frm.ArchiveVDXFiles Then
@@ -143,7 +144,7 @@ Partial Friend Class frmMain
                             ' This relies on the VDX path starting with the root.
                             Dim strArchivedFileName = PathConcat(frm.ArchiveVDXFilesFolder, VDXFileName.Substring(MultiMapRoot(True).Length))
 
-                            gEventProgress.RaiseDisplayProgressMessage(String.Format("Archiving '{0}' to '{1}'", VDXFileName, strArchivedFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+                            gEventProgress.RaiseDisplayProgressMessage(String.Format("Archiving '{0}' to '{1}'", VDXFileName, strArchivedFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
                             ' An archive failure is only reported. The VSDM already exists, so the
                             ' map still counts as upgraded and its hyperlinks are still rewritten
                             ' below.
@@ -162,11 +163,11 @@ Partial Friend Class frmMain
                     Else
                         gEventProgress.RaiseAnticipatedExceptionFromString(String.Format("'{0}' was not upgraded", VDXFileName), String.Format("This is because '{0}' already exists.", strVSDMFileName))
                     End If
-                    gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", VDXFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, Nothing)
+                    gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", VDXFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                 Next
 
                 If Not bolWasRunning Then
-                    If ProcessNavigatorSupport.RunMode = Common.Helper.ProcessNavigatorConstants.enumRunMode.AnalystEdition Then
+                    If ProcessNavigatorSupport.RunMode = Common.Helper.ProcessNavigatorConstants.enumRunMode.trUnattended Then
                         gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioClosing))
                     End If
                     gProcessObjects.CloseVisio()
@@ -189,8 +190,8 @@ Partial Friend Class frmMain
 
                     ' The upgrade progress is ended here and a new run is started, sized by the
                     ' number of maps to scan.
-                    gEventProgress.RaiseProgressEnd("", Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, False)
-                    gEventProgress.RaiseProgressBegin("Updating hyperlinks across entire Multi-map", MapFiles.Count, Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, True)
+                    gEventProgress.RaiseProgressEnd("", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, False)
+                    gEventProgress.RaiseProgressBegin("Updating hyperlinks across entire Multi-map", MapFiles.Count, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, True)
                     For Each strMapFileName In MapFiles
                         Try
                             Using objVisioFileInterface As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(strMapFileName, IO.FileAccess.ReadWrite, False)
@@ -204,7 +205,7 @@ Partial Friend Class frmMain
                                 Next
                                 objLThelper.Save(objVisioFileInterface)
                             End Using
-                            gEventProgress.RaiseProgressIncrement(String.Format("Hyperlinks updated in '{0}'", strMapFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, Nothing)
+                            gEventProgress.RaiseProgressIncrement(String.Format("Hyperlinks updated in '{0}'", strMapFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                         Catch ex As IOException
                             ProcessLockedFileException(strMapFileName, enumAEFunctionality.trReplaceHyperlink, ex)
                         End Try
@@ -215,7 +216,7 @@ Partial Friend Class frmMain
                 RefreshMapsList()
 
 
-                gEventProgress.RaiseProgressEnd("Completed upgrading maps to Visio 2013-2016 " & strVSDM, Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, False)
+                gEventProgress.RaiseProgressEnd("Completed upgrading maps to Visio 2013-2016 " & strVSDM, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, False)
 
 
             End Using
@@ -223,7 +224,7 @@ Partial Friend Class frmMain
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("General error while upgrading maps to Visio 2013-2016 VSDM.", ex)
         Finally
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.AutomationActivation Then gfrmMainMDI.ProcessFileChanges = True
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
             ' Runs on every path, including early returns and failures.
             gEventProgress.CancelCompleted()
             EnableInteraction(True)
@@ -241,7 +242,7 @@ Partial Friend Class frmMain
         ' A cancelled dialog and an empty file name are both treated as cancellation.
         If OpenFileDialog1.ShowDialog(Me) <> Windows.Forms.DialogResult.OK OrElse
             String.IsNullOrEmpty(OpenFileDialog1.FileName) Then
-            gEventProgress.RaiseDisplayProgressMessage("Upgrade template to Visio 2013-2016 VSTM cancelled.", Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+            gEventProgress.RaiseDisplayProgressMessage("Upgrade template to Visio 2013-2016 VSTM cancelled.", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
             Return
         End If
         ' There is no Catch here, so an exception propagates to the caller after the Finally
@@ -250,19 +251,19 @@ Partial Friend Class frmMain
             EnableInteraction(False)
 
 
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.AutomationActivation Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
 
-            gEventProgress.RaiseProgressBegin("Upgrading template to Visio 2013-2016 " & strVSTM, 1, Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, True)
+            gEventProgress.RaiseProgressBegin("Upgrading template to Visio 2013-2016 " & strVSTM, 1, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, True)
 
             Dim bolWasRunning As Boolean = gProcessObjects.IsVisioRunning
             Select Case ProcessNavigatorSupport.RunMode
-                Case ProcessNavigatorConstants.enumRunMode.AnalystEdition, ProcessNavigatorConstants.enumRunMode.AutomationActivation
+                Case ProcessNavigatorConstants.enumRunMode.trUnattended, ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive
                     If bolWasRunning Then
                         gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioOpen))
                     Else
                         gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioNotFound))
                     End If
-                Case ProcessNavigatorConstants.enumRunMode.InteractionEditing
+                Case ProcessNavigatorConstants.enumRunMode.trNormal
                     'Nothing.
             Case Else
                 'Nothing.
@@ -271,7 +272,7 @@ Partial Friend Class frmMain
             ' Unlike the map upgrade, there is no existing-file check, archiving or hyperlink
             ' update for templates.
             Dim VDXFileName = OpenFileDialog1.FileName
-            gEventProgress.RaiseDisplayProgressMessage("Processing '" & VDXFileName & "'", Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+            gEventProgress.RaiseDisplayProgressMessage("Processing '" & VDXFileName & "'", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
             Dim strCurrentVisio2007FileName = IO.Path.ChangeExtension(VDXFileName, strVSTM.ToLower)
 
             Dim strVSTM2003 As String = Nothing
@@ -292,23 +293,23 @@ Partial Friend Class frmMain
             strVSTM2003 = strVSTM2003.Replace(strOldFileName, strNewFileName)
 
 
-            gEventProgress.RaiseDisplayProgressMessage(String.Format("Creating '{0}'", strCurrentVisio2007FileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+            gEventProgress.RaiseDisplayProgressMessage(String.Format("Creating '{0}'", strCurrentVisio2007FileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
             gProcessObjects.SaveAsWithSolutionXML(VDXFileName, strCurrentVisio2007FileName, strVSTM2003, True)
 
-            gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", VDXFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, Nothing)
+            gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", VDXFileName), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
 
 
             ' Visio is closed only if it was not running before this template upgrade.
             If Not bolWasRunning Then
-                If ProcessNavigatorSupport.RunMode = Common.Helper.ProcessNavigatorConstants.enumRunMode.AnalystEdition Then
+                If ProcessNavigatorSupport.RunMode = Common.Helper.ProcessNavigatorConstants.enumRunMode.trUnattended Then
                     gEventProgress.ReportEvent(GetResourceString(enumResourceStringID.trIDCmdLineHTMLVisioClosing))
                 End If
                 gProcessObjects.CloseVisio()
             End If
 
-            gEventProgress.RaiseProgressEnd("Completed upgrading template to Visio 2013-2016 " & strVSTM, Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2, False)
+            gEventProgress.RaiseProgressEnd("Completed upgrading template to Visio 2013-2016 " & strVSTM, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, False)
         Finally
-            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.AutomationActivation Then gfrmMainMDI.ProcessFileChanges = True
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
             EnableInteraction(True)
 
         End Try
@@ -401,7 +402,7 @@ Partial Friend Class frmMain
             For Each strFileName In m_FileDeleteCache
                 Dim fiFileInfo = New FileInfo(strFileName)
                 If Not fiFileInfo.Exists Then
-                    gEventProgress.RaiseDisplayProgressMessage(strFileName & " has been deleted from disk.", Common.Helper.ProcessNavigatorConstants.MessageStatus.Level2)
+                    gEventProgress.RaiseDisplayProgressMessage(strFileName & " has been deleted from disk.", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
                     gProcessObjects.ProcessObjectsDeleteVDX(strFileName)
                     gfrmMainMDI.DeleteMapListItem(strFileName)
                 End If

@@ -8,6 +8,8 @@ Imports System.Collections.ObjectModel
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Renvarex.ProcessNavigator.Common.DrillDown
+Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
+Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorSupport
 
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form
@@ -125,12 +127,12 @@ Partial Friend Class frmMain
     Private Class PNSideBarButton
         Private WithEvents mcmdButton As Button
         Private mblnCurrentlySelected As Boolean
-        Private mintNormalImageResourceIndex As enumResourceBitmapID
-        Private mintDepressedImageResourceIndex As enumResourceBitmapID
+        Private mintNormalImageResourceIndex As AssemblyConstants.enumResourceBitmapID
+        Private mintDepressedImageResourceIndex As AssemblyConstants.enumResourceBitmapID
 
         Friend Event Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Friend Sub New(ByVal cmdButton As Button, intNormalImageResourceIndex As enumResourceBitmapID, intDepressedImageResourceIndex As enumResourceBitmapID, ByVal blnCurrentlySelected As Boolean)
+        Friend Sub New(ByVal cmdButton As Button, intNormalImageResourceIndex As AssemblyConstants.enumResourceBitmapID, intDepressedImageResourceIndex As AssemblyConstants.enumResourceBitmapID, ByVal blnCurrentlySelected As Boolean)
             mcmdButton = cmdButton
             mintNormalImageResourceIndex = intNormalImageResourceIndex
             mintDepressedImageResourceIndex = intDepressedImageResourceIndex
@@ -359,7 +361,7 @@ Partial Friend Class frmMain
                 Try
                     ' Only maps held for approval are touched. The unlock is recorded as a
                     ' load-time action and saved for each map in turn.
-                    If objMap.LoadStatus = enumLoadStatus.Locked_Approval Then
+                    If objMap.LoadStatus = enumLoadStatus.trLockedForApproval Then
                         objMap.AddUnLockForApprovalLoadTimeAction()
                         objMap.SaveLoadTimeActions()
                     End If
@@ -383,7 +385,7 @@ Partial Friend Class frmMain
 
             'Prevent mass updating of the UI for every single imported/exported map
             'Will explicitly update at the end of the code
-            If RunMode <> enumRunMode.ConsoleMode Then gfrmMainMDI.ProcessFileChanges = False
+            If ProcessNavigatorSupport.RunMode <> enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
 
             Try
 
@@ -392,7 +394,7 @@ Partial Friend Class frmMain
                         0 Then
                     gEventProgress.ReportEvent(
                         "At least one map, process hierarchy, planning chart or end-to-end diagram must be selected before re-attaching stencils",
-                        enumMessageType.Views)
+                        enumMessageType.trMessage)
                     Exit Try
                 End If
 
@@ -405,18 +407,18 @@ Partial Friend Class frmMain
                         ReDim objDocumentsToFix(-1)
                         'Determine number of documents being processed.  If maps generate a progress max based on the number maps and E2ES
                         Select Case objForm.TemplateDocumentType
-                            Case enumPNDocumentType.Map
+                            Case enumPNDocumentType.trMap
                                 ' A map template covers both maps and end-to-end diagrams. For
                                 ' example, 3 maps and 2 diagrams give a progress maximum of 5.
                                 intDocuments = gProcessObjects.Maps.Count + gProcessObjects.E2EDiagrams.Count
                                 ReDim objDocumentsToFix(1)
                                 objDocumentsToFix(0) = gProcessObjects.Maps
                                 objDocumentsToFix(1) = gProcessObjects.E2EDiagrams
-                            Case enumPNDocumentType.PlanningChart
+                            Case enumPNDocumentType.trPlanningChart
                                 intDocuments = gProcessObjects.PlanningCharts.Count
                                 ReDim objDocumentsToFix(0)
                                 objDocumentsToFix(0) = gProcessObjects.PlanningCharts
-                            Case enumPNDocumentType.ProcessHierarchy
+                            Case enumPNDocumentType.trProcessHierarchy
                                 intDocuments = gProcessObjects.ProcessHierarchies.Count
                                 ReDim objDocumentsToFix(0)
                                 objDocumentsToFix(0) = gProcessObjects.ProcessHierarchies
@@ -424,14 +426,14 @@ Partial Friend Class frmMain
 
                         ' Progress must begin before Fix runs so that Fix can advance it and
                         ' Cancelled can be read afterwards.
-                        gEventProgress.RaiseProgressBegin("Re-attaching stencils to " & intDocuments & " files", intDocuments, MessageStatus.Summary, True)
+                        gEventProgress.RaiseProgressBegin("Re-attaching stencils to " & intDocuments & " files", intDocuments, MessageStatus.trLow, True)
                         FixStencils.Fix(objDocumentsToFix, objForm.TemplateFileName)
 
                         If gEventProgress.Cancelled Then
                             gEventProgress.RaiseProgressCancel("Re-attaching stencils was cancelled")
                         Else
                             gEventProgress.RaiseProgressEnd("Completed re-attaching stencils",
-                                                                MessageStatus.Summary, False)
+                                                                MessageStatus.trLow, False)
                         End If
 
 
@@ -448,7 +450,7 @@ Partial Friend Class frmMain
             End Try
         Finally
             'Allows the UI to be updated once all the file processing has completed
-            If RunMode <> enumRunMode.ConsoleMode Then gfrmMainMDI.ProcessFileChanges = True
+            If ProcessNavigatorSupport.RunMode <> enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
             ' Runs whether the fix completed, was cancelled, failed or never started.
             gEventProgress.CancelCompleted()
             EnableInteraction(True)

@@ -77,8 +77,8 @@ Partial Friend Class frmMain
 		' Visio 2013 and later accepts only VSDM or VSDX; earlier versions accept only VDX.
 		' Comparisons ignore case. The LoadIncorrectFileExtension option skips this check
 		' entirely.
-		If ((visioVersion >= VisioSupport.enumVisioVersion.Visio2013 AndAlso Not ((String.Compare(extension, "VSDM", True) = 0) OrElse (String.Compare(extension, "VSDX", True) = 0))) OrElse
-			 (visioVersion < VisioSupport.enumVisioVersion.Visio2013 AndAlso Not (String.Compare(extension, "VDX", True) = 0))) AndAlso
+		If ((visioVersion >= VisioSupport.enumVisioVersion.trVisio2013 AndAlso Not ((String.Compare(extension, "VSDM", True) = 0) OrElse (String.Compare(extension, "VSDX", True) = 0))) OrElse
+			 (visioVersion < VisioSupport.enumVisioVersion.trVisio2013 AndAlso Not (String.Compare(extension, "VDX", True) = 0))) AndAlso
 			 Not (poOptions).HasFlag(ProcessObjectsLoadOptions.LoadIncorrectFileExtension) Then
 
 			Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trIncorrectFileExtension)
@@ -87,7 +87,7 @@ Partial Friend Class frmMain
 
 			' The detail text depends only on the installed Visio version, not on which extension
 			' the file has.
-			If (visioVersion >= VisioSupport.enumVisioVersion.Visio2013) Then
+			If (visioVersion >= VisioSupport.enumVisioVersion.trVisio2013) Then
 				strMessageDetail = "The file is a Visio 2003-2010 VDX file and must be converted to a Visio 2013-2016 VSDM file before it can be used by Process Navigator on Visio 2013-2016. You can upgrade these files by selecting Multi-Map > Upgrade maps to Visio 2013-2016 VSDM from the menu with Advanced Mode turned on."
 			Else
 				strMessageDetail = "The file is a Visio 2013-2016 VSDM file and you are using a prior version of Visio. In order to use Visio 2013-2016 VSDM files, all users must upgrade to Visio 2013-2016 and all Visio 2003-2010 VDX files must be converted to Visio 2013-2016 VSDM files."
@@ -101,7 +101,7 @@ Partial Friend Class frmMain
 		ElseIf FileSupport.FileExists(FileSupport.GetLockFileName(fullPathAndFileName)) Then
 
 			' A lock file next to the map marks it as locked, and nothing is loaded in that case.
-			Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trMapIsLocked)
+			Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
 
 			strMessage = "Cannot load " & fullPathAndFileName
 			strMessageDetail = "The file is locked by another process."
@@ -110,7 +110,7 @@ Partial Friend Class frmMain
 		Else
 			' The status is set before DoEvents so the list shows the loading state while the UI
 			' processes messages.
-			Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trLoadingMap)
+			Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trReading)
 
 			' This is the slowest part of the app startup; make sure we keep the UI responsive while we're doing it.
 			ProcessNavigatorSupport.DoEvents()
@@ -121,10 +121,10 @@ Partial Friend Class frmMain
 
 			Dim bLoadedFile As Boolean = False
 			Select Case documentType
-				Case ProcessNavigatorConstants.enumPNDocumentType.trFileNotFound
+				Case ProcessNavigatorConstants.enumPNDocumentType.trFileDoesNotExist
 					' If the file doesn't exist, write an error.
 					gEventProgress.RaiseAnticipatedExceptionFromString(fullPathAndFileName & " cannot be found.", "File Not Found")
-				Case ProcessNavigatorConstants.enumPNDocumentType.trNavigatorMap
+				Case ProcessNavigatorConstants.enumPNDocumentType.trMap
 					If poOptions.HasFlag(ProcessObjectsLoadOptions.LoadMaps) Then
 						' The map is added before the circularity check, which tests the newly
 						' added map's nodes. If a cycle is found, the map is removed again, but
@@ -135,7 +135,7 @@ Partial Friend Class frmMain
 						' Check if the newly added map file's nodes happen to be part of circular 
 						' activity hierarchy chain 
 						If gProcessObjects.CheckForCircularity(fullPathAndFileName) Then
-							SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trMapCircularityFound)
+							SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trCircularityError)
 							' Report the error and remove the map from further processing
 							gEventProgress.RaiseUnanticipatedException(fullPathAndFileName & " cannot be loaded. A Node in this map is part of a circular Activity Hierarchy. The circularity needs to be removed by renaming one of the elements of the chain before processing can continue.", New ApplicationException(mc_strCircularityError))
 
@@ -158,7 +158,7 @@ Partial Friend Class frmMain
 						bLoadedFile = True
 					End If
 				Case ProcessNavigatorConstants.enumPNDocumentType.trUnknown
-					SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trIncorrectMapFormat)
+					SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trInvalidMap)
 					' Set so the trIncorrectMapFormat status survives the final status check.
 					bLoadedFile = True
 					TryFileWithErrorHandling(fullPathAndFileName, Sub(fullPathAndFileName2 As String)
@@ -173,7 +173,7 @@ Partial Friend Class frmMain
 			' The unknown-format and circularity branches set the flag so their own status is not
 			' overwritten with trReferencedFileNotLoaded.
 			If Not bLoadedFile Then
-				Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trReferencedFileNotLoaded)
+				Me.SetMapLoadStatus(lviItem, ProcessNavigatorConstants.enumLoadStatus.trUnknown)
 			End If
 		End If
 	End Sub

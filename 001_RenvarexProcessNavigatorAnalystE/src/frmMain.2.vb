@@ -89,16 +89,16 @@ Partial Friend Class frmMain
 #Region "Events From Classes"
 
     'UPGRADE_WARNING: Event mEventProgressSink.Progress may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
-    Private WithEvents mEventProgressSink As EventProgress = mdlMain.gEventProgress
+    Private WithEvents mEventProgressSink As HelperEventProgress = mdlMain.gEventProgress
     'UPGRADE_WARNING: Event ProcessObjects.EventProgress may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
-    Private WithEvents mProcessObjectsEventProgressSink As EventProgress = mdlMain.gProcessObjects.EventProgress
+    Private WithEvents mProcessObjectsEventProgressSink As HelperEventProgress = mdlMain.gProcessObjects.EventProgress
     ''' <summary>
     ''' Field initializers run inside New before its body. So mdlMain.gProcessObjects and
     ''' mdlMain.gfrmConfigure must already be set when this form is constructed. Each sink keeps the
     ''' object it got then, and replacing the global later does not move this form's handlers to the
     ''' new object.
     ''' </summary>
-    Private WithEvents mMappingOptionsEventProgressSink As EventProgress = mdlMain.gfrmConfigure.EventProgress
+    Private WithEvents mMappingOptionsEventProgressSink As HelperEventProgress = mdlMain.gfrmConfigure.EventProgress
 
 #End Region
 
@@ -119,12 +119,6 @@ Partial Friend Class frmMain
     ''' </summary>
     Private mlngCurrent As Long = 1  'log current file number
 
-
-    'items checked flag - used when having to force checking to be false
-    Private mblnItemsChecked As Boolean = False ' False = Check, True = Uncheck
-
-    'Availability of maps with VDX Files flag
-    Friend HasVDXFiles As Boolean = False
 
     Private m_FileDeleteCache As Collection(Of String) = New Collection(Of String)
 

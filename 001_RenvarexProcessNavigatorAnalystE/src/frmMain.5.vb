@@ -32,14 +32,14 @@ Partial Friend Class frmMain
             Dim strFile As String = FileSupport.GetFileName(strMap)
             Dim lviThis As ListViewItem = GetMapItemFromList(strMap)
             If Not lviThis Is Nothing Then
-                SetMapLoadStatus(lviThis, enumLoadStatus.eInScope)
+                SetMapLoadStatus(lviThis, enumLoadStatus.trOpenInVisio)
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Error adjusting map scope.", ex)
         End Try
 
         lvwMaps.Update()
-        DoEvents()
+        ProcessNavigatorSupport.DoEvents()
     End Sub
 
     ''' <summary>
@@ -53,7 +53,7 @@ Partial Friend Class frmMain
             Dim lviThis As ListViewItem = GetMapItemFromList(strMap)
 
             If Not lviThis Is Nothing Then
-                SetMapLoadStatus(lviThis, enumLoadStatus.eInvalidFile)
+                SetMapLoadStatus(lviThis, enumLoadStatus.trInvalidMap)
                 gEventProgress.RaiseUnanticipatedException(strMap & " is invalid. " & strDescription, New ApplicationException(mc_strInvalidMap))
             End If
         Catch ex As Exception
@@ -61,7 +61,7 @@ Partial Friend Class frmMain
         End Try
 
         lvwMaps.Update()
-        DoEvents()
+        ProcessNavigatorSupport.DoEvents()
     End Sub
 
 
@@ -81,12 +81,12 @@ Partial Friend Class frmMain
 
             ' Checked again because creating the list item may also yield Nothing.
             If Not lviThis Is Nothing Then
-                SetMapLoadStatus(lviThis, enumLoadStatus.ePropertiesLoaded)
+                SetMapLoadStatus(lviThis, enumLoadStatus.trFull)
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Error adding map to scope.", ex)
         End Try
-        DoEvents()
+        ProcessNavigatorSupport.DoEvents()
     End Sub
 
     ''' <summary>
@@ -121,30 +121,30 @@ Partial Friend Class frmMain
         Dim ofdThis As FileDialog = Nothing
         Dim strChosenFile As String = Nothing
         Select Case intDlgType
-            Case trdlgType.trOpen
+            Case trdlgType.intOpen
                 ofdThis = New OpenFileDialog
-            Case trdlgType.trSave
+            Case trdlgType.intsave
                 ofdThis = New SaveFileDialog
         End Select
 
         With ofdThis
             .Title = strCaption
             Select Case intFileType
-                Case trFileType.trDatabase
+                Case trFileType.intDatabase
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainDatabaseFilesFilter)
-                Case trFileType.trFieldSpec
+                Case trFileType.intFieldSpec
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainFieldSpecFilesFilter)
-                Case trFileType.trLogFile
+                Case trFileType.intLogFile
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainLogFilesFilter)
-                Case trFileType.trStyleSheet
+                Case trFileType.intStyleSheet
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainStyleSheetFilesFilter)
-                Case trFileType.trHTML
+                Case trFileType.intHTML
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainHTMLFilesFilter)
-                Case trFileType.trText
+                Case trFileType.intTextFiles
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainTextFilesFilter)
-                Case trFileType.trVisioDrawing
+                Case trFileType.intVisioFiles
                     .Filter = "Visio drawing files (*.vsd)|*.vsd"
-                Case trFileType.trVisioXML
+                Case trFileType.intVisioVDXFiles
                     ' Registered Visio versions below 15 get the XML drawing filter; all others
                     ' get the .vsdm/.vsdx filter.
                     If VisioSupport.GetRegisteredVisioVersion < 15 Then
@@ -152,22 +152,22 @@ Partial Friend Class frmMain
                     Else
                         .Filter = "Visio files (*.vsdm;*.vsdx)|*.vsdm;*.vsdx"
                     End If
-                Case trFileType.trVisioTemplateXML
+                Case trFileType.intVisioTemplates
                     If VisioSupport.GetRegisteredVisioVersion < 15 Then
                         .Filter = "Visio XML template files (*.vtx)|*.vtx"
                     Else
                         .Filter = "Visio template files (*.vstm;*.vstx)|*.vstm;*.vstx"
                     End If
-                Case trFileType.trTextOrHTML
+                Case trFileType.intHTMLorTextFiles
                     ' Each resource string must be a complete "description|pattern" pair, so
                     ' joining two with "|" gives the dialog two separate filter entries.
                     .Filter = GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainTextFilesFilter) & _
                           "|" & GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmMainHTMLFilesFilter)
-                Case trFileType.trVisioStencil
+                Case trFileType.intStencilFiles
                     ' The trailing wildcard lets one pattern match .vss as well as longer stencil
                     ' extensions such as .vssx and .vssm.
                     .Filter = "Visio Stencil (*.vss*)|*.vss*"
-                Case trFileType.trXML
+                Case trFileType.intXMLFiles
                     .Filter = "XML files (*.xml)|*.xml"
                 Case Else
                     .Filter = "All files (*.*)|*.*"
@@ -203,7 +203,7 @@ Partial Friend Class frmMain
                     ' An unusable default path is reported as a warning only; clearing it makes
                     ' the My Documents fallback below apply.
                     strWarning = "The specified path '" & strDefaultPath & "' is invalid. Please choose another file."
-                    gEventProgress.ReportEvent(strWarning, enumMessageType.mcWarning)
+                    gEventProgress.ReportEvent(strWarning, enumMessageType.trException)
                     strDefaultPath = ""
                 End Try
             End If
@@ -308,7 +308,7 @@ Partial Friend Class frmMain
     End Sub
 
     Public Sub mnuAEHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAEHelp.Click, tbarHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(enumWebPage.pwAnalystEditionHelp, True)
+        ProcessNavigatorSupport.OpenWebPage(enumWebPage.trWebHelp, True)
     End Sub
 
     Public Sub mnuDatabase_Popup(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuDatabase.Popup
@@ -328,9 +328,9 @@ Partial Friend Class frmMain
                 ' Maps is checked for Nothing before Count is read, so the first warning covers a
                 ' missing collection and the second an empty one.
                 If gProcessObjects.Maps Is Nothing Then
-                    gEventProgress.ReportEvent(GetResourceString(1101), enumMessageType.mcWarning)
+                    gEventProgress.ReportEvent(GetResourceString(1101), enumMessageType.trException)
                 ElseIf .Count < 1 Then
-                    gEventProgress.ReportEvent(GetResourceString(1102), enumMessageType.mcWarning)
+                    gEventProgress.ReportEvent(GetResourceString(1102), enumMessageType.trException)
                 Else
                     frmThis = New frmDatabaseWizard
                     frmThis.ShowDialog()
@@ -395,7 +395,7 @@ Partial Friend Class frmMain
                 ProcessFileChanges = True
             End Try
         Else
-            gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Replacing Hyperlinks.", enumMessageType.mcInformation)
+            gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Replacing Hyperlinks.", enumMessageType.trMessage)
         End If
 
         gEventProgress.CancelCompleted()
@@ -440,14 +440,14 @@ Partial Friend Class frmMain
 
                         ' The progress total is the number of maps counted before the dialog
                         ' opened.
-                        gEventProgress.RaiseProgressBegin("Replacing Data", mapCount, MessageStatus.eMajor, True)
+                        gEventProgress.RaiseProgressBegin("Replacing Data", mapCount, MessageStatus.trLow, True)
                         Dim objReplaceData As clsDataReplace = New clsDataReplace()
                         objReplaceData.ReplaceData(searchFor, replaceWith, matchCase, selectedActivityProperties,
                                                    selectedDeliverableProperties, selectedNodeProperties, forceCreate)
                     End If
 
                 Else
-                    gEventProgress.ReportEvent("The loaded maps contain no data that can be replaced.", enumMessageType.mcWarning)
+                    gEventProgress.ReportEvent("The loaded maps contain no data that can be replaced.", enumMessageType.trException)
                 End If
 
             Catch ex As Exception
@@ -459,9 +459,9 @@ Partial Friend Class frmMain
                 ' exception before the dialog leaves dr at Cancel.
                 If Not dr = Windows.Forms.DialogResult.Cancel Then
                     If gEventProgress.Cancelled Then
-                        gEventProgress.RaiseProgressEnd("Replace Data cancelled by user.", MessageStatus.eMajor, False)
+                        gEventProgress.RaiseProgressEnd("Replace Data cancelled by user.", MessageStatus.trLow, False)
                     Else
-                        gEventProgress.RaiseProgressEnd("Completed Replacing Data", MessageStatus.eMajor, False)
+                        gEventProgress.RaiseProgressEnd("Completed Replacing Data", MessageStatus.trLow, False)
                     End If
                     gEventProgress.CancelCompleted()
                 End If
@@ -474,7 +474,7 @@ Partial Friend Class frmMain
             End Try
         Else
             gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Replacing Data.",
-                                       enumMessageType.mcWarning)
+                                       enumMessageType.trException)
         End If
 
         gEventProgress.CancelCompleted()
@@ -487,7 +487,7 @@ Partial Friend Class frmMain
 
     Public Sub mnuFAQs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFAQs.Click
         Try
-            ProcessNavigatorSupport.OpenWebPage(enumWebPage.pwFAQ, True)
+            ProcessNavigatorSupport.OpenWebPage(enumWebPage.trWebSupportFAQs, True)
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("An error occurred when attempting to open the Process Navigator FAQs.", ex)
         End Try

@@ -31,10 +31,10 @@ Partial Friend Class frmMain
 
             ' A missing collection and an empty one produce different messages.
             If objMaps Is Nothing Then
-                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO4HMapsDocumentsMissingMsg), ProcessNavigatorConstants.enumMessageType.trInformation)
+                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO4HMapsDocumentsMissingMsg), ProcessNavigatorConstants.enumMessageType.trMessage)
             ElseIf objMaps.Count = 0 Then
 
-                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO15HSelectMapsMsg), ProcessNavigatorConstants.enumMessageType.trInformation)
+                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO15HSelectMapsMsg), ProcessNavigatorConstants.enumMessageType.trMessage)
             Else
                 Dim frmNextLevelWizard As New frmNLWizard
                 frmNextLevelWizard.ShowDialog()
@@ -97,11 +97,11 @@ Partial Friend Class frmMain
             objDiagrams = gProcessObjects.E2EDiagrams
 
             If objMaps Is Nothing OrElse objProcessHierarchies Is Nothing Then
-                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO4HMapsDocumentsMissingMsg), ProcessNavigatorConstants.enumMessageType.trInformation)
+                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO4HMapsDocumentsMissingMsg), ProcessNavigatorConstants.enumMessageType.trMessage)
             ElseIf RegistryInterface.KeyValueExists(Registry.CurrentUser, "Software\Microsoft\Visio\Solution\SaveAsWeb\Settings", "longnames") Then
-                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HUsingShortFileNamesMsg), ProcessNavigatorConstants.enumMessageType.trInformation)
+                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO2HUsingShortFileNamesMsg), ProcessNavigatorConstants.enumMessageType.trMessage)
             ElseIf objMaps.Count = 0 AndAlso objProcessHierarchies.Count = 0 AndAlso objPlanningCharts.Count = 0 AndAlso objDiagrams.Count = 0 Then
-                gEventProgress.ReportEvent("At least one map, process hierarchy, planning chart or end-to-end diagram must be selected before exporting to HTML", ProcessNavigatorConstants.enumMessageType.trInformation)
+                gEventProgress.ReportEvent("At least one map, process hierarchy, planning chart or end-to-end diagram must be selected before exporting to HTML", ProcessNavigatorConstants.enumMessageType.trMessage)
             Else
 
                 ' Open dialog
@@ -187,7 +187,7 @@ Partial Friend Class frmMain
 
         Try
 
-            ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trSupportHome, True)
+            ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trWebSupportHome, True)
 
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("An error occurred when attempting to open the Process Navigator Support webpage.", ex)
@@ -315,7 +315,7 @@ Partial Friend Class frmMain
                 pnlToolbar.Enabled = blnEnabled
 
                 Dim objActivationInfo As ActivationInfo
-                objActivationInfo = Interface2.Activation
+                objActivationInfo = ActivationManager.Activation
 
                 ' This runs after the blanket Enabled assignments above, so activation limits
                 ' are reapplied on top of them. Without it, re-enabling would unlock
@@ -398,8 +398,8 @@ Partial Friend Class frmMain
         ' The menu item appears only when the registry flag is true and the registered Visio
         ' is 2013 or later. AndAlso skips the Visio lookup when the flag is false, and the
         ' divider below uses the same test so the two stay in step.
-        mnuVSTMUpgrade.Visible = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Show VSTM Upgrade", False)) AndAlso (VisioSupport.GetRegisteredVisioVersion >= enumVisioVersion.Visio2013)
-        mnuVSTMUpgradeDivider.Visible = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Show VSTM Upgrade", False)) AndAlso (VisioSupport.GetRegisteredVisioVersion >= enumVisioVersion.Visio2013)
+        mnuVSTMUpgrade.Visible = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Show VSTM Upgrade", False)) AndAlso (VisioSupport.GetRegisteredVisioVersion >= VisioSupport.enumVisioVersion.trVisio2013)
+        mnuVSTMUpgradeDivider.Visible = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Show VSTM Upgrade", False)) AndAlso (VisioSupport.GetRegisteredVisioVersion >= VisioSupport.enumVisioVersion.trVisio2013)
 
         Me.Text = GetResourceString(AssemblyConstants.enumResourceStringID.trProgramTitle)
 
@@ -447,7 +447,7 @@ Partial Friend Class frmMain
         End If
 
         ' Finished searching for maps
-        gEventProgress.RaiseProgressEnd("Finished searching for Process Maps", ProcessNavigatorConstants.MessageStatus.trInformation, False)
+        gEventProgress.RaiseProgressEnd("Finished searching for Process Maps", ProcessNavigatorConstants.MessageStatus.trLow, False)
 
         ' The file watcher is set up after the first listing, and also when the root is
         ' missing.
@@ -473,7 +473,7 @@ Partial Friend Class frmMain
 
     Private Sub sbarPublishedMapViewer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sbarPublishedMapViewer.Click
         Try
-            ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trRenvarexHomePage, False)
+            ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trWebRenvarexHome, False)
         Catch ex As Exception
             ' This failure goes to the progress sink's exception handler rather than
             ' RaiseUnanticipatedException.
@@ -483,7 +483,7 @@ Partial Friend Class frmMain
     Public Sub OpenBrowser(ByVal intHTMLView As enumHTMLView, ByVal strStartingAddress As String)
         ' The address goes straight to Process.Start, which on .NET Framework uses the shell,
         ' so the default handler for the address opens it.
-        Process.Start(strStartingAddress)
+        System.Diagnostics.Process.Start(strStartingAddress)
     End Sub
     Public Sub OpenBrowser(ByVal intHTMLView As enumHTMLView)
         Call OpenBrowser(intHTMLView, "")
@@ -548,7 +548,7 @@ Partial Friend Class frmMain
                 prgMainProgress.Minimum = 0
                 prgMainProgress.Value = 0
                 prgMainProgress.Step = 1
-                mEventProgressSink_ProgressDisplayMessage(strInformation, ProcessNavigatorConstants.MessageStatus.trInformation)
+                mEventProgressSink_ProgressDisplayMessage(strInformation, ProcessNavigatorConstants.MessageStatus.trLow)
 
                 lblTimeRemaining.Text = "..."
 

@@ -28,7 +28,7 @@ Partial Friend Class frmMain
 		Try
 			mBeginCount -= 1
 			If mBeginCount = 0 Or blnForceEnd Then
-				mEventProgressSink_ProgressDisplayMessage(strInformation, Common.Helper.ProcessNavigatorConstants.MessageStatus.Verbose)
+				mEventProgressSink_ProgressDisplayMessage(strInformation, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
 
 				lblTimeRemaining.Text = "..."
 				pnlProgressTop.Visible = False
@@ -41,7 +41,7 @@ Partial Friend Class frmMain
 	Private Sub mEventProgressSink_ProgressException(ByVal strInformation As String, ByVal eException As System.Exception) Handles mEventProgressSink.ProgressException, mProcessObjectsEventProgressSink.ProgressException, mMappingOptionsEventProgressSink.ProgressException
 		Try
 
-			mEventProgressSink_ProgressDisplayMessage(FormatProgressExceptionInfoOutput(strInformation, eException), Common.Helper.ProcessNavigatorConstants.MessageStatus.Verbose)
+			mEventProgressSink_ProgressDisplayMessage(FormatProgressExceptionInfoOutput(strInformation, eException), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
 			'Restrict the cleaning length to 30000 characters, but only clean after the next list exception has been output. This means that the last exception lives until a new one replaces it.
 			If rtxtException.TextLength > 30000 Then rtxtException.Clear()
 			Dim strExceptionInfo As String = FormatProgressExceptionOutput(strInformation, eException)
@@ -56,7 +56,7 @@ Partial Friend Class frmMain
 		Try
 
 			Dim strExceptionInfo As String = FormatProgressExceptionFromStringOutput(strInformation, strException)
-			mEventProgressSink_ProgressDisplayMessage(FormatProgressExceptionFromStringInfoOutput(strInformation, strException), Common.Helper.ProcessNavigatorConstants.MessageStatus.Verbose)
+			mEventProgressSink_ProgressDisplayMessage(FormatProgressExceptionFromStringInfoOutput(strInformation, strException), Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
 			'Restrict the cleaning length to 30000 characters, but only clean after the next list exception has been output. This means that the last exception lives until a new one replaces it.
 			If rtxtException.TextLength > 30000 Then rtxtException.Clear()
 			rtxtException.AppendText(strExceptionInfo)
@@ -183,13 +183,13 @@ Partial Friend Class frmMain
 		End Try
 	End Sub
 
-	Private Sub mEventProgressSink_ProgressDisplayMessage(ByVal strInformation As String, Optional ByVal enumMessageStrength As ProcessNavigatorConstants.MessageStatus = ProcessNavigatorConstants.MessageStatus.Verbose) Handles mEventProgressSink.ProgressDisplayMessage, mProcessObjectsEventProgressSink.ProgressDisplayMessage, mMappingOptionsEventProgressSink.ProgressDisplayMessage
+	Private Sub mEventProgressSink_ProgressDisplayMessage(ByVal strInformation As String, Optional ByVal enumMessageStrength As ProcessNavigatorConstants.MessageStatus = ProcessNavigatorConstants.MessageStatus.trMedium) Handles mEventProgressSink.ProgressDisplayMessage, mProcessObjectsEventProgressSink.ProgressDisplayMessage, mMappingOptionsEventProgressSink.ProgressDisplayMessage
 		' Static locals persist across calls for this form instance.
 		Static intMessageCount As Integer = 0
 		Static intLoggingStrength As ProcessNavigatorConstants.MessageStatus = CType(0, Common.Helper.ProcessNavigatorConstants.MessageStatus)
 		' Zero means the threshold has not been read yet, so the registry is read once here. If
 		' the stored value is itself 0, it is read again on every call.
-		If intLoggingStrength = CType(0, Common.Helper.ProcessNavigatorConstants.MessageStatus) Then intLoggingStrength = CType(CInt(Common.Helper.RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", Common.Helper.ProcessNavigatorConstants.MessageStatus.Verbose)), Common.Helper.ProcessNavigatorConstants.MessageStatus)
+		If intLoggingStrength = CType(0, Common.Helper.ProcessNavigatorConstants.MessageStatus) Then intLoggingStrength = CType(CInt(Common.Helper.RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)), Common.Helper.ProcessNavigatorConstants.MessageStatus)
 		' Messages whose strength is above the configured logging strength are dropped entirely
 		' and do not count toward the refresh below.
 		If enumMessageStrength <= intLoggingStrength Then
@@ -224,7 +224,7 @@ Partial Friend Class frmMain
 		If lviMap IsNot Nothing Then
 			' The map stays in the list but is marked to be loaded again. It is unchecked only
 			' when check handling is enabled.
-			SetMapLoadStatus(lviMap, Common.Helper.ProcessNavigatorConstants.enumLoadStatus.ToBeLoaded)
+			SetMapLoadStatus(lviMap, Common.Helper.ProcessNavigatorConstants.enumLoadStatus.trUnknown)
 			If mblnMapsItemCheckEnabled Then
 				lviMap.Checked = False
 			End If
@@ -256,7 +256,7 @@ Partial Friend Class frmMain
 					End If
 				End If
 			Else
-				gEventProgress.ReportEvent("Please load at least one map before running an export to XML.", ProcessNavigatorConstants.enumMessageType.Warning)
+				gEventProgress.ReportEvent("Please load at least one map before running an export to XML.", ProcessNavigatorConstants.enumMessageType.trException)
 			End If
 		Catch ex As UnauthorizedAccessException
 			Dim strException As String = ex.Message
@@ -339,9 +339,9 @@ Partial Friend Class frmMain
 
 		Try
 			intProgressCount += 1
-			If intProgressCount = 1 Then gEventProgress.RaiseProgressBegin("Searching for Process Maps", UBound(Directory.GetDirectories(strFolder)) + 1, ProcessNavigatorConstants.MessageStatus.Verbose, True)
+			If intProgressCount = 1 Then gEventProgress.RaiseProgressBegin("Searching for Process Maps", UBound(Directory.GetDirectories(strFolder)) + 1, ProcessNavigatorConstants.MessageStatus.trMedium, True)
 			ProcessNavigatorSupport.DoEvents()
-			gEventProgress.RaiseDisplayProgressMessage(strFolder, ProcessNavigatorConstants.MessageStatus.Debug)
+			gEventProgress.RaiseDisplayProgressMessage(strFolder, ProcessNavigatorConstants.MessageStatus.trHigh)
 			Try
 				Try
 
@@ -395,8 +395,8 @@ Partial Friend Class frmMain
 				Do Until intc2 > strFolders.GetUpperBound(0) Or gEventProgress.Cancelled
 					Try
 						strFolder2 = strFolders(intc2)
-						If intProgressCount = 1 Then gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strFolder2), ProcessNavigatorConstants.MessageStatus.Verbose, Nothing)
-						If intProgressCount > 1 And intProgressCount <= 3 Then gEventProgress.RaiseDisplayProgressMessage(FileSupport.GetRelativePathFromMMR(strFolder2), ProcessNavigatorConstants.MessageStatus.Verbose)
+						If intProgressCount = 1 Then gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strFolder2), ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
+						If intProgressCount > 1 And intProgressCount <= 3 Then gEventProgress.RaiseDisplayProgressMessage(FileSupport.GetRelativePathFromMMR(strFolder2), ProcessNavigatorConstants.MessageStatus.trMedium)
 						AddMaps(strFolder2, strExcludeString, strIncludeString)
 					Catch ex As Exception
 						gEventProgress.RaiseUnanticipatedException("Cannot access " & strFolder2, ex)
@@ -419,7 +419,7 @@ Partial Friend Class frmMain
 		End Try
 		' The progress run ends only when the outermost call returns.
 		intProgressCount -= 1
-		If intProgressCount = 0 Then gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", ProcessNavigatorConstants.MessageStatus.Verbose, False)
+		If intProgressCount = 0 Then gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", ProcessNavigatorConstants.MessageStatus.trMedium, False)
 	End Sub
 
 	Friend Sub CheckAndAddAllMaps(Optional ByVal strExcludeString As String = "", Optional ByVal strIncludeString As String = "", Optional ByVal options As ProcessObjectsLoadOptions = ProcessObjectsLoadOptions.LoadMaps Or ProcessObjectsLoadOptions.LoadProcessHierarchies Or ProcessObjectsLoadOptions.LoadE2EDiagrams Or ProcessObjectsLoadOptions.LoadPlanningCharts)
@@ -429,7 +429,7 @@ Partial Friend Class frmMain
 		intItemCount = lvwMaps.Items.Count
 		' The item count passed here matches the one increment raised per list item below, so the
 		' bar ends at its maximum.
-		gEventProgress.RaiseProgressBegin("Adjusting Processing Scope. " & CStr(intItemCount) & " files will be processed", intItemCount, ProcessNavigatorConstants.MessageStatus.Verbose, True)
+		gEventProgress.RaiseProgressBegin("Adjusting Processing Scope. " & CStr(intItemCount) & " files will be processed", intItemCount, ProcessNavigatorConstants.MessageStatus.trMedium, True)
 		' Repainting is suspended only for lists of more than 20 items.
 		If intItemCount > 20 Then lvwMaps.BeginUpdate()
 
@@ -441,13 +441,13 @@ Partial Friend Class frmMain
 			' stays correct.
 			If AddFile(strFullPathAndFileName, strExcludeString, strIncludeString) = True Then
 				ProcessObjectsLoadVDX(strFullPathAndFileName, options)
-				gEventProgress.RaiseProgressIncrement("Completed Loading File " & CStr(intc) & " of " & intItemCount & ": " & strFullPathAndFileName, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.Debug, Nothing)
+				gEventProgress.RaiseProgressIncrement("Completed Loading File " & CStr(intc) & " of " & intItemCount & ": " & strFullPathAndFileName, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.trHigh, Nothing)
 			Else
-				gEventProgress.RaiseProgressIncrement(strFullPathAndFileName & " is not included in the Processing Scope", Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.Debug, Nothing)
+				gEventProgress.RaiseProgressIncrement(strFullPathAndFileName & " is not included in the Processing Scope", Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.trHigh, Nothing)
 			End If
 		Next
 		lvwMaps.EndUpdate()
-		gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", ProcessNavigatorConstants.MessageStatus.Verbose, False)
+		gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", ProcessNavigatorConstants.MessageStatus.trMedium, False)
 	End Sub
 
 	''' <summary>

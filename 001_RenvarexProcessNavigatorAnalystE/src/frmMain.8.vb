@@ -33,7 +33,7 @@ Partial Friend Class frmMain
         ' with the snapshot.
         If Not FileWatcherRaisingEvents Then RefreshMapsList()
         ' Remove everything not in snapshot.
-        gEventProgress.RaiseProgressBegin("Adjusting Processing Scope", lvwMaps.Items.Count, MessageStatus.Info, True)
+        gEventProgress.RaiseProgressBegin("Adjusting Processing Scope", lvwMaps.Items.Count, MessageStatus.trLow, True)
         ' Drawing is suspended only for lists of more than 20 items.
         If lvwMaps.Items.Count > 20 Then lvwMaps.BeginUpdate()
         Dim strFileName As String
@@ -49,17 +49,17 @@ Partial Friend Class frmMain
             ProcessNavigatorSupport.DoEvents()
 
             If mIncorrectFileExtensions.Contains(strFileName.ToLower) Then
-                SetMapLoadStatus(lstItem, enumLoadStatus.IncorrectFileExtension)
+                SetMapLoadStatus(lstItem, enumLoadStatus.trIncorrectFileExtension)
             End If
-            gEventProgress.RaiseProgressIncrement(strFileName, MessageStatus.Info, Nothing)
+            gEventProgress.RaiseProgressIncrement(strFileName, MessageStatus.trLow, Nothing)
         Next
         lvwMaps.EndUpdate()
-        gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", MessageStatus.Info, False)
+        gEventProgress.RaiseProgressEnd("Finished Adjusting Processing Scope", MessageStatus.trLow, False)
     End Sub
 
     Private Sub sbarSupportForum_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles sbarSupportForum.Click
         Try
-            Call ProcessNavigatorSupport.OpenWebPage(enumWebPage.PNForumSection, True)
+            Call ProcessNavigatorSupport.OpenWebPage(enumWebPage.trWebSupportForum, True)
         Catch objExcep As Exception
             Call mEventProgressSink_ProgressException("Error loading support forum.", objExcep)
         End Try
@@ -96,16 +96,16 @@ Partial Friend Class frmMain
         Dim strFileName As String = ""
         Dim blnLoaded As Boolean
         EnableInteraction(False)
-        gEventProgress.RaiseProgressBegin("Confirming load status....", lvwMaps.Items.Count, MessageStatus.Info, False)
+        gEventProgress.RaiseProgressBegin("Confirming load status....", lvwMaps.Items.Count, MessageStatus.trLow, False)
         For Each lstItem As ListViewItem In lvwMaps.Items
             ' Column index 7 supplies the name that is passed to IsLoaded.
             strFileName = lstItem.SubItems(7).Text
             ' A file with an incorrect extension counts as loaded, so it stays checked.
             blnLoaded = gProcessObjects.IsLoaded(strFileName) OrElse mIncorrectFileExtensions.Contains(strFileName.ToLower)
             lstItem.Checked = blnLoaded
-            gEventProgress.RaiseProgressIncrement("File " & lstItem.Index & " of " & lvwMaps.Items.Count, MessageStatus.Info, Nothing)
+            gEventProgress.RaiseProgressIncrement("File " & lstItem.Index & " of " & lvwMaps.Items.Count, MessageStatus.trLow, Nothing)
         Next
-        gEventProgress.RaiseProgressEnd("Finished loading maps", MessageStatus.Info, False)
+        gEventProgress.RaiseProgressEnd("Finished loading maps", MessageStatus.trLow, False)
         EnableInteraction(True)
     End Sub
 
@@ -118,7 +118,7 @@ Partial Friend Class frmMain
             Dim LvwItem As ListViewItem
             Dim UpdateList As System.Collections.ObjectModel.Collection(Of Integer) = New System.Collections.ObjectModel.Collection(Of Integer)
 
-            gEventProgress.RaiseDisplayProgressMessage("Scanning " & lvwMaps.Items.Count & " files for change in load status.", MessageStatus.Info)
+            gEventProgress.RaiseDisplayProgressMessage("Scanning " & lvwMaps.Items.Count & " files for change in load status.", MessageStatus.trLow)
             Call EnableInteraction(False)
             ' The first pass only collects mismatched indexes, so the progress total is known
             ' before any map is loaded. The indexes stay valid only if the list is not
@@ -133,7 +133,7 @@ Partial Friend Class frmMain
                 End If
             Next
             If UpdateList.Count > 0 Then
-                gEventProgress.RaiseProgressBegin("Loading Maps", UpdateList.Count, MessageStatus.Info, True)
+                gEventProgress.RaiseProgressBegin("Loading Maps", UpdateList.Count, MessageStatus.trLow, True)
                 For Each ItemIndex As Integer In UpdateList
                     ProcessNavigatorSupport.DoEvents()
                     LvwItem = lvwMaps.Items(ItemIndex)
@@ -153,7 +153,7 @@ Partial Friend Class frmMain
                             gProcessObjects.ProcessObjectsDeleteVDX(strFileName)
                         End If
                     End If
-                    gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strFileName), MessageStatus.Info, Nothing)
+                    gEventProgress.RaiseProgressIncrement(FileSupport.GetRelativePathFromMMR(strFileName), MessageStatus.trLow, Nothing)
                 Next
                 ' After a cancel, the check marks are reset from the real load state, so the
                 ' list shows only what was actually loaded.
@@ -161,7 +161,7 @@ Partial Friend Class frmMain
                     gEventProgress.CancelCompleted()
                     Call SyncCheckStatusWithLoadStatus()
                 End If
-                gEventProgress.RaiseProgressEnd("Finished Loading Maps", MessageStatus.Info, False)
+                gEventProgress.RaiseProgressEnd("Finished Loading Maps", MessageStatus.trLow, False)
             End If
             Call EnableInteraction(True)
         End If
@@ -170,8 +170,6 @@ Partial Friend Class frmMain
 #End Region
 
 #Region " Event Handlers "
-
-    Private Property mblnItemsChecked As Boolean
 
     Private Sub timTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles timTimer.Tick
         ' Static, so it keeps its value between ticks. It stops a second Tick, pumped by
@@ -241,8 +239,8 @@ Partial Friend Class frmMain
         Try
             If Not KeyPressed Then
                 KeyPressed = True
-                If e.KeyCode = Keys.F5 Then mnuViewRefresh_Click(Nothing, Nothing)
-                If e.KeyCode = Keys.Space Then
+                If e.KeyCode = System.Windows.Forms.Keys.F5 Then mnuViewRefresh_Click(Nothing, Nothing)
+                If e.KeyCode = System.Windows.Forms.Keys.Space Then
                     ' Allows synchronous checkstate change
                     ' when spacebar pressed instead of
                     '   mouse moving between clicks
@@ -252,11 +250,11 @@ Partial Friend Class frmMain
             End If
         Catch objExcep As Exception
             Select Case e.KeyCode
-                Case Keys.A
+                Case System.Windows.Forms.Keys.A
                     If e.Control Then
                         strMessage = "An error occurred when trying to select all maps in the list."
                     End If
-                Case Keys.F5
+                Case System.Windows.Forms.Keys.F5
                     strMessage = "An error occurred when trying to refresh the maps list."
                 Case Else
                     strMessage = "An error occurred when processing keystrokes."
@@ -293,7 +291,7 @@ Partial Friend Class frmMain
                     End If
                 End If
             Else
-                gEventProgress.ReportEvent("Please load at least one map before running an export to XML.", enumMessageType.Error)
+                gEventProgress.ReportEvent("Please load at least one map before running an export to XML.", enumMessageType.trException)
             End If
         Catch objExcep As Exception
             gEventProgress.RaiseUnanticipatedException("An error has occurred generating XML.", objExcep)
@@ -341,7 +339,7 @@ Partial Friend Class frmMain
 #Region " Event Handlers "
 
     Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ProcessNavigatorSupport.RunMode = enumRunMode.SystemRun
+        ProcessNavigatorSupport.RunMode = enumRunMode.trNormal
         Static KeyPressed As Boolean
         Dim strMessage As String
         Try
@@ -349,7 +347,7 @@ Partial Friend Class frmMain
             If Not KeyPressed Then
                 KeyPressed = True
                 Select Case e.KeyCode
-                    Case Keys.F5
+                    Case System.Windows.Forms.Keys.F5
                         ' F5 is forwarded to the maps list only when that view is showing.
                         ' Handled stops the key from being processed again.
                         If Me.View = enumView.trMapsList Then
@@ -361,7 +359,7 @@ Partial Friend Class frmMain
             End If
         Catch objExcep As Exception
             Select Case e.KeyCode
-                Case Keys.F5
+                Case System.Windows.Forms.Keys.F5
                     strMessage = "An error occurred when trying to refresh the maps list."
                 Case Else
                     strMessage = "An error occurred when processing keystrokes."
@@ -405,8 +403,6 @@ Partial Friend Class frmMain
             WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Run in Business Analyst Mode", value)
         End Set
     End Property
-
-    Private Property HasVDXFiles As Boolean
 
 #End Region
 

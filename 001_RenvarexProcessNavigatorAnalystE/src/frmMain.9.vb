@@ -39,7 +39,7 @@ Partial Friend Class frmMain
                                 ' If this is being used to create the MMAP, need to change this check
                                 If Not e.FullPath.Contains("'s conflicted copy ") Then
                                     gfrmMainMDI.CreateMapListItem(e.FullPath)
-                                    gEventProgress.RaiseDisplayProgressMessage(e.FullPath & " has been created in the Multi-Map and has been added to the bottom of the list of maps.", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                                    gEventProgress.RaiseDisplayProgressMessage(e.FullPath & " has been created in the Multi-Map and has been added to the bottom of the list of maps.", ProcessNavigatorConstants.MessageStatus.trLow)
                                 Else
                                     FileSupport.RenameExtension(e.FullPath, "badname")
                                     'No operations should be carried out until the file updates.
@@ -71,14 +71,14 @@ Partial Friend Class frmMain
                                 ' a file which has been locked by Visio has been released by Visio.
                                 strFilename = FileSupport.GetFileName(e.FullPath).Substring(3)
                                 strFilename = strFilename.Substring(0, strFilename.Length - 5)
-                                gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been released by Visio.", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                                gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been released by Visio.", ProcessNavigatorConstants.MessageStatus.trLow)
                             End If
                         End If
 
                     ' Any other change type only posts a message. No map is reloaded or removed
                     ' here.
                     Case Else   ' WatcherChangeTypes.All or of WatcherChangeTypes.Renamed
-                        gEventProgress.RaiseDisplayProgressMessage(e.FullPath & " has been changed." & e.ChangeType.ToString, ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                        gEventProgress.RaiseDisplayProgressMessage(e.FullPath & " has been changed." & e.ChangeType.ToString, ProcessNavigatorConstants.MessageStatus.trLow)
                 End Select
             Else
                 ' While changes cannot be processed yet, the event is queued instead. An earlier
@@ -114,17 +114,17 @@ Partial Friend Class frmMain
                         ' The list status is updated only when GetFileFromLockFile returns True.
                         ' Changed events on lock files are ignored.
                         If VisioSupport.GetFileFromLockFile(strFilename, e.FullPath) Then
-                            gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been opened locked", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                            gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been opened locked", ProcessNavigatorConstants.MessageStatus.trLow)
                             mapItem = GetMapItemFromList(strFilename)
-                            SetMapLoadStatus(mapItem, ProcessNavigatorConstants.enumLoadStatus.Opened)
+                            SetMapLoadStatus(mapItem, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
                         End If
                     Case WatcherChangeTypes.Deleted
                         ' A lock file has been deleted
                         Dim strFilename As String = ""
                         If VisioSupport.GetFileFromLockFile(strFilename, e.FullPath) Then
-                            gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been released", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                            gEventProgress.RaiseDisplayProgressMessage(strFilename & " has been released", ProcessNavigatorConstants.MessageStatus.trLow)
                             Dim mapItem As ListViewItem = GetMapItemFromList(strFilename)
-                            SetMapLoadStatus(mapItem, ProcessNavigatorConstants.enumLoadStatus.NotLoaded)
+                            SetMapLoadStatus(mapItem, ProcessNavigatorConstants.enumLoadStatus.trUnknown)
                         End If
 
                 End Select
@@ -155,7 +155,7 @@ Partial Friend Class frmMain
     Private Sub RespondToChangedEvent(ByVal strFullPathAndFileName As String)
         'Response to the change event was always to reload the file if it is currently loaded.
         If gProcessObjects.Maps.IsLoaded(strFullPathAndFileName) Then
-            gEventProgress.RaiseDisplayProgressMessage(strFullPathAndFileName & " has been modified. Reloading from disk.", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+            gEventProgress.RaiseDisplayProgressMessage(strFullPathAndFileName & " has been modified. Reloading from disk.", ProcessNavigatorConstants.MessageStatus.trLow)
             gProcessObjects.ProcessObjectsDeleteVDX(strFullPathAndFileName)
             gfrmMainMDI.UpdateMapListItem(gfrmMainMDI.GetMapItemFromList(strFullPathAndFileName), strFullPathAndFileName)
             ProcessNavigatorSupport.DoEvents()
@@ -184,7 +184,7 @@ Partial Friend Class frmMain
                 End If
                 If blnVisioFile Then
                     ' Reload the file, we need to close it or re-initialise it which ever happens first.
-                    gEventProgress.RaiseDisplayProgressMessage("File: " & e.OldFullPath & " renamed to " & e.FullPath, ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                    gEventProgress.RaiseDisplayProgressMessage("File: " & e.OldFullPath & " renamed to " & e.FullPath, ProcessNavigatorConstants.MessageStatus.trLow)
                     ' The old list item is removed before anything else. If the map was loaded,
                     ' its objects are dropped and it is loaded again under the new path. Otherwise
                     ' only a new list item is created.
@@ -229,7 +229,7 @@ Partial Friend Class frmMain
             Catch exInternalBufferOverflowException As InternalBufferOverflowException
                 ' If we catch multiple buffer oveflow exceptions within a few milliseconds, 
                 ' then we do not wish to disable raising file change events
-                gEventProgress.RaiseDisplayProgressMessage("FileWatcher buffer reset.", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                gEventProgress.RaiseDisplayProgressMessage("FileWatcher buffer reset.", ProcessNavigatorConstants.MessageStatus.trLow)
 
             Catch ex As System.ComponentModel.Win32Exception
                 ' Only this error code disables the watcher with an anticipated message. Any other
@@ -269,7 +269,7 @@ Partial Friend Class frmMain
             Catch exInternalBufferOverflowException As InternalBufferOverflowException
                 ' If we catch multiple buffer oveflow exceptions within a few milliseconds, 
                 ' then we do not wish to disable raising file change events
-                gEventProgress.RaiseDisplayProgressMessage("FileWatcher buffer reset.", ProcessNavigatorConstants.MessageStatus.PNStat_Update)
+                gEventProgress.RaiseDisplayProgressMessage("FileWatcher buffer reset.", ProcessNavigatorConstants.MessageStatus.trLow)
 
             Catch ex As System.ComponentModel.Win32Exception
                 If ex.ErrorCode = &H80004005 Then

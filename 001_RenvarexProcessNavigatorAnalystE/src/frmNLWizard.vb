@@ -132,7 +132,7 @@ Friend Class frmNLWizard
                 strFileFilter = VisioSupport.EnsureVisioVersionSpecifcFileExtension(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Next Level Path", ""))
             End If
 
-            txtFile.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", trFileType.trFileVisioXmlDrawing, trDialogFlags.trOFNFileMustExist, trdlgType.trDlgFileOpen, strFileFilter, False)
+            txtFile.Text = frmMain.DefInstance.GetFile("Select Visio Xml Drawing", trFileType.intVisioVDXFiles, trDialogFlags.intSelectTHEFile, trdlgType.intOpen, strFileFilter, False)
 
             ' Only a non-empty path is stored for the next visit.
             If txtFile.Text <> "" Then
@@ -155,7 +155,7 @@ Friend Class frmNLWizard
             Select Case Index
 
                 Case c_mintHelpButtonIndex
-                    ProcessNavigatorSupport.OpenWebPage(enumWebPage.trPNAEGenerateNextLevel, True)
+                    ProcessNavigatorSupport.OpenWebPage(enumWebPage.trGNLHelp, True)
 
                 Case c_mintCancelButtonIndex
 
@@ -205,7 +205,7 @@ Friend Class frmNLWizard
                                         ' and stays on step 2 without setting MapPages.
                                         If lstSelectedTopLevelMaps.Items.Count < intItemCount Then
 
-                                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLMapsClosedMsg), enumMessageType.trWarning)
+                                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLMapsClosedMsg), enumMessageType.trException)
                                             blnCollectionBuilt = False
 
                                         Else
@@ -215,7 +215,7 @@ Friend Class frmNLWizard
                                         End If
                                     End If
                                 Else
-                                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdMDWSelectItemSMsg), enumMessageType.trWarning)
+                                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdMDWSelectItemSMsg), enumMessageType.trException)
                                     blnCollectionBuilt = False
                                 End If
 
@@ -258,7 +258,7 @@ Friend Class frmNLWizard
                                     mobjGNL.PageName = txtPage.Text
                                     blnSave = True
                                 Else
-                                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLInValidPageNameMsg), enumMessageType.trWarning)
+                                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdGNLInValidPageNameMsg), enumMessageType.trException)
                                     ' The whole name is selected so the user can type a
                                     ' replacement directly.
                                     txtPage.Focus()
@@ -268,7 +268,7 @@ Friend Class frmNLWizard
                                 End If
 
                             Else
-                                gEventProgress.ReportEvent(mobjGNL.FullPathAndFileName & GetResourceString(enumResourceStringID.trIdDRMValidMapFileMsg), enumMessageType.trWarning)
+                                gEventProgress.ReportEvent(mobjGNL.FullPathAndFileName & GetResourceString(AssemblyConstants.enumResourceStringID.trIdDRMValidMapFileMsg), enumMessageType.trException)
                                 txtFile.Focus()
                                 blnSave = False
                             End If
@@ -362,7 +362,7 @@ Friend Class frmNLWizard
                                 End If
                             End If
                         Catch ex As CircularityException
-                            gEventProgress.ReportEvent(ex.Message, enumMessageType.trWarning)
+                            gEventProgress.ReportEvent(ex.Message, enumMessageType.trException)
                             '--- go on and populate the map collection
                         End Try
 

@@ -95,11 +95,11 @@ Partial Friend Class frmOptions
                 ' A folder that is readable but not writable is still rejected, because the chosen
                 ' locations are written to.
                 If Not FileSupport.IsPathWritable(strValue) Then
-                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmOptionErrorMsg1Msg) & "'" & strValue & "'." & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmOptionErrorMsg2Msg), ProcessNavigatorConstants.enumMessageType.msgError)
+                    gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmOptionErrorMsg1Msg) & "'" & strValue & "'." & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.trIdfrmOptionErrorMsg2Msg), ProcessNavigatorConstants.enumMessageType.trException)
                     blnAnswer = False
                 End If
             Else
-                gEventProgress.ReportEvent(strValue & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathFolderNotAccessibleMsg) & vbCrLf & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathAccessDeniedMsg), ProcessNavigatorConstants.enumMessageType.msgError)
+                gEventProgress.ReportEvent(strValue & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathFolderNotAccessibleMsg) & vbCrLf & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathAccessDeniedMsg), ProcessNavigatorConstants.enumMessageType.trException)
                 blnAnswer = False
             End If
         Else
@@ -189,11 +189,11 @@ Partial Friend Class frmOptions
 
         ' If the link type matches none of the three cases, no link-type option is checked.
         Select Case gProcessObjects.OPCLinkType
-            Case ProcessNavigatorConstants.enumOPCLinkType.enumOPCLinkTypeName
+            Case ProcessNavigatorConstants.enumOPCLinkType.trNameOnly
                 Me.optOPCLinkTypeName.Checked = True
-            Case ProcessNavigatorConstants.enumOPCLinkType.enumOPCLinkTypeProperty
+            Case ProcessNavigatorConstants.enumOPCLinkType.trPropertyOnly
                 Me.optOPCLinkTypeProperty.Checked = True
-            Case ProcessNavigatorConstants.enumOPCLinkType.enumOPCLinkTypeNameAndProperty
+            Case ProcessNavigatorConstants.enumOPCLinkType.trBothNameAndProperty
                 Me.optOPCLinkTypeNameAndProperty.Checked = True
         End Select
 

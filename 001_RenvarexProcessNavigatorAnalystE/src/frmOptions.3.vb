@@ -33,11 +33,11 @@ Partial Friend Class frmOptions
             ' If none of the three options is checked, enuOPCLinkType keeps the enum's default
             ' zero value.
             If optOPCLinkTypeName.Checked = True Then
-                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trByChartInstanceName
+                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trNameOnly
             ElseIf optOPCLinkTypeProperty.Checked = True Then
-                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trByProperty
+                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trPropertyOnly
             ElseIf optOPCLinkTypeNameAndProperty.Checked = True Then
-                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trByChartInstanceNameAndProperty
+                enuOPCLinkType = ProcessNavigatorConstants.enumOPCLinkType.trBothNameAndProperty
             End If
             ' The link type goes to gProcessObjects rather than being written to the registry
             ' here.
@@ -72,7 +72,7 @@ Partial Friend Class frmOptions
                         If FileSupport.FileExists(strSelectedFolder) = True Then
                             RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Task Definition File", CType(strSelectedFolder, Object))
                         Else
-                            gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.tridfrmOptionFileNotFoundMsg), "%s", "'" & strSelectedFolder & "'", 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trError)
+                            gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.tridfrmOptionFileNotFoundMsg), "%s", "'" & strSelectedFolder & "'", 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                             blnExitFunction = True
                             With Me.tabControlOptions
                                 ' The task definition file is on the fifth tab (index 4). This
@@ -336,7 +336,7 @@ Partial Friend Class frmOptions
 
 
     Private Sub cmdHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trOptions, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trPNOptionsHelp, True)
     End Sub
 
 

@@ -99,7 +99,7 @@ Partial Friend Class frmOptions
         Try
             ' trDialogFileMustExist limits the choice to an existing Process Metrics file. An
             ' empty result leaves the field unchanged.
-            retValue = frmMain.DefInstance.GetFile("Select the Process Metrics xml file", ProcessNavigatorConstants.trFileType.trFileTypeXML, ProcessNavigatorConstants.trDialogFlags.trDialogFileMustExist, ProcessNavigatorConstants.trdlgType.trdileTypeOpen, txtProcessMetrics.Text, False)
+            retValue = frmMain.DefInstance.GetFile("Select the Process Metrics xml file", ProcessNavigatorConstants.trFileType.intXMLFiles, ProcessNavigatorConstants.trDialogFlags.intSelectTHEFile, ProcessNavigatorConstants.trdlgType.intOpen, txtProcessMetrics.Text, False)
             If retValue <> "" Then
                 txtProcessMetrics.Text = retValue
             End If
@@ -180,7 +180,7 @@ Partial Friend Class frmOptions
         Try
             ' Uses the same dialog and flags as the Process Metrics browse, and the current field
             ' value is passed as the starting file.
-            retValue = frmMain.DefInstance.GetFile("Select the Matching Rules xml file", ProcessNavigatorConstants.trFileType.trFileTypeXML, ProcessNavigatorConstants.trDialogFlags.trDialogFileMustExist, ProcessNavigatorConstants.trdlgType.trdileTypeOpen, txtMatchingRules.Text, False)
+            retValue = frmMain.DefInstance.GetFile("Select the Matching Rules xml file", ProcessNavigatorConstants.trFileType.intXMLFiles, ProcessNavigatorConstants.trDialogFlags.intSelectTHEFile, ProcessNavigatorConstants.trdlgType.intOpen, txtMatchingRules.Text, False)
             If retValue <> "" Then
                 txtMatchingRules.Text = retValue
             End If

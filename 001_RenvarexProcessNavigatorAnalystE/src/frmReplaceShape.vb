@@ -54,17 +54,17 @@ Public Class frmReplaceShape
             ' A background update needs both a background shape and a stencil.
             If UpdateBackground Then
                 If BackgroundShape = String.Empty Then
-                    gEventProgress.ReportEvent("Please specify a stencil for the background shape.", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+                    gEventProgress.ReportEvent("Please specify a stencil for the background shape.", ProcessNavigatorConstants.enumMessageType.trException)
                     cancel = True
                 End If
                 If Stencil = String.Empty Then
-                    gEventProgress.ReportEvent("Please specify a stencil for the background shape.", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+                    gEventProgress.ReportEvent("Please specify a stencil for the background shape.", ProcessNavigatorConstants.enumMessageType.trException)
                     cancel = True
                 End If
             End If
             ' OK with an empty job list is refused because there would be nothing to replace.
             If lvwJobList.Items.Count = 0 Then
-                gEventProgress.ReportEvent("Please click the Add button so that at least 1 Shape Replace is performed.", ProcessNavigatorConstants.enumMessageType.enumWarningMsg)
+                gEventProgress.ReportEvent("Please click the Add button so that at least 1 Shape Replace is performed.", ProcessNavigatorConstants.enumMessageType.trException)
                 cancel = True
             End If
         End If
@@ -77,7 +77,7 @@ Public Class frmReplaceShape
         End If
     End Sub
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        Call ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.webReplaceShape, True)
+        Call ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trShapeReplaceHelp, True)
 
     End Sub
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click
@@ -92,7 +92,7 @@ Public Class frmReplaceShape
             Else
                 sInitFileName = CStr(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Replace Shape Path", ""))
             End If
-            sNewFileName = frmMain.DefInstance.GetFile("Select the Stencil", ProcessNavigatorConstants.trFileType.Stencil, ProcessNavigatorConstants.trDialogFlags.trFileMustExist, ProcessNavigatorConstants.trdlgType.OpenDialog, sInitFileName, False)
+            sNewFileName = frmMain.DefInstance.GetFile("Select the Stencil", ProcessNavigatorConstants.trFileType.intStencilFiles, ProcessNavigatorConstants.trDialogFlags.intSelectTHEFile, ProcessNavigatorConstants.trdlgType.intOpen, sInitFileName, False)
             If sNewFileName <> "" Then
                 txtStencilName.Text = sNewFileName
                 ' The chosen path is remembered for the next time this dialog is used.
@@ -113,25 +113,25 @@ Public Class frmReplaceShape
         Dim cancel As Boolean
         If Not cancel Then
             If SearchFor = String.Empty Then
-                gEventProgress.ReportEvent("Please specify a shape to replace.", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+                gEventProgress.ReportEvent("Please specify a shape to replace.", ProcessNavigatorConstants.enumMessageType.trException)
                 cancel = True
             End If
             ' An empty replacement means the found shape is deleted, but only after the user
             ' confirms.
             If ReplaceWith = String.Empty Then
                 If MsgBox("No shape has been specified to replace with, are you sure you want to delete the shape from the maps?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Text) = MsgBoxResult.No Then
-                    gEventProgress.ReportEvent("Please specify a shape to replace with or choose to delete.", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+                    gEventProgress.ReportEvent("Please specify a shape to replace with or choose to delete.", ProcessNavigatorConstants.enumMessageType.trException)
                     cancel = True
                 End If
             ElseIf ReplaceWith.Trim(" "c) = String.Empty Then
-                gEventProgress.ReportEvent("Please specify a shape name to replace with (a set of space characters is invalid).", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+                gEventProgress.ReportEvent("Please specify a shape name to replace with (a set of space characters is invalid).", ProcessNavigatorConstants.enumMessageType.trException)
                 cancel = True
             End If
         End If
         ' A stencil is needed only when there is a replacement shape. A delete job can have no
         ' stencil.
         If Stencil = String.Empty And ReplaceWith <> String.Empty Then
-            gEventProgress.ReportEvent("Please specify a stencil containing the new shape.", ProcessNavigatorConstants.enumMessageType.enumerrmsg)
+            gEventProgress.ReportEvent("Please specify a stencil containing the new shape.", ProcessNavigatorConstants.enumMessageType.trException)
             cancel = True
         End If
         If Not cancel Then

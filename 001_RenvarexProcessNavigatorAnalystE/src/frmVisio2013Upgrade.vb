@@ -91,7 +91,7 @@ Public Class frmVisio2013Upgrade
         Dim errorMessage As String
         If mapsToUpgradeListView.CheckedItems.Count = 0 Then
             errorMessage = "Please select one or more maps to upgrade."
-            gEventProgress.ReportEvent(errorMessage, ProcessNavigatorConstants.enumMessageType.ERROR)
+            gEventProgress.ReportEvent(errorMessage, ProcessNavigatorConstants.enumMessageType.trException)
             mapsToUpgradeListView.Focus()
             Return False
         End If
@@ -106,7 +106,7 @@ Public Class frmVisio2013Upgrade
         End Try
         If Not folderValid Then
             errorMessage = "The specified archive folder is not writable."
-            gEventProgress.ReportEvent(errorMessage, ProcessNavigatorConstants.enumMessageType.ERROR)
+            gEventProgress.ReportEvent(errorMessage, ProcessNavigatorConstants.enumMessageType.trException)
             archiveTextBox.Focus()
             Return False
         End If

@@ -63,7 +63,7 @@ Public Class frmXSLTransform
         Try
 
             If Me.txtXSLFile.Text Is Nothing Or Me.txtXSLFile.Text = "" Then
-                gEventProgress.ReportEvent("Select a valid report definition file.", ProcessNavigatorConstants.enumMessageType.error)
+                gEventProgress.ReportEvent("Select a valid report definition file.", ProcessNavigatorConstants.enumMessageType.trException)
             Else
                 Dim sXSLFile As String = Me.txtXSLFile.Text
                 Try
@@ -92,14 +92,14 @@ Public Class frmXSLTransform
                             If gProcessObjects.Maps.Count > 0 Then
                                 strXMLFileName = FileSupport.GenerateUniqueFilename(FileSupport.GetTempFolder, "tmp")
                                 blnDeleteXMLFileAfterProcessing = True
-                                gEventProgress.RaiseDisplayProgressMessage("Creating temporary XML catalogue in " & strXMLFileName, ProcessNavigatorConstants.MessageStatus.Success)
+                                gEventProgress.RaiseDisplayProgressMessage("Creating temporary XML catalogue in " & strXMLFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                                 gProcessObjects.WriteXMLCatalogue(strXMLFileName)
                             Else
-                                gEventProgress.ReportEvent("Please load at least one map before running the report.", ProcessNavigatorConstants.enumMessageType.error)
+                                gEventProgress.ReportEvent("Please load at least one map before running the report.", ProcessNavigatorConstants.enumMessageType.trException)
                                 Exit Try
                             End If
                         End If
-                        gEventProgress.RaiseDisplayProgressMessage("Applying User Defined Report " & Me.txtXSLFile.Text, ProcessNavigatorConstants.MessageStatus.Success)
+                        gEventProgress.RaiseDisplayProgressMessage("Applying User Defined Report " & Me.txtXSLFile.Text, ProcessNavigatorConstants.MessageStatus.trLow)
                         Try
                             xslt.Transform(strXMLFileName, acentt.GetFileName(StripReportNameFromXSLFileName(sXSLFile)))
                             acentt.DisplayReport()
@@ -164,7 +164,7 @@ Public Class frmXSLTransform
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.webPageCustomReport, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trXSLHelp, True)
     End Sub
 
 End Class

@@ -12,7 +12,6 @@ Imports System.Xml
 Imports System.Windows.Forms.DialogResult
 Imports System.Text
 Imports System.Web
-Imports ADODB
 Imports Microsoft.Win32
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
@@ -146,7 +145,7 @@ Module mdlMain
             If FileSupport.FileExists(strStyleFile) Then
                 StyleSheet = strStyleFile
             Else
-                StyleSheet = frmMain.DefInstance.GetFile("Stylesheet", trFileType.trFileTypeCascadingStyleSheet, trDialogFlags.trDialogFlagDoNotSaveFileNameOnSelection, trdlgType.trdlgTypeOpen, ProcessNavigatorSupport.ProcessNavigatorFolder & "\styles.css", False)
+                StyleSheet = frmMain.DefInstance.GetFile("Stylesheet", trFileType.intStyleSheet, trDialogFlags.intOkayIfExists, trdlgType.intOpen, ProcessNavigatorSupport.ProcessNavigatorFolder & "\styles.css", False)
             End If
         End If
         If StyleSheet = "" Then
@@ -318,7 +317,7 @@ Module mdlMain
 
                 ' In non-interactive mode only the tasks run: no splash, main form or message
                 ' loop.
-                If ProcessNavigatorSupport.RunMode = enumRunMode.trRunModeNonUserInteractive Then
+                If ProcessNavigatorSupport.RunMode = enumRunMode.trWindowsNonUserInteractive Then
                     If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "4", Now.ToString, Now.Millisecond.ToString))
                     Call ProcessTasks()
                     If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "5", Now.ToString, Now.Millisecond.ToString))
@@ -332,7 +331,7 @@ Module mdlMain
 
                     If gProcessObjects Is Nothing Then
                         If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "8", Now.ToString, Now.Millisecond.ToString))
-                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDMainMsgAProcessObjectsNotInstalled), enumMessageType.trMessageTypeError)
+                        gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDMainMsgAProcessObjectsNotInstalled), enumMessageType.trException)
                     Else
                         If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "9", Now.ToString, Now.Millisecond.ToString))
                         If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "10", Now.ToString, Now.Millisecond.ToString))
@@ -346,7 +345,7 @@ Module mdlMain
                         objMaps = Nothing
                         objMaps = gProcessObjects.Maps
                         If objMaps Is Nothing Then
-                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDMainMsgAProcessObjectsNotInstalled), enumMessageType.trMessageTypeError)
+                            gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDMainMsgAProcessObjectsNotInstalled), enumMessageType.trException)
                         Else
 
                             ' These switches only open one new document, so the main form is never
@@ -361,7 +360,7 @@ Module mdlMain
                             End If
                         End If
                     End If
-                    Dim itfActivate As New Interface2(trInterface.enumProducts.Analyst)
+                    Dim itfActivate As New ActivationManager(trInterface.enumProducts.trAnalystEdition)
                     Dim fciActivation As New ActivationInfo
                     Dim blnIsGoldMaster As Boolean
                     Dim blnIsTrialLicence As Boolean
@@ -382,7 +381,7 @@ Module mdlMain
                     If blnGeneralSecurity Then
                         If Command() <> "" Then
                             strOutput = Replace(GetResourceString(AssemblyConstants.enumResourceStringID.trIDStartupArgumentsMessage), "%CommandLineArguments%", Command(), 1, -1, CompareMethod.Text)
-                            gEventProgress.RaiseDisplayProgressMessage(strOutput, MessageStatus.trYesPrintYesLog)
+                            gEventProgress.RaiseDisplayProgressMessage(strOutput, MessageStatus.trMedium)
                         End If
 
 
@@ -390,9 +389,9 @@ Module mdlMain
                         ' interactive afterwards. An exception from ProcessTasks skips the reset
                         ' and ends startup in the outer Catch.
                         If InStr(1, Command(), "/TaskSet:", CompareMethod.Text) > 0 Then
-                            ProcessNavigatorSupport.RunMode = enumRunMode.trRunModeTaskExecution
+                            ProcessNavigatorSupport.RunMode = enumRunMode.trUnattended
                             ProcessTasks()
-                            ProcessNavigatorSupport.RunMode = enumRunMode.trRunModeUserInteractive
+                            ProcessNavigatorSupport.RunMode = enumRunMode.trNormal
                         End If
 
                         ' These return before the message loop, so the process ends once the
@@ -416,9 +415,9 @@ Module mdlMain
                                 ' Both registry values must be non-empty. Each failure is reported
                                 ' and startup continues with the existing local file.
                                 If downloadFilePath.Length > 0 And serverLocation.Length > 0 Then
-                                    gEventProgress.RaiseDisplayProgressMessage($"Attempting to overwrite {downloadFilePath} with {serverLocation}", MessageStatus.trYesPrintYesLog)
+                                    gEventProgress.RaiseDisplayProgressMessage($"Attempting to overwrite {downloadFilePath} with {serverLocation}", MessageStatus.trMedium)
                                     Call FileSupport.UpdateLocalFileFromServer(downloadFilePath, serverLocation)
-                                    gEventProgress.RaiseDisplayProgressMessage($"Successfully updated {downloadFilePath} from {serverLocation}", MessageStatus.trYesPrintYesLog)
+                                    gEventProgress.RaiseDisplayProgressMessage($"Successfully updated {downloadFilePath} from {serverLocation}", MessageStatus.trMedium)
                                 End If
                             Catch bpf As BadPropertiesFileException
                                 gEventProgress.RaiseAnticipatedExceptionFromString("Bad Download File", bpf.Message)
@@ -491,7 +490,7 @@ Module mdlMain
         ' beforehand.
         blnVisioWasAlreadyRunning = gProcessObjects.IsVisioRunning
 
-        gEventProgress.RaiseDisplayProgressMessage("Reading Catalogue File", MessageStatus.trYesPrintYesLog)
+        gEventProgress.RaiseDisplayProgressMessage("Reading Catalogue File", MessageStatus.trMedium)
 
         Try
             'Open Catalogue document for reading
@@ -527,7 +526,7 @@ Module mdlMain
             xnlFiles = xnRoot.SelectNodes(UseVisioXMLNamespace("File"), xnsmNamespaceMgr)
 
             If bolWithRollback Then
-                gEventProgress.RaiseProgressBegin("Generating Maps from XML Catalogue", xnlFiles.Count, MessageStatus.trYesPrintYesLog, True)
+                gEventProgress.RaiseProgressBegin("Generating Maps from XML Catalogue", xnlFiles.Count, MessageStatus.trMedium, True)
             End If
 
             For lngIdx = 0 To xnlFiles.Count - 1
@@ -617,7 +616,7 @@ Module mdlMain
                                 objCollPageNames.Add(strPageName)
                             Next
 
-                            gEventProgress.RaiseDisplayProgressMessage($"Creating Map  '{strCurrentFullPath}'", MessageStatus.trYesPrintYesLog)
+                            gEventProgress.RaiseDisplayProgressMessage($"Creating Map  '{strCurrentFullPath}'", MessageStatus.trMedium)
 
                             ' Each map is created and saved before the next File is read.
                             gProcessObjects.Maps.CreateNewMapWithLTA(strCurrentFullPath, strCatalogueFile, strLookupFullMapName, objCollPageNames)
@@ -626,7 +625,7 @@ Module mdlMain
                             gProcessObjects.SaveUsingVisioNoProgressNoDialogs(strCurrentFullPath, True, True, False)
 
                             If bolWithRollback Then
-                                gEventProgress.RaiseProgressIncrement($"Processed '{strCurrentFullPath}'", MessageStatus.trYesPrintYesLog, Nothing)
+                                gEventProgress.RaiseProgressIncrement($"Processed '{strCurrentFullPath}'", MessageStatus.trMedium, Nothing)
                             End If
 
                         Else
@@ -649,10 +648,10 @@ Module mdlMain
 
         If bolWithRollback Then
             If gEventProgress.Cancelled Then
-                gEventProgress.RaiseProgressEnd("Generate Maps from XML Catalogue cancelled by user.", MessageStatus.trYesPrintYesLog, False)
+                gEventProgress.RaiseProgressEnd("Generate Maps from XML Catalogue cancelled by user.", MessageStatus.trMedium, False)
                 objRollback.RestoreRollback()
             Else
-                gEventProgress.RaiseProgressEnd("Generate Maps from XML Catalogue completed.", MessageStatus.trYesPrintYesLog, False)
+                gEventProgress.RaiseProgressEnd("Generate Maps from XML Catalogue completed.", MessageStatus.trMedium, False)
             End If
             objRollback.TerminateRollbackSession()
         Else
@@ -707,31 +706,31 @@ Module mdlMain
         Try
 
             ' The SCC messages are trace markers raised at trNoPrintNoLog strength.
-            gEventProgress.RaiseDisplayProgressMessage("SCC2", MessageStatus.trNoPrintNoLog)
+            gEventProgress.RaiseDisplayProgressMessage("SCC2", MessageStatus.trHigh)
             strTemplateName = ProcessNavigatorSupport.TemplateFileName
 
-            gEventProgress.RaiseDisplayProgressMessage("SCC3", MessageStatus.trNoPrintNoLog)
+            gEventProgress.RaiseDisplayProgressMessage("SCC3", MessageStatus.trHigh)
             If Not FileSupport.FileExists(strTemplateName) Then
-                gEventProgress.RaiseDisplayProgressMessage("SCC4", MessageStatus.trNoPrintNoLog)
+                gEventProgress.RaiseDisplayProgressMessage("SCC4", MessageStatus.trHigh)
 
                 strTemplateName = objDialog.OpenVisioTemplate("Select the Process Navigator Visio Template File", True, "")
 
-                gEventProgress.RaiseDisplayProgressMessage("SCC5", MessageStatus.trNoPrintNoLog)
+                gEventProgress.RaiseDisplayProgressMessage("SCC5", MessageStatus.trHigh)
                 If strTemplateName <> "" Then
-                    gEventProgress.RaiseDisplayProgressMessage("SCC6", MessageStatus.trNoPrintNoLog)
+                    gEventProgress.RaiseDisplayProgressMessage("SCC6", MessageStatus.trHigh)
 
                     ProcessNavigatorSupport.TemplateFileName = strTemplateName
                 End If
-                gEventProgress.RaiseDisplayProgressMessage("SCC7", MessageStatus.trNoPrintNoLog)
+                gEventProgress.RaiseDisplayProgressMessage("SCC7", MessageStatus.trHigh)
             End If
-            gEventProgress.RaiseDisplayProgressMessage("SCC8", MessageStatus.trNoPrintNoLog)
+            gEventProgress.RaiseDisplayProgressMessage("SCC8", MessageStatus.trHigh)
 
             If strTemplateName <> "" Then
-                gEventProgress.RaiseDisplayProgressMessage("SCC9", MessageStatus.trNoPrintNoLog)
+                gEventProgress.RaiseDisplayProgressMessage("SCC9", MessageStatus.trHigh)
 
                 gProcessObjects.Maps.NewDocInVisio(strTemplateName)
             End If
-            gEventProgress.RaiseDisplayProgressMessage("SCC10", MessageStatus.trNoPrintNoLog)
+            gEventProgress.RaiseDisplayProgressMessage("SCC10", MessageStatus.trHigh)
 
         Catch excpCOMException As COMException
             gEventProgress.RaiseAnticipatedExceptionFromString("Failure starting Visio session. Check Process Navigator is properly installed and working in the Visio environment.", "Visio COM Exception")
@@ -1106,7 +1105,7 @@ Module mdlMain
         For Each elmElement As ElementBase In gProcessObjects.AllElements(False, False)
             If Not elmElement.IsShallow Then
                 'should save point to file directly - i.e. not in memory
-                For Each stpProperty As [Property] In elmElement.Properties
+                For Each stpProperty As Common.ProcessObjects.Property In elmElement.Properties
                     Try
                         objDataReplace.PersistProperty(stpProperty)
                     Catch exCritException As Exception
@@ -1123,7 +1122,7 @@ Module mdlMain
                 lngDirtyCount += 1
             End If
         Next
-        gEventProgress.RaiseProgressBegin("Save In Progress", lngDirtyCount, MessageStatus.trYesPrintYesLog, True)
+        gEventProgress.RaiseProgressBegin("Save In Progress", lngDirtyCount, MessageStatus.trMedium, True)
 
         For Each mapCurrentMap As Map In gProcessObjects.Maps
             If mapCurrentMap.Dirty Then
@@ -1131,7 +1130,7 @@ Module mdlMain
                     'for Visio files
                     If Not gEventProgress.Cancelled Then
                         mapCurrentMap.SaveLoadTimeActions()
-                        gEventProgress.RaiseProgressIncrement($"{FileSupport.GetRelativePathFromMMR(mapCurrentMap.FullPathAndFileName)} saved", MessageStatus.trYesPrintYesLog, " Files")
+                        gEventProgress.RaiseProgressIncrement($"{FileSupport.GetRelativePathFromMMR(mapCurrentMap.FullPathAndFileName)} saved", MessageStatus.trMedium, " Files")
                     End If
                 Catch exCritExcep As Exception
                     gEventProgress.RaiseUnanticipatedException("Failure saving " & FileSupport.GetRelativePathFromMMR(mapCurrentMap.FullPathAndFileName), exCritExcep)
@@ -1139,7 +1138,7 @@ Module mdlMain
             End If
         Next
 
-        gEventProgress.RaiseProgressEnd("Finished Saving Properties", MessageStatus.trYesPrintYesLog, False)
+        gEventProgress.RaiseProgressEnd("Finished Saving Properties", MessageStatus.trMedium, False)
 
     End Sub
 
@@ -1176,7 +1175,7 @@ Module mdlMain
         gProcessObjects.Maps.Delete(objMap.FullPathAndFileName)
 
         'set Map to not loaded
-        objMap.LoadStatus = ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumLoadStatus.trNotLoaded
+        objMap.LoadStatus = ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumLoadStatus.trUnknown
 
         Select Case intAEFunctionality
             Case AssemblyConstants.enumAEFunctionality.trExportToDatabase
@@ -1212,20 +1211,20 @@ Module mdlMain
 
     End Sub
     Private Sub mEventProgress_ProgressCancel(ByVal strInformation As String) Handles mEventProgressSink.ProgressCancel, mProcessObjectsEventProgressSink.ProgressCancel
-        mEventProgressSink_ProgressDisplayMessage(strInformation, MessageStatus.trYesPrintYesLog)
+        mEventProgressSink_ProgressDisplayMessage(strInformation, MessageStatus.trMedium)
     End Sub
     ''' <summary>
     ''' Begin, cancel, end, increment and exception events all funnel into this handler, so it alone
     ''' writes the progress log.
     ''' </summary>
-    Private Sub mEventProgressSink_ProgressDisplayMessage(ByVal strInformation As String, Optional ByVal enumMessageStrength As MessageStatus = MessageStatus.trYesPrintYesLog) Handles mEventProgressSink.ProgressDisplayMessage, mProcessObjectsEventProgressSink.ProgressDisplayMessage
+    Private Sub mEventProgressSink_ProgressDisplayMessage(ByVal strInformation As String, Optional ByVal enumMessageStrength As MessageStatus = MessageStatus.trMedium) Handles mEventProgressSink.ProgressDisplayMessage, mProcessObjectsEventProgressSink.ProgressDisplayMessage
 
         ' Static keeps the registry value across calls. 0 marks it as not yet read, so a stored
         ' value of 0 is read again on every call.
         Static lngLogginStrength As MessageStatus
 
         If lngLogginStrength = CType(0, MessageStatus) Then
-            lngLogginStrength = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", CType(MessageStatus.trYesPrintYesLog, Object)), ProcessNavigatorConstants.MessageStatus)
+            lngLogginStrength = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", CType(MessageStatus.trMedium, Object)), ProcessNavigatorConstants.MessageStatus)
         End If
 
         If ProcessNavigatorSupport.mblnProgressLog Then
@@ -1502,12 +1501,12 @@ Module mdlMain
         strIncludeString = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "SetScopeByInclude", ""), String)
 
         Select Case ProcessNavigatorSupport.RunMode
-            Case enumRunMode.trRunModeUserInteractive, enumRunMode.trRunModeTaskExecution
+            Case enumRunMode.trNormal, enumRunMode.trUnattended
 
                 'this line updates the progress bar and user text when run interactively (i.e. form timer kicks in)
                 gfrmMainMDI.CheckAndAddAllMaps(strExcludeString, strIncludeString, frmMain.ProcessObjectsLoadOptions.LoadMaps Or frmMain.ProcessObjectsLoadOptions.LoadProcessHierarchies Or frmMain.ProcessObjectsLoadOptions.LoadE2EDiagrams Or frmMain.ProcessObjectsLoadOptions.LoadPlanningCharts)
 
-            Case enumRunMode.trRunModeNonUserInteractive
+            Case enumRunMode.trWindowsNonUserInteractive
 
                 LoadDocumentsNonUserInteractive(ProcessNavigatorSupport.MultiMapRoot(True), strExcludeString, strIncludeString)
 
@@ -1525,11 +1524,11 @@ Module mdlMain
         strIncludeString = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "SetScopeByInclude", ""), String)
 
         Select Case ProcessNavigatorSupport.RunMode
-            Case enumRunMode.trRunModeUserInteractive, enumRunMode.trRunModeTaskExecution
+            Case enumRunMode.trNormal, enumRunMode.trUnattended
 
                 gfrmMainMDI.CheckAndAddAllMaps(strExcludeString, strIncludeString, frmMain.ProcessObjectsLoadOptions.LoadMaps Or frmMain.ProcessObjectsLoadOptions.LoadProcessHierarchies Or frmMain.ProcessObjectsLoadOptions.LoadE2EDiagrams Or frmMain.ProcessObjectsLoadOptions.LoadPlanningCharts)
 
-            Case enumRunMode.trRunModeNonUserInteractive
+            Case enumRunMode.trWindowsNonUserInteractive
 
                 If AddFile(strFile, strExcludeString, strIncludeString) Then
                     ProcessObjectsAddDocument(strFile)
@@ -1546,7 +1545,7 @@ Module mdlMain
     ''' <remarks></remarks>
     Friend Sub RemoveDocument(ByVal strFile As String)
 
-        If ProcessNavigatorSupport.RunMode = enumRunMode.trRunModeNonUserInteractive Then
+        If ProcessNavigatorSupport.RunMode = enumRunMode.trWindowsNonUserInteractive Then
             ProcessObjectsRemoveDocument(strFile)
         End If
         'do nothing in the other modes - the form will handle the removal from application
@@ -1607,7 +1606,7 @@ Module mdlMain
     ''' </summary>
     Private Sub LoadDocumentsNonUserInteractive(ByVal strFolder As String, ByVal strExcludeString As String, ByVal strIncludeString As String)
 
-        gEventProgress.RaiseDisplayProgressMessage($"Loading files from {strFolder}...", MessageStatus.trNoPrintNoLog)
+        gEventProgress.RaiseDisplayProgressMessage($"Loading files from {strFolder}...", MessageStatus.trHigh)
 
         Try
 
@@ -1677,13 +1676,13 @@ Module mdlMain
                                  Sub(fullPathAndFileName As String)
                                      PNDocType = gProcessObjects.GetPNDocumentType(fullPathAndFileName)
                                      Select Case PNDocType
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeMap
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trMap
                                              gProcessObjects.Maps.Add(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeProcessHierarchy
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
                                              gProcessObjects.ProcessHierarchies.Add(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypePlanningChart
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                                              gProcessObjects.PlanningCharts.Add(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeE2EDiagram
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                                              gProcessObjects.E2EDiagrams.Add(fullPathAndFileName)
                                      End Select
 
@@ -1708,13 +1707,13 @@ Module mdlMain
                                  Sub(fullPathAndFileName As String)
                                      PNDocType = gProcessObjects.GetPNDocumentType(fullPathAndFileName)
                                      Select Case PNDocType
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeMap
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trMap
                                              gProcessObjects.Maps.Delete(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeProcessHierarchy
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
                                              gProcessObjects.ProcessHierarchies.Delete(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypePlanningChart
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                                              gProcessObjects.PlanningCharts.Delete(fullPathAndFileName)
-                                         Case ProcessNavigatorConstants.enumPNDocumentType.trPNDocumentTypeE2EDiagram
+                                         Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                                              gProcessObjects.E2EDiagrams.Delete(fullPathAndFileName)
                                      End Select
                                  End Sub)
@@ -1733,11 +1732,11 @@ Module mdlMain
             ' ArgumentException is reported only in non-interactive mode and passes silently in
             ' the other modes.
             Select Case ProcessNavigatorSupport.RunMode
-                Case enumRunMode.trRunModeTaskExecution
+                Case enumRunMode.trUnattended
 
-                Case enumRunMode.trRunModeUserInteractive
+                Case enumRunMode.trNormal
 
-                Case enumRunMode.trRunModeNonUserInteractive
+                Case enumRunMode.trWindowsNonUserInteractive
                     gEventProgress.RaiseAnticipatedExceptionFromString("Cannot load " & fullPathAndFileName & ".", "File name invalid.")
             End Select
 
@@ -1761,7 +1760,7 @@ Module mdlMain
     ''' <param name="strTarget"></param>
     Public Sub HandleCopyFileCopyingFileEvent(ByVal strSource As String, ByVal strTarget As String)
         ' Both paths are shown relative to the multi-map root.
-        gEventProgress.RaiseDisplayProgressMessage("Copying " & FileSupport.GetRelativePathFromMMR(strSource) & " to " & FileSupport.GetRelativePathFromMMR(strTarget), MessageStatus.trYesPrintYesLog)
+        gEventProgress.RaiseDisplayProgressMessage("Copying " & FileSupport.GetRelativePathFromMMR(strSource) & " to " & FileSupport.GetRelativePathFromMMR(strTarget), MessageStatus.trMedium)
     End Sub
 
     ''' <summary>

@@ -76,7 +76,7 @@ Public Class frmConfigure
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
 
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.tnIDEFLayout, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trConfigureHelp, True)
 
     End Sub
 
@@ -130,9 +130,9 @@ Public Class frmConfigure
             If optAdditionalInfoIDLevel.Checked = True Then
                 ' If neither radio button is checked, ActivityAdditionalInfo keeps its current
                 ' value. The maps below are still refreshed with it.
-                ProcessNavigatorSupport.ActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trActivityAdditionalInfoIDLevel
+                ProcessNavigatorSupport.ActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trIDAndLevel
             ElseIf optAdditionalInfoResponsibility.Checked = True Then
-                ProcessNavigatorSupport.ActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trActivityAdditionalInfoResponsibility
+                ProcessNavigatorSupport.ActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trInfoBox
             End If
 
             'Ensure that the change is updated 
@@ -476,9 +476,9 @@ Public Class frmConfigure
         Select Case ProcessNavigatorSupport.ActivityAdditionalInfo
             ' If the stored value matches neither case, no radio button is selected.
             ' mblnAdditionalInfoChanged then stays False until the user picks one.
-            Case ProcessNavigatorConstants.enumActivityAdditionalInfo.trActivityAdditionalInfoIDLevel
+            Case ProcessNavigatorConstants.enumActivityAdditionalInfo.trIDAndLevel
                 optAdditionalInfoIDLevel.Checked = True
-            Case ProcessNavigatorConstants.enumActivityAdditionalInfo.trActivityAdditionalInfoResponsibility
+            Case ProcessNavigatorConstants.enumActivityAdditionalInfo.trInfoBox
                 optAdditionalInfoResponsibility.Checked = True
         End Select
         ' Cleared after the radio button is set, because setting Checked fires CheckedChanged.
@@ -770,17 +770,17 @@ Public Class frmConfigure
                 Case enumValidation.trFileDoesNotExist
 
                     gEventProgress.ReportEvent("The Properties file you have selected does not exist. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trFileNotReadable
 
                     gEventProgress.ReportEvent("The Properties file you have selected is not readable. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trIncorrectExtension
 
                     gEventProgress.ReportEvent("The Properties file you have selected does not have an XML extension. " & _
-                        "Please specify an XML file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please specify an XML file.", ProcessNavigatorConstants.enumMessageType.trException)
 
             End Select
 
@@ -810,7 +810,7 @@ Public Class frmConfigure
             ' For Visio 2013 and later only VSTX or VSTM pass. Older versions accept only VTX. For
             ' example, a .vtx template is rejected on 2013 with "does not have a VSTX or VSTM
             ' extension".
-            If VisioSupport.GetRegisteredVisioVersion() >= ProcessNavigatorConstants.enumVisioVersions.Visio2013 Then
+            If VisioSupport.GetRegisteredVisioVersion() >= VisioSupport.enumVisioVersion.trVisio2013 Then
                 reqExtension = "VSTX or VSTM"
                 If strExtension = "VSTX" OrElse strExtension = "VSTM" Then
                     OK = True
@@ -879,17 +879,17 @@ Public Class frmConfigure
                 Case enumValidation.trFileDoesNotExist
 
                     gEventProgress.ReportEvent("The Template file you have selected does not exist. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trFileNotReadable
 
                     gEventProgress.ReportEvent("The Template file you have selected is not readable. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trIncorrectExtension
 
                     gEventProgress.ReportEvent(String.Format("The Template file you have selected does not have a {0} extension. " & _
-                        "Please specify a {0} file.", reqExtension), ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please specify a {0} file.", reqExtension), ProcessNavigatorConstants.enumMessageType.trException)
 
             End Select
 
@@ -970,17 +970,17 @@ Public Class frmConfigure
                 Case enumValidation.trFileDoesNotExist
 
                     gEventProgress.ReportEvent("The Stencil file you have selected does not exist. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trFileNotReadable
 
                     gEventProgress.ReportEvent("The Stencil file you have selected is not readable. " & _
-                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
 
                 Case enumValidation.trIncorrectExtension
 
                     gEventProgress.ReportEvent("The Stencil file you have selected does not have a VSS or VSSX extension. " & _
-                        "Please specify a VSS or VSSX file.", ProcessNavigatorConstants.enumMessageType.trAnticipatedError)
+                        "Please specify a VSS or VSSX file.", ProcessNavigatorConstants.enumMessageType.trException)
 
             End Select
 

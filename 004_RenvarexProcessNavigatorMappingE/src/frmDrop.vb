@@ -38,43 +38,43 @@ Friend Class frmDrop
         ' The title becomes "New " plus the kind, e.g. "New Decision".
         Dim strText As String = "New "
         Select Case lngElementType
-            Case ProcessNavigatorConstants.StencilMaster.smActivity
+            Case ProcessNavigatorConstants.StencilMaster.etActivity
                 strText = strText & "Activity"
                 ' Both placeholders are filled per type so the shared help sentence reads
                 ' naturally, e.g. "Activities" in the first and "Activity" in the second.
                 strElementType = Replace("You can learn more about %PLURALELEMENTS by clicking the Help button below." & vbNewLine & vbNewLine & "You can conveniently add the name of the %SINGLEELEMENT by typing it in the Name field below.", "%PLURALELEMENTS", "Activities")
                 strElementType = Replace(strElementType, "%SINGLEELEMENT", "Activity")
                 strDescription = "Activities are things you do. They use and produce Deliverables." & vbNewLine & vbNewLine & strElementType
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpActivity
-            Case ProcessNavigatorConstants.StencilMaster.smDecision
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trActivityHelp
+            Case ProcessNavigatorConstants.StencilMaster.etDecision
                 strText = strText & "Decision"
                 strElementType = Replace("You can learn more about %PLURALELEMENTS by clicking the Help button below." & vbNewLine & vbNewLine & "You can conveniently add the name of the %SINGLEELEMENT by typing it in the Name field below.", "%PLURALELEMENTS", "Decisions")
                 strElementType = Replace(strElementType, "%SINGLEELEMENT", "Decision")
                 strDescription = "Decisions are things you do. Decisions are special types of Activity where only one of the outputs is produced." & vbNewLine & vbNewLine & strElementType
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpDecision
-            Case ProcessNavigatorConstants.StencilMaster.smInternalDeliverable
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trDecisionHelp
+            Case ProcessNavigatorConstants.StencilMaster.etInternalDeliverable
                 strText = strText & "Internal Deliverable"
                 strElementType = Replace("You can learn more about %PLURALELEMENTS by clicking the Help button below." & vbNewLine & vbNewLine & "You can conveniently add the name of the %SINGLEELEMENT by typing it in the Name field below.", "%PLURALELEMENTS", "Deliverables")
                 strElementType = Replace(strElementType, "%SINGLEELEMENT", "Deliverable")
                 strDescription = "Deliverables are things you produce or use. Internal Deliverables are produced or consumed within the company." & vbNewLine & vbNewLine & strElementType
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpInternalDeliverable
-            Case ProcessNavigatorConstants.StencilMaster.smExternalDeliverable
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trDeliverableHelp
+            Case ProcessNavigatorConstants.StencilMaster.etExternalDeliverable
                 strText = strText & "External Deliverable"
                 strElementType = Replace("You can learn more about %PLURALELEMENTS by clicking the Help button below." & vbNewLine & vbNewLine & "You can conveniently add the name of the %SINGLEELEMENT by typing it in the Name field below.", "%PLURALELEMENTS", "Deliverables")
                 strElementType = Replace(strElementType, "%SINGLEELEMENT", "Deliverable")
                 strDescription = "Deliverables are things you produce or use. External Deliverables are produced or consumed outside of the company." & vbNewLine & vbNewLine & strElementType
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpInternalDeliverable
-            Case ProcessNavigatorConstants.StencilMaster.smConnector
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trDeliverableHelp
+            Case ProcessNavigatorConstants.StencilMaster.etConnector
                 strText = strText & "Connector"
                 ' Connectors take no name, so the sentence about the Name field is left out.
                 strDescription = "A Connector is used to show a flow from one shape to another. You can connect two shapes by connecting either end of the connector to a connection point on a shape." & vbNewLine & vbNewLine & "You can learn more about Connectors by clicking the Help button below."
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpConnector
-            Case ProcessNavigatorConstants.StencilMaster.smNode
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trConnectorHelp
+            Case ProcessNavigatorConstants.StencilMaster.etNode
                 strText = strText & "Node"
                 strElementType = Replace("You can learn more about %PLURALELEMENTS by clicking the Help button below." & vbNewLine & vbNewLine & "You can conveniently add the name of the %SINGLEELEMENT by typing it in the Name field below.", "%PLURALELEMENTS", "Nodes")
                 strElementType = Replace(strElementType, "%SINGLEELEMENT", "Node")
                 strDescription = "Nodes are logically equivalent to Activities. They are used as containers for expanded views of their associated Activities." & vbNewLine & vbNewLine & strElementType
-                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.wpNodes
+                mlngHelpContextID = ProcessNavigatorConstants.enumWebPage.trNodeHelp
         End Select
         Me.Text = strText
         lblDescription.Text = strDescription
@@ -82,7 +82,7 @@ Friend Class frmDrop
         ' 272. Other named types get 96 with the row at 286. The buttons sit 32 below the name row
         ' (304 and 318). Connector hides the name row and lifts the buttons to 262.
         Select Case lngElementType
-            Case ProcessNavigatorConstants.StencilMaster.smActivity
+            Case ProcessNavigatorConstants.StencilMaster.etActivity
                 Me.Height = 373
                 lblDescription.Height = 85
                 lblName.Top = 272
@@ -90,7 +90,7 @@ Friend Class frmDrop
                 cmdOK.Top = 304
                 cmdHelp.Top = 304
                 chkDontShow.Top = 304
-            Case ProcessNavigatorConstants.StencilMaster.smConnector
+            Case ProcessNavigatorConstants.StencilMaster.etConnector
                 Me.Height = 331
                 txtName.Visible = False
                 lblName.Visible = False
@@ -122,17 +122,17 @@ Friend Class frmDrop
         ' one kind only.
         If chkDontShow.CheckState = System.Windows.Forms.CheckState.Checked Then
             Select Case mlngElementType
-                Case ProcessNavigatorConstants.StencilMaster.smActivity
+                Case ProcessNavigatorConstants.StencilMaster.etActivity
                     strValue = "Show on Activity"
-                Case ProcessNavigatorConstants.StencilMaster.smDecision
+                Case ProcessNavigatorConstants.StencilMaster.etDecision
                     strValue = "Show on Decision"
-                Case ProcessNavigatorConstants.StencilMaster.smInternalDeliverable
+                Case ProcessNavigatorConstants.StencilMaster.etInternalDeliverable
                     strValue = "Show on IntDeliverable"
-                Case ProcessNavigatorConstants.StencilMaster.smExternalDeliverable
+                Case ProcessNavigatorConstants.StencilMaster.etExternalDeliverable
                     strValue = "Show on ExtDeliverable"
-                Case ProcessNavigatorConstants.StencilMaster.smConnector
+                Case ProcessNavigatorConstants.StencilMaster.etConnector
                     strValue = "Show on Connector"
-                Case ProcessNavigatorConstants.StencilMaster.smNode
+                Case ProcessNavigatorConstants.StencilMaster.etNode
                     strValue = "Show on Node"
             End Select
             RegistryInterface.WriteValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", strValue, False)
@@ -140,7 +140,7 @@ Friend Class frmDrop
 
 
         ' Connectors have no name field, so their element is never renamed.
-        If Not (mlngElementType = ProcessNavigatorConstants.StencilMaster.smConnector) Then
+        If Not (mlngElementType = ProcessNavigatorConstants.StencilMaster.etConnector) Then
             If bChange_Name Then
                 mobjElement.Name = txtName.Text
             End If
@@ -153,7 +153,7 @@ Friend Class frmDrop
         ' so later activations don't overwrite what the user typed.
         Static bDone As Boolean
         If Not bDone Then
-            If Not (mlngElementType = ProcessNavigatorConstants.StencilMaster.smConnector) Then
+            If Not (mlngElementType = ProcessNavigatorConstants.StencilMaster.etConnector) Then
                 ' Assigning Text raises TextChanged, which sets bChange_Name.
                 txtName.Text = mobjElement.Name
                 ' Selecting the whole name lets typing replace it at once.
@@ -179,18 +179,18 @@ Friend Class frmDrop
         ' A new manager is built on each call from App.ResourceBaseName.
         Dim temp_ResourceManager As New System.Resources.ResourceManager(App.ResourceBaseName, System.Reflection.Assembly.GetExecutingAssembly)
         Select Case intElementType
-            Case ProcessNavigatorConstants.StencilMaster.smActivity
+            Case ProcessNavigatorConstants.StencilMaster.etActivity
                 ' GetObject returns Nothing when the name is absent, leaving the picture empty.
                 bmpReturn = temp_ResourceManager.GetObject("DropImageActivity")
-            Case ProcessNavigatorConstants.StencilMaster.smConnector
+            Case ProcessNavigatorConstants.StencilMaster.etConnector
                 bmpReturn = temp_ResourceManager.GetObject("DropImageConnector")
-            Case ProcessNavigatorConstants.StencilMaster.smDecision
+            Case ProcessNavigatorConstants.StencilMaster.etDecision
                 bmpReturn = temp_ResourceManager.GetObject("DropImageDecision")
-            Case ProcessNavigatorConstants.StencilMaster.smExternalDeliverable
+            Case ProcessNavigatorConstants.StencilMaster.etExternalDeliverable
                 bmpReturn = temp_ResourceManager.GetObject("DropImageExternalDeliverable")
-            Case ProcessNavigatorConstants.StencilMaster.smInternalDeliverable
+            Case ProcessNavigatorConstants.StencilMaster.etInternalDeliverable
                 bmpReturn = temp_ResourceManager.GetObject("DropImageInternalDeliverable")
-            Case ProcessNavigatorConstants.StencilMaster.smNode
+            Case ProcessNavigatorConstants.StencilMaster.etNode
                 bmpReturn = temp_ResourceManager.GetObject("DropImageNode")
             ' Unknown types get no image.
             Case Else

@@ -27,7 +27,7 @@ Friend Class frmMultiple
 
 #Region "Form Level Events"
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        Call OpenWebPage(enumWebPage.HTM_ProcessGroups, True)
+        Call OpenWebPage(enumWebPage.trConnectorHelp, True)
     End Sub
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click

@@ -122,7 +122,7 @@ Public Class frmPositionalOverride
             Try
                 dblXPos = CType(txtXPos.Text, Double)
             Catch ex As InvalidCastException
-                gEventProgress.ReportEvent("The specified horizontal position/offset is not numeric. Please enter a numeric value.", ProcessNavigatorConstants.enumMessageType.msgError)
+                gEventProgress.ReportEvent("The specified horizontal position/offset is not numeric. Please enter a numeric value.", ProcessNavigatorConstants.enumMessageType.trException)
                 txtXPos.Focus()
                 OKToProceed = False
             Catch ex As Exception
@@ -137,7 +137,7 @@ Public Class frmPositionalOverride
                 Try
                     dblYPos = CType(txtYPos.Text, Double)
                 Catch ex As InvalidCastException
-                    gEventProgress.ReportEvent("The specified vertical position/offset is not numeric. Please enter a numeric value.", ProcessNavigatorConstants.enumMessageType.msgError)
+                    gEventProgress.ReportEvent("The specified vertical position/offset is not numeric. Please enter a numeric value.", ProcessNavigatorConstants.enumMessageType.trException)
                     txtYPos.Focus()
                     OKToProceed = False
                 Catch ex As Exception
@@ -223,6 +223,6 @@ Public Class frmPositionalOverride
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
-        Call ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.pgElementPositionOverrides, True)
+        Call ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trPositionalOverride, True)
     End Sub
 End Class

@@ -27,7 +27,7 @@ Friend Class frmRightSide
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
 
-        OpenWebPage(enumWebPage.ProcessNavigator2013, True)
+        OpenWebPage(enumWebPage.trConnectorHelp, True)
 
     End Sub
 

@@ -48,7 +48,7 @@ Public Class trInterface
         Dim frmMyForm As New frmDrop(lngElementType)
         Dim blnDisplay As Boolean = False
         Select Case lngElementType
-            Case StencilMaster.stenLayouts
+            Case StencilMaster.etConnector
                 blnDisplay = True
             Case Else
                 If objElement IsNot Nothing Then

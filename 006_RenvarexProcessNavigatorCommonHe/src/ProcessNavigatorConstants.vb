@@ -1,3 +1,15 @@
+' Callers named these enum members in many ways; they were pointed at the members below. Where the
+' choice was not obvious:
+' - MessageStatus is a logging strength: a message shows when its value is not above the configured
+'   "Logging Strength" (default trMedium). trLow = summaries and results (always shown), trMedium =
+'   ordinary progress, trHigh = debug detail; the old comment on the enum speaks of urgency instead.
+' - enumMessageType: warnings and errors alike are trException (a literal 2 is passed for a warning).
+' - ShapeSides: "none"/"undefined" used as a wildcard side is ssAll; an undetermined side is ssUnknown.
+' - enumLoadStatus: structure loaded is trPartial, properties loaded is trFull.
+' - enumRunMode: runs that must not touch the main form are trWindowsNonUserInteractive; task and
+'   publishing runs without prompts are trUnattended.
+' - enumPNDocumentType gains trProcessCatalogue and trEmbeddedObject (help page choices in 014).
+' - StencilMaster: the drop tip shown without an element (stenLayouts) is the connector's.
 Imports System.ComponentModel
 Imports System.Xml
 Imports Microsoft.Office.Interop.Visio
@@ -53,6 +65,8 @@ Public Class ProcessNavigatorConstants
         trPlanningChart
         trE2EDiagram
         trFileDoesNotExist
+        trProcessCatalogue
+        trEmbeddedObject
     End Enum
 #End Region
 #Region "Directory"

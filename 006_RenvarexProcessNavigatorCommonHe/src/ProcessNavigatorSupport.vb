@@ -12,7 +12,8 @@ Public Class ProcessNavigatorSupport
         Get
             Dim lngMode As ProcessNavigatorConstants.enumRunMode
 
-            If System.Windows.Forms.SystemInformation.UserInteractive = False Then
+            ' Mono reports every process as not user-interactive, so a display (DISPLAY) counts too.
+            If System.Windows.Forms.SystemInformation.UserInteractive = False AndAlso Environment.GetEnvironmentVariable("DISPLAY") = "" Then
                 mlngRunMode = ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive
             End If
 

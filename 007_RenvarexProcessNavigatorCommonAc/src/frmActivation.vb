@@ -170,7 +170,7 @@ Public Class frmActivation
     End Sub
 
     Private Sub cmdHelp_Click(sender As System.Object, e As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.HelpActivation, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trPNActivation, True)
     End Sub
 
 #End Region

@@ -18,7 +18,7 @@ Public Class frmNewActivation
 
         'Check that Text has been entered
         If txtActivationCode.Text Is Nothing Or txtActivationCode.Text.Trim.Length < 2 Then
-            mEventProgress.ReportEvent("Please enter a valid Activation Code", ProcessNavigatorConstants.enumMessageType.trWarning)
+            mEventProgress.ReportEvent("Please enter a valid Activation Code", ProcessNavigatorConstants.enumMessageType.trException)
             Exit Sub
         End If
 
@@ -76,7 +76,7 @@ Public Class frmNewActivation
             ActivationManager.Activation = objActivationInfo
             Me.Close()
         Else
-            mEventProgress.ReportEvent("The Activation Code is not valid", ProcessNavigatorConstants.enumMessageType.trWarning)
+            mEventProgress.ReportEvent("The Activation Code is not valid", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
     End Sub

@@ -28,13 +28,13 @@ Module mdlProcessModeller
         ' Both drill routines stop with an error message if there is no parent map or no element.
         If gobjParentMap Is Nothing Then
             gEventProgress.ReportEvent("An attempt to reference the ParentMap has failed. " & _
-                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.emsgError)
+                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
             Exit Sub
         End If
 
         If objActivity Is Nothing Then
             gEventProgress.ReportEvent("An attempt to reference the Activity has failed. " & _
-                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.emsgError)
+                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
             Exit Sub
         End If
 
@@ -43,12 +43,12 @@ Module mdlProcessModeller
         ' An empty FollowHyperlink value counts as False. Any value that CBool reads as True
         ' switches the activity to drilling down within the current map. The property is deleted
         ' straight after, so this conversion runs only once per activity.
-        If CBool(IIf(tmpHyperlinkAddress = String.Empty, 0, tmpHyperlinkAddress)) Then objActivity.Properties("DrillDownBehaviour").Value = CStr(CInt(ElementBase.enumDrillDownBehaviour.eddbDrillDownWithinCurrentMap))
+        If CBool(IIf(tmpHyperlinkAddress = String.Empty, 0, tmpHyperlinkAddress)) Then objActivity.Properties("DrillDownBehaviour").Value = CStr(CInt(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink))
         objActivity.Properties.DeleteProperty("FollowHyperlink")
 
         intDrillDownBehaviour = objActivity.DrillDownBehaviour
 
-        If intDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.eddbDrillDownWithinCurrentMap Then
+        If intDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink Then
             ' The hyperlink is followed only if the address or sub-address has non-blank text.
             ' Otherwise nothing happens.
             If Trim(objActivity.HyperlinkAddress) <> "" Or _
@@ -56,9 +56,9 @@ Module mdlProcessModeller
                 objActivity.FollowHyperlink()
             End If
 
-        ElseIf intDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.eddbDrillDownExternal And objActivity.ParentMap.ExistsOnDisk = False Then
+        ElseIf intDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.trDrillDownExternal And objActivity.ParentMap.ExistsOnDisk = False Then
             gEventProgress.ReportEvent("The current document is not saved. You must first save this document before you can Drill-Down External. " & _
-                "Please save this file and try again.", enumMessageType.emsgError)
+                "Please save this file and try again.", enumMessageType.trException)
 
         Else
             ' //  Call the Activity's Drill-Down method
@@ -80,7 +80,7 @@ Module mdlProcessModeller
             ' deliverables are added.
             If outputNode Is Nothing Then
                 gEventProgress.ReportEvent("An attempt to reference the Node for " & objActivity.Name & " has failed. " & _
-                                                    "Please check that Process Navigator is correctly installed and try again.", enumMessageType.emsgError)
+                                                    "Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
                 Exit Sub
             End If
 
@@ -161,13 +161,13 @@ Module mdlProcessModeller
 
         If gobjParentMap Is Nothing Then
             gEventProgress.ReportEvent("An attempt to reference the Parent Map has failed. " & _
-                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.emsgError)
+                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
             Exit Sub
         End If
 
         If objDeliverable Is Nothing Then
             gEventProgress.ReportEvent("An attempt to reference the Deliverable has failed. " & _
-                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.emsgError)
+                "Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
             Exit Sub
         End If
 
@@ -176,15 +176,15 @@ Module mdlProcessModeller
             Dim eDrillDownBehaviour As ElementBase.enumDrillDownBehaviour
             eDrillDownBehaviour = .DrillDownBehaviour
 
-            If eDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.eddbDrillDownWithinCurrentMap Then
+            If eDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink Then
                 If Trim(.HyperlinkAddress) <> "" Or _
                     Trim(.HyperlinkSubAddress) <> "" Then
                     .FollowHyperlink()
                 End If
 
-            ElseIf eDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.eddbDrillDownExternal And .ParentMap.ExistsOnDisk = False Then
+            ElseIf eDrillDownBehaviour = ElementBase.enumDrillDownBehaviour.trDrillDownExternal And .ParentMap.ExistsOnDisk = False Then
                 gEventProgress.ReportEvent("The current document is not saved. You must first save this document before you can Drill-Down External. " & _
-                    "Please save this file and try again.", enumMessageType.emsgError)
+                    "Please save this file and try again.", enumMessageType.trException)
 
             Else
                 .DrillDown()

@@ -262,10 +262,10 @@ Public Class Activity
         ConnectInput(objDeliverable, _
                      strConnectorStyle:="Dynamic Connector", _
                      strConnectorText:=String.Empty, _
-                     intSourceEdge:=ShapeSides.ShapeRight, _
+                     intSourceEdge:=ShapeSides.ssRight, _
                      intSourcePinPoint:=1, _
                      intSourceNumberOfPinPoints:=1, _
-                     intTargetEdge:=ShapeSides.ShapeTop, _
+                     intTargetEdge:=ShapeSides.sstop, _
                      intTargetPinPoint:=1, _
                      intTargetNumberOfPinPoints:=1)
 
@@ -278,10 +278,10 @@ Public Class Activity
         ConnectInput(objDeliverable, _
                      strConnectorStyle:="Dynamic Connector", _
                      strConnectorText:=String.Empty, _
-                     intSourceEdge:=ShapeSides.ShapeRight, _
+                     intSourceEdge:=ShapeSides.ssRight, _
                      intSourcePinPoint:=1, _
                      intSourceNumberOfPinPoints:=1, _
-                     intTargetEdge:=ShapeSides.ShapeBottom, _
+                     intTargetEdge:=ShapeSides.ssBottom, _
                      intTargetPinPoint:=1, _
                      intTargetNumberOfPinPoints:=1)
 
@@ -304,10 +304,10 @@ Public Class Activity
         ConnectInput(objVariableConXPointElement, _
                      strConnectorStyle:="Dynamic Connector", _
                      strConnectorText:=String.Empty, _
-                     intSourceEdge:=ShapeSides.ShapeRight, _
+                     intSourceEdge:=ShapeSides.ssRight, _
                      intSourcePinPoint:=1, _
                      intSourceNumberOfPinPoints:=1, _
-                     intTargetEdge:=ShapeSides.ShapeLeft, _
+                     intTargetEdge:=ShapeSides.ssLeft, _
                      intTargetPinPoint:=1, _
                      intTargetNumberOfPinPoints:=1)
     End Sub
@@ -342,10 +342,10 @@ Public Class Activity
         ConnectOutput(objVariableConXPointElement, _
                       strConnectorStyle:="Dynamic Connector", _
                       strConnectorText:=String.Empty, _
-                      intSourceEdge:=ShapeSides.ShapeRight, _
+                      intSourceEdge:=ShapeSides.ssRight, _
                       intSourcePinPoint:=1, _
                       intSourceNumberOfPinPoints:=1, _
-                      intTargetEdge:=ShapeSides.ShapeLeft, _
+                      intTargetEdge:=ShapeSides.ssLeft, _
                       intTargetPinPoint:=1, _
                       intTargetNumberOfPinPoints:=1)
 
@@ -375,42 +375,42 @@ Public Class Activity
         'Sub Description:-
         'This sub disconnects input connections from objDeliverable
 
-        DisconnectShape(objDeliverable, ConnectionDirection.InputToOutput, ShapeSides.ShapeNone, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Input, ShapeSides.ssAll, True)
 
     End Sub
 
     Public Sub DisconnectIDEFInput(ByVal objDeliverable As Deliverable)
         'Sub Description:-
         'This sub disconnects input connections from objDeliverable (an IDEF Input)
-        DisconnectShape(objDeliverable, ConnectionDirection.InputToOutput, ShapeSides.ShapeLeft, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Input, ShapeSides.ssLeft, True)
     End Sub
 
     Public Sub DisconnectIDEFControl(ByRef objDeliverable As Deliverable)
         'Sub Description:-
         'This sub disconnects input connections from objDeliverable (an IDEF Control)
-        DisconnectShape(objDeliverable, ConnectionDirection.InputToOutput, ShapeSides.ShapeTop, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Input, ShapeSides.sstop, True)
     End Sub
 
     Public Sub DisconnectIDEFMechanism(ByRef objDeliverable As Deliverable)
         'Sub Description:-
         'This sub disconnects input connections from objDeliverable (an IDEF Mechanism)
-        DisconnectShape(objDeliverable, ConnectionDirection.InputToOutput, ShapeSides.ShapeBottom, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Input, ShapeSides.ssBottom, True)
     End Sub
 
     Public Sub DisconnectOutput(ByRef objDeliverable As Deliverable)
         'Sub Description:-
         'This sub disconnects output connections to objDeliverable
-        DisconnectShape(objDeliverable, ConnectionDirection.OutputToInput, ShapeSides.ShapeNone, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Output, ShapeSides.ssAll, True)
     End Sub
 
 
     Public Sub DisconnectRightSideInput(ByRef objDeliverable As Deliverable)
         'Sub Description:-
         'This sub disconnects input connections from objDeliverable (a Right Side Input)
-        DisconnectShape(objDeliverable, ConnectionDirection.InputToOutput, ShapeSides.ShapeRight, True)
+        DisconnectShape(objDeliverable, ConnectionDirection.Input, ShapeSides.ssRight, True)
     End Sub
 
-    Private Sub DisconnectShape(ByVal target As ShapeBase, Optional ByVal direction As ConnectionDirection? = Nothing, Optional ByVal side As ShapeSides = ShapeSides.ShapeNone, Optional ByVal deselectAll As Boolean = True)
+    Private Sub DisconnectShape(ByVal target As ShapeBase, Optional ByVal direction As ConnectionDirection? = Nothing, Optional ByVal side As ShapeSides = ShapeSides.ssAll, Optional ByVal deselectAll As Boolean = True)
         Dim objConnect As Visio.Connect = Nothing
         Dim objDestinationConnect As Visio.Connect = Nothing
         Dim objDestinationShape As Visio.Shape = Nothing
@@ -429,12 +429,12 @@ Public Class Activity
             objConnect = objFromConnects.Item(intLoop)
             ' When direction is Nothing, both nullable comparisons yield Nothing and the If treats
             ' that as False. No connector is then removed, and only the deselect below runs.
-            If (direction = ConnectionDirection.OutputToInput AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom9)) _
-                        OrElse (direction = ConnectionDirection.InputToOutput AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom12)) Then
+            If (direction = ConnectionDirection.Output AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom9)) _
+                        OrElse (direction = ConnectionDirection.Input AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom12)) Then
                 ' For a glue to a connection point, ToPart is 100 plus the row index, so
                 ' subtracting 100 gives the row GetShapeSide expects; for example, ToPart 103 is
                 ' row 3. ShapeNone skips the side test and accepts any side.
-                If side = ShapeSides.ShapeNone OrElse Me.GetShapeSide(objConnect.ToPart - 100) = side Then
+                If side = ShapeSides.ssAll OrElse Me.GetShapeSide(objConnect.ToPart - 100) = side Then
 
                     'Get the parent shape of the Connect object
                     objShape = objConnect.FromSheet
@@ -899,7 +899,7 @@ SearchMapForNode:
             ' A map holding more than 2000 pages gets no new node page: the error is reported and
             ' nothing is created.
             If objMap IsNot Nothing AndAlso objMap.MapPages.Count > 2000 Then
-                gProcessModel.EventProgress.ReportEvent("The maximum number of pages has been exceeded.", enumMessageType.trMsgError)
+                gProcessModel.EventProgress.ReportEvent("The maximum number of pages has been exceeded.", enumMessageType.trException)
             ElseIf objMap IsNot Nothing Then
                 'Use the value of the Application's Registry-stored
                 'Auto Add Shadow setting as the default
@@ -1072,7 +1072,7 @@ ExitDrillDownSub:
 
     Public Overrides ReadOnly Property ElementType() As Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.shtActivity
+            Return ProcessNavigatorConstants.ShapeType.trActivity
         End Get
     End Property
 
@@ -1142,7 +1142,7 @@ ExitDrillDownSub:
     ''' connector glued in the given direction and, unless ShapeNone, on the given side. A repeated
     ''' GUID is kept once, and an activity with no matching connectors gives an empty list.
     ''' </summary>
-    Private Function InitialiseConnectionCollection(Optional ByVal shapeSide As ShapeSides = ShapeSides.ShapeNone, Optional ByVal strShapeType As String = "Deliverable", Optional ByVal direction As ConnectionDirection = ConnectionDirection.InputToOutput) As Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia
+    Private Function InitialiseConnectionCollection(Optional ByVal shapeSide As ShapeSides = ShapeSides.ssAll, Optional ByVal strShapeType As String = "Deliverable", Optional ByVal direction As ConnectionDirection = ConnectionDirection.Input) As Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia
 
         'Function description: Creates a collection of the GUIDs of the shapes
         'connected to the the SourceShapeBase object used to
@@ -1167,11 +1167,11 @@ ExitDrillDownSub:
             objConnect = colFromConnects.Item(intLoop)
             'If we are looking for inputs, ensure that this is an input connection
             'If we are looking for outputs, ensure that this is an output connection
-            If (direction = ConnectionDirection.InputToOutput AndAlso _
+            If (direction = ConnectionDirection.Input AndAlso _
                 objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom12)) _
-                    OrElse (direction = ConnectionDirection.OutputToInput AndAlso _
+                    OrElse (direction = ConnectionDirection.Output AndAlso _
             objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom9)) Then
-                If shapeSide = ShapeSides.ShapeNone OrElse Me.GetShapeSide(objConnect.ToPart - 100) = shapeSide Then
+                If shapeSide = ShapeSides.ssAll OrElse Me.GetShapeSide(objConnect.ToPart - 100) = shapeSide Then
 
                     'Get the parent shape of the Connect object
                     objShape = objConnect.FromSheet
@@ -1228,9 +1228,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Deliverable Encyclopaedia list (if necessary)
-            If mblnCalledIDEFControls = False AndAlso ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledIDEFControls = False AndAlso ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencIDEFControls = InitialiseConnectionCollection(ShapeSides.ShapeTop, c_strDeliverableTagName, ConnectionDirection.InputToOutput)
+                mencIDEFControls = InitialiseConnectionCollection(ShapeSides.sstop, c_strDeliverableTagName, ConnectionDirection.Input)
                 mblnCalledIDEFControls = True
             End If
 
@@ -1255,7 +1255,7 @@ ExitDrillDownSub:
 
             'Remove all Deliverables from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 ' Stale GUIDs are pruned only in Visio mode, where the list can be rebuilt from
                 ' the shape. In other modes they stay in the list and are skipped on every read.
                 If col.Count > 0 Then
@@ -1291,9 +1291,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Deliverable Encyclopaedia list (if necessary)
-            If mblnCalledIDEFInputs = False AndAlso ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledIDEFInputs = False AndAlso ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencIDEFInputs = InitialiseConnectionCollection(ShapeSides.ShapeLeft, c_strDeliverableTagName, ConnectionDirection.InputToOutput)
+                mencIDEFInputs = InitialiseConnectionCollection(ShapeSides.ssLeft, c_strDeliverableTagName, ConnectionDirection.Input)
                 mblnCalledIDEFInputs = True
             End If
 
@@ -1314,7 +1314,7 @@ ExitDrillDownSub:
 
             'Remove all Deliverables from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencIDEFInputs.Remove(col.Item(intLoop))
@@ -1347,9 +1347,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Activity Encyclopaedia list (if necessary)
-            If mblnCalledInputActivities = False AndAlso ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledInputActivities = False AndAlso ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencInputActivities = InitialiseConnectionCollection(ShapeSides.ShapeNone, c_strActivityTagName, ConnectionDirection.InputToOutput)
+                mencInputActivities = InitialiseConnectionCollection(ShapeSides.ssAll, c_strActivityTagName, ConnectionDirection.Input)
                 mblnCalledInputActivities = True
             End If
 
@@ -1371,7 +1371,7 @@ ExitDrillDownSub:
 
             'Remove all Activities from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencInputActivities.Remove(col.Item(intLoop))
@@ -1403,9 +1403,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Deliverable Encyclopaedia list (if necessary)
-            If mblnCalledIDEFMechanisms = False AndAlso ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledIDEFMechanisms = False AndAlso ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencIDEFMechanisms = InitialiseConnectionCollection(ShapeSides.ShapeBottom, c_strDeliverableTagName, ConnectionDirection.InputToOutput)
+                mencIDEFMechanisms = InitialiseConnectionCollection(ShapeSides.ssBottom, c_strDeliverableTagName, ConnectionDirection.Input)
                 mblnCalledIDEFMechanisms = True
             End If
 
@@ -1427,7 +1427,7 @@ ExitDrillDownSub:
 
             'Remove all Deliverables from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencIDEFMechanisms.Remove(col.Item(intLoop))
@@ -1834,9 +1834,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Activity Encyclopaedia list (if necessary)
-            If mblnCalledOutputActivities = False AndAlso ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledOutputActivities = False AndAlso ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencOutputActivities = InitialiseConnectionCollection(ShapeSides.ShapeNone, c_strActivityTagName, ConnectionDirection.OutputToInput)
+                mencOutputActivities = InitialiseConnectionCollection(ShapeSides.ssAll, c_strActivityTagName, ConnectionDirection.Output)
                 mblnCalledOutputActivities = True
             End If
 
@@ -1858,7 +1858,7 @@ ExitDrillDownSub:
 
             'Remove all Activities from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencOutputActivities.Remove(col.Item(intLoop))
@@ -1909,9 +1909,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Deliverable Encyclopaedia list (if necessary)
-            If mblnCalledOutputs = False And ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledOutputs = False And ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencOutputs = InitialiseConnectionCollection(ShapeSides.ShapeNone, c_strDeliverableTagName, ConnectionDirection.OutputToInput)
+                mencOutputs = InitialiseConnectionCollection(ShapeSides.ssAll, c_strDeliverableTagName, ConnectionDirection.Output)
                 mblnCalledOutputs = True
             End If
 
@@ -1933,7 +1933,7 @@ ExitDrillDownSub:
 
             'Remove all Deliverables from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencOutputs.Remove(col.Item(intLoop))
@@ -2074,9 +2074,9 @@ ExitDrillDownSub:
             col = New Collection
 
             'Recalculate the Deliverable Encyclopaedia list (if necessary)
-            If mblnCalledRSI = False And ParentMap.SourceType = enumObjMode.modVisio Then
+            If mblnCalledRSI = False And ParentMap.SourceType = enumObjMode.trVisio Then
                 'Type Visio source
-                mencRSI = InitialiseConnectionCollection(ShapeSides.ShapeRight, c_strDeliverableTagName, ConnectionDirection.InputToOutput)
+                mencRSI = InitialiseConnectionCollection(ShapeSides.ssRight, c_strDeliverableTagName, ConnectionDirection.Input)
                 mblnCalledRSI = True
             End If
 
@@ -2097,7 +2097,7 @@ ExitDrillDownSub:
 
             'Remove all Deliverables from the internal list wherever they have not been successfully added to the Collection
             'returned by this property
-            If ParentMap.SourceType = enumObjMode.modVisio Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If col.Count > 0 Then
                     For intLoop = 1 To col.Count
                         mencRSI.Remove(col.Item(intLoop))
@@ -2506,12 +2506,12 @@ ExitDrillDownSub:
             proStringBuilder.Append(GetXMLElementWithAttributes(c_strHeightTagName, Me.Height, "MR", strMatchingReference))
             ' Save types at or above CloneSolutionXML also carry the hyperlink address,
             ' sub-address and properties; lower save types omit them.
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.CloneSolutionXML Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 proStringBuilder.Append(GetXMLElementWithAttributes(c_strHyperlinkAddressTagName, Me.HyperlinkAddress, "MR", strMatchingReference))
             End If
             proStringBuilder.AppendLine()
             proStringBuilder.Append(Me.Hyperlinks.SolutionXML(intSolutionXMLSaveType))
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.CloneSolutionXML Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If Me.MatchingReference IsNot Nothing Then
                     proStringBuilder.Append(GetXMLElementWithAttributes(c_strHyperlinkSubAddressTagName, Me.HyperlinkSubAddress, "MR", strMatchingReference))
                 Else
@@ -2608,7 +2608,7 @@ ExitDrillDownSub:
 
             ' Level is written only for ComponentSolutionXML and omitted for every other save
             ' type.
-            If intSolutionXMLSaveType = enumSolutionXMLSaveType.ComponentSolutionXML Then
+            If intSolutionXMLSaveType = enumSolutionXMLSaveType.trMultiFileCatalogue Then
 
                 If Me.MatchingReference IsNot Nothing Then
                     proStringBuilder.Append(GetXMLElementWithAttributes(c_strLevelTagName, Me.Level.ToString, "MR", strMatchingReference))
@@ -2674,7 +2674,7 @@ ExitDrillDownSub:
                 proStringBuilder.Append(GetXMLElementWithAttributes(c_strPageYTagName, Me.PageY, "MR", strID))
             End If
 
-            If Not intSolutionXMLSaveType < enumSolutionXMLSaveType.CloneSolutionXML Then
+            If Not intSolutionXMLSaveType < enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If Me.MatchingReference IsNot Nothing Then
                     proStringBuilder.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, "MR", strMatchingReference))
                 Else
@@ -3554,16 +3554,16 @@ ExitDrillDownSub:
             With shpResponsibility
                 .Name = c_mstrResponsibilityShapeName
                 .NameU = c_mstrResponsibilityShapeName
-                CopyCellFormula(.Cells(c_strHeightTagName), shpIDAndLevel.Cells(c_strHeightTagName), shpIDAndLevel, VisioSupport.enumCellType.ceUIOffset)
-                CopyCellFormula(.Cells(c_strWidthTagName), shpIDAndLevel.Cells(c_strWidthTagName), shpIDAndLevel, VisioSupport.enumCellType.ceUIOffset)
-                CopyCellFormula(.Cells("PinX"), shpIDAndLevel.Cells("PinX"), shpIDAndLevel, VisioSupport.enumCellType.ceInside)
-                CopyCellFormula(.Cells("PinY"), shpIDAndLevel.Cells("PinY"), shpIDAndLevel, VisioSupport.enumCellType.ceOutside)
+                CopyCellFormula(.Cells(c_strHeightTagName), shpIDAndLevel.Cells(c_strHeightTagName), shpIDAndLevel, VisioSupport.enumCellType.trMeasurement)
+                CopyCellFormula(.Cells(c_strWidthTagName), shpIDAndLevel.Cells(c_strWidthTagName), shpIDAndLevel, VisioSupport.enumCellType.trMeasurement)
+                CopyCellFormula(.Cells("PinX"), shpIDAndLevel.Cells("PinX"), shpIDAndLevel, VisioSupport.enumCellType.trX)
+                CopyCellFormula(.Cells("PinY"), shpIDAndLevel.Cells("PinY"), shpIDAndLevel, VisioSupport.enumCellType.trY)
                 .TextStyle = "Text Only"
                 .LineStyle = "Proc Nav Node Title"
                 .FillStyle = "Proc Nav Node Title"
                 shpTFD = Me.IDShape
                 'Changes to the height of the IDAndLevel shape will make the changes to the TextFieldShape's text size important
-                CopyCellFormula(.Cells("Char.Size"), shpTFD.Cells("Char.Size"), shpTFD, VisioSupport.enumCellType.ceUIOffset)
+                CopyCellFormula(.Cells("Char.Size"), shpTFD.Cells("Char.Size"), shpTFD, VisioSupport.enumCellType.trMeasurement)
                 .Cells("Para.HorzAlign").Formula = "=1"
                 .Cells("VerticalAlign").Formula = "=1"
             End With
@@ -3807,7 +3807,7 @@ ExitDrillDownSub:
                 .Value = ""
             End If
             .Description = "Total Effort (man-hours)"
-            .VisioDataType = enumVisioDataTypes.trDTypeNumber
+            .VisioDataType = enumVisioDataTypes.trNumber
             .Visible = True
         End With
 
@@ -3819,7 +3819,7 @@ ExitDrillDownSub:
                 .Value = ""
             End If
             .Description = "Total Cost"
-            .VisioDataType = enumVisioDataTypes.trDTypeNumber
+            .VisioDataType = enumVisioDataTypes.trNumber
             .Visible = True
         End With
 
@@ -3831,7 +3831,7 @@ ExitDrillDownSub:
                 .Value = ""
             End If
             .Description = "Elapsed time (days)"
-            .VisioDataType = enumVisioDataTypes.trDTypeNumber
+            .VisioDataType = enumVisioDataTypes.trNumber
             .Visible = True
         End With
 
@@ -3843,7 +3843,7 @@ ExitDrillDownSub:
                 .Value = ""
             End If
             .Description = "Frequency Of Occurrence (weekly)"
-            .VisioDataType = enumVisioDataTypes.trDTypeNumber
+            .VisioDataType = enumVisioDataTypes.trNumber
             .Visible = True
         End With
 
@@ -4031,19 +4031,19 @@ ExitDrillDownSub:
         ' separator this class uses in its other Visio formula text.
         Dim strFormulaStart As String = "=IF(Prop.Decision" & locTextInfo.ListSeparator
 
-        lngAConPoints = Me.ConnectionPoints(ShapeSides.ShapeTop)
+        lngAConPoints = Me.ConnectionPoints(ShapeSides.sstop)
 
-        lngDConPoints = Me.ConnectionPoints(ShapeSides.ShapeBottom)
+        lngDConPoints = Me.ConnectionPoints(ShapeSides.ssBottom)
 
-        lngBConPoints = Me.ConnectionPoints(ShapeSides.ShapeLeft)
+        lngBConPoints = Me.ConnectionPoints(ShapeSides.ssLeft)
 
-        lngCConPoints = Me.ConnectionPoints(ShapeSides.ShapeRight)
+        lngCConPoints = Me.ConnectionPoints(ShapeSides.ssRight)
 
         Dim curCell As Visio.Cell
 
-        If lngSide = ShapeSides.ShapeTop Or lngSide = ShapeSides.ShapeNone Then
+        If lngSide = ShapeSides.sstop Or lngSide = ShapeSides.ssAll Then
             'Align the Conpoints on the top accordingly
-            lngConPoints = Me.ConnectionPointCount(ShapeSides.ShapeTop)
+            lngConPoints = Me.ConnectionPointCount(ShapeSides.sstop)
             ' Top side, with 3 points and i taken as 0, 1, 2: the rectangle X is Width*1/4, 2/4,
             ' 3/4 on the top edge. The diamond points run from the top vertex down the upper-right
             ' edge, at X = 0.5, 0.667, 0.833 of Width and Y = 1, 0.833, 0.667 of Height.
@@ -4063,9 +4063,9 @@ ExitDrillDownSub:
 
         End If
 
-        If lngSide = ShapeSides.ShapeRight Or lngSide = ShapeSides.ShapeNone Then
+        If lngSide = ShapeSides.ssRight Or lngSide = ShapeSides.ssAll Then
             'Align the Conpoints on the right accordingly
-            lngConPoints = Me.ConnectionPointCount(ShapeSides.ShapeRight)
+            lngConPoints = Me.ConnectionPointCount(ShapeSides.ssRight)
             ' Right side, with 3 points: the rectangle X is Width and Y is Height*3/4, 2/4, 1/4,
             ' from top to bottom. The diamond points start at the right vertex (Width, Height/2)
             ' and run down the lower-right edge.
@@ -4084,9 +4084,9 @@ ExitDrillDownSub:
 
         End If
 
-        If lngSide = ShapeSides.ShapeBottom Or lngSide = ShapeSides.ShapeNone Then
+        If lngSide = ShapeSides.ssBottom Or lngSide = ShapeSides.ssAll Then
             'Align the Conpoints on the bottom accordingly
-            lngConPoints = Me.ConnectionPointCount(ShapeSides.ShapeBottom)
+            lngConPoints = Me.ConnectionPointCount(ShapeSides.ssBottom)
             ' Bottom side, with 3 points: the rectangle X is Width*1/4, 2/4, 3/4 with Y at 0. The
             ' diamond points start at the bottom vertex (Width/2, 0) and run up the lower-left
             ' edge.
@@ -4107,9 +4107,9 @@ ExitDrillDownSub:
 
         End If
 
-        If lngSide = ShapeSides.ShapeLeft Or lngSide = ShapeSides.ShapeNone Then
+        If lngSide = ShapeSides.ssLeft Or lngSide = ShapeSides.ssAll Then
             'Align the Conpoints on the left accordingly
-            lngConPoints = Me.ConnectionPointCount(ShapeSides.ShapeLeft)
+            lngConPoints = Me.ConnectionPointCount(ShapeSides.ssLeft)
             ' Left side, with 3 points: the rectangle X is 0 and Y is Height*3/4, 2/4, 1/4. The
             ' diamond points start at the left vertex (0, Height/2) and run up the upper-left
             ' edge.
@@ -4157,7 +4157,7 @@ ExitDrillDownSub:
         colFromConnects = shpActivateObject.FromConnects
         For intCount = 1 To colFromConnects.Count
             ' Only input connectors (visFrom12) count, as in InitialiseConnectionCollection.
-            If colFromConnects.Item(intCount).FromPart = ProcessNavigatorConstants.VisConnectShapeElementCodes.visFrom12 Then
+            If colFromConnects.Item(intCount).FromPart = VisConnectShapeElementCodes.visFrom12 Then
                 If Me.GetShapeSide(colFromConnects.Item(intCount).ToPart - 100) = lngSide Then
                     For enumCount = 1 To colFromConnects.Item(intCount).FromSheet.Connects.Count
                         'Make sure that the shape is a Deliverable
@@ -4214,7 +4214,7 @@ ExitDrillDownSub:
 
         'Default the return value to ShapeUnknown
         '**************************************
-        lngOBJSide = ShapeSides.ShapeUnknown
+        lngOBJSide = ShapeSides.ssUnknown
 
         shpObj = Source
 
@@ -4245,55 +4245,55 @@ ExitDrillDownSub:
                         'LEFT SHAPE PARAGRAPH
                         If lngX < lngWidth / 2 Then
                             If lngY >= lngHeight / 2 And lngY < lngHeight Then
-                                lngOBJSide = ShapeSides.ShapeLeft
+                                lngOBJSide = ShapeSides.ssLeft
                             End If
                         End If
 
                         'TOP SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
+                        If lngOBJSide = ShapeSides.ssUnknown Then
                             If lngX >= lngWidth / 2 And lngX < lngWidth Then
                                 If lngY > lngHeight / 2 Then
-                                    lngOBJSide = ShapeSides.ShapeTop
+                                    lngOBJSide = ShapeSides.sstop
                                 End If
                             End If
                         End If
 
                         'RIGHT SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
+                        If lngOBJSide = ShapeSides.ssUnknown Then
                             If lngX > lngWidth / 2 Then
                                 If lngY > 0 And lngY <= lngHeight / 2 Then
-                                    lngOBJSide = ShapeSides.ShapeRight
+                                    lngOBJSide = ShapeSides.ssRight
                                 End If
                             End If
                         End If
 
                         'BOTTOM SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
+                        If lngOBJSide = ShapeSides.ssUnknown Then
                             If lngX > 0 And lngX <= lngWidth / 2 Then
                                 If lngY >= 0 And lngY < lngHeight / 2 Then
-                                    lngOBJSide = ShapeSides.ShapeBottom
+                                    lngOBJSide = ShapeSides.ssBottom
                                 End If
                             End If
 
                         End If
                     Else  'Decision property set to FALSE
                         'LEFT SHAPE PARAGRAPH
-                        If lngX = 0 Then lngOBJSide = ShapeSides.ShapeLeft
+                        If lngX = 0 Then lngOBJSide = ShapeSides.ssLeft
 
                         'TOP SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
+                        If lngOBJSide = ShapeSides.ssUnknown Then
                             ' In the rectangle layout a point must lie exactly on an edge, because
                             ' the tests use exact equality. Corners go to the first test that
                             ' matches, so (0, Height) is Left, not Top.
-                            If lngY = lngHeight Then lngOBJSide = ShapeSides.ShapeTop
+                            If lngY = lngHeight Then lngOBJSide = ShapeSides.sstop
                         End If
                         'RIGHT SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
-                            If lngX = lngWidth Then lngOBJSide = ShapeSides.ShapeRight
+                        If lngOBJSide = ShapeSides.ssUnknown Then
+                            If lngX = lngWidth Then lngOBJSide = ShapeSides.ssRight
                         End If
                         'BOTTOM SHAPE PARAGRAPH
-                        If lngOBJSide = ShapeSides.ShapeUnknown Then
-                            If lngY = 0 Then lngOBJSide = ShapeSides.ShapeBottom
+                        If lngOBJSide = ShapeSides.ssUnknown Then
+                            If lngY = 0 Then lngOBJSide = ShapeSides.ssBottom
                         End If
 
                     End If

@@ -157,17 +157,17 @@ Public Class DMManagedProperty
     Function VisioPropertyType() As enumVisioDataTypes
         Select Case PropertyType.ToLower
             Case "boolean"
-                Return enumVisioDataTypes.Boolean
+                Return enumVisioDataTypes.trBool
             Case "currency"
-                Return enumVisioDataTypes.Currency
+                Return enumVisioDataTypes.trCurrency
             Case "date"
-                Return enumVisioDataTypes.Datetime
+                Return enumVisioDataTypes.trDate
             Case "duration"
-                Return enumVisioDataTypes.Duration
+                Return enumVisioDataTypes.trDuration
             Case "number"
-                Return enumVisioDataTypes.Number
+                Return enumVisioDataTypes.trNumber
             Case Else
-                Return enumVisioDataTypes.String
+                Return enumVisioDataTypes.trString
         End Select
 
     End Function
@@ -182,17 +182,17 @@ Public Class DMManagedProperty
             ' Matches case-sensitively. Any other spelling falls through to String.
             Select Case PropertyType
                 Case "Boolean"
-                    Return enumVisioDataTypes.Boolean
+                    Return enumVisioDataTypes.trBool
                 Case "Currency"
-                    Return enumVisioDataTypes.Currency
+                    Return enumVisioDataTypes.trCurrency
                 Case "Date"
-                    Return enumVisioDataTypes.Datetime
+                    Return enumVisioDataTypes.trDate
                 Case "Duration"
-                    Return enumVisioDataTypes.Duration
+                    Return enumVisioDataTypes.trDuration
                 Case "Number"
-                    Return enumVisioDataTypes.Number
+                    Return enumVisioDataTypes.trNumber
                 Case Else
-                    Return enumVisioDataTypes.String
+                    Return enumVisioDataTypes.trString
             End Select
         End Get
     End Property

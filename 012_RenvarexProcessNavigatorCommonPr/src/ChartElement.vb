@@ -269,7 +269,7 @@ Public Class PlanningChartPage
     ''' Load the chart elements' properties.
     ''' </summary>
     Friend Overrides Sub LoadPropertiesFromVDX(ByVal visioFileInterface As VisioFileInterface)
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Chart Elements...", ProcessNavigatorConstants.MessageStatus.trDebugMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Chart Elements...", ProcessNavigatorConstants.MessageStatus.trHigh)
         ' Only chart elements are loaded. Other shapes on the page have no properties read
         ' here.
         For Each ce As ChartElement In ChartElements
@@ -281,7 +281,7 @@ Public Class PlanningChartPage
         Get
             Dim regRegistryInterface As RegistryInterface = New RegistryInterface
             Dim stbSolutionXML As New StringBuilder
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Name & " to SolutionXML", ProcessNavigatorConstants.MessageStatus.trDebugMessage)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Name & " to SolutionXML", ProcessNavigatorConstants.MessageStatus.trHigh)
 
             ' Elements are written in a fixed order: Height, optional HTMLURL, IsBackground,
             ' Name, ChartElements, UniqueID, Width.
@@ -289,7 +289,7 @@ Public Class PlanningChartPage
             stbSolutionXML.Append(GetXMLElement(c_strHeightTagName, Height))
             ' Save types are compared by order, so every level at or above
             ' SaveHTMLURLinSolutionXML writes the URL.
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.enumSolutionXMLSaveType_SaveHTMLURLinSolutionXML Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 ' The intranet root here comes from the current user's registry, falling back
                 ' to My Documents. The HTMLURL property uses ProcessNavigatorSupport.Intranet
                 ' instead.
@@ -404,14 +404,14 @@ Public Class Process
             Dim strSolutionXML As New StringBuilder
 
             strSolutionXML.Append(GetXMLElementOpen(c_strProcessTagName))
-            If (intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.enumSolutionXMLSaveType_SaveHyperlinksInSolutionXML) Then
+            If (intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue) Then
                 strSolutionXML.Append(GetXMLElement(c_strHyperlinkAddressTagName, HyperlinkAddress))
             End If
             strSolutionXML.AppendLine()
             ' The hyperlinks collection is always written. Only the address and sub-address
             ' elements around it depend on the save type.
             strSolutionXML.Append(Hyperlinks.SolutionXML(intSolutionXMLSaveType))
-            If (intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.enumSolutionXMLSaveType_SaveHyperlinksInSolutionXML) Then
+            If (intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue) Then
                 strSolutionXML.Append(GetXMLElement(c_strHyperlinkSubAddressTagName, HyperlinkSubAddress))
             End If
             strSolutionXML.Append(GetXMLElement(c_strNameTagName, Name))

@@ -9,7 +9,7 @@ Public Class DataManager
 #Region "Variables relating to data manager as a reference Excel file"
     Private mstrFullPathAndFileName As String
     Private mstrMatchingMethod As String = "Text,ShapeID"
-    Private mDirectionOverride As enumDMSyncDirection = enumDMSyncDirection.DontMind
+    Private mDirectionOverride As enumDMSyncDirection = enumDMSyncDirection.trNotSet
     Private colManagedObjects As New Collection(Of DMManagedObject)
     Private colManagedInstances As New Collection(Of DMManagedInstance)
 
@@ -108,10 +108,10 @@ Public Class DataManager
                         ' undoes the diagram edit.
                         If Not bolChangedSinceLastSync Then
                             Select Case SyncDirection
-                                Case enumDMSyncDirection.ToExcelOnly, enumDMSyncDirection.Bidirectional
+                                Case enumDMSyncDirection.trToExcelOnly, enumDMSyncDirection.trBiDirectional
                                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("Updating " & objManagedProperty.Name & " on row " & CStr(m_iCurrentRow))
                                     UpdateCell(objManagedProperty, objCurrentWorksheet.Cells(m_iCurrentRow, objManagedProperty.CurrentColumnNumber))
-                                Case enumDMSyncDirection.ToVisioOnly
+                                Case enumDMSyncDirection.trToVisioOnly
                                     UpdateVisioCell(objManagedProperty, objCurrentWorksheet)
                             End Select
                         Else
@@ -127,31 +127,31 @@ Public Class DataManager
                             ' that edit with the diagram value.
                             If Not bolExcelChanged Then ' Visio changed since Last Sync, but excel not
                                 Select Case SyncDirection
-                                    Case enumDMSyncDirection.ToExcelOnly
+                                    Case enumDMSyncDirection.trToExcelOnly
                                         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Updating " & objManagedProperty.Name & " to  on row " & CStr(m_iCurrentRow))
                                         UpdateCell(objManagedProperty, objCurrentWorksheet.Cells(m_iCurrentRow, objManagedProperty.CurrentColumnNumber))
-                                    Case enumDMSyncDirection.ToVisioOnly, enumDMSyncDirection.Bidirectional
+                                    Case enumDMSyncDirection.trToVisioOnly, enumDMSyncDirection.trBiDirectional
                                         UpdateVisioCell(objManagedProperty, objCurrentWorksheet)
                                 End Select
                             Else ' Excel cell and Visio cell have both changed since last sync - A Sync Conflict!
                                 Select Case SyncDirection
-                                    Case enumDMSyncDirection.ToExcelOnly
+                                    Case enumDMSyncDirection.trToExcelOnly
                                         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Updating " & objManagedProperty.Name & " to  on row " & CStr(m_iCurrentRow))
                                         UpdateCell(objManagedProperty, objCurrentWorksheet.Cells(m_iCurrentRow, objManagedProperty.CurrentColumnNumber))
-                                    Case enumDMSyncDirection.ToVisioOnly
+                                    Case enumDMSyncDirection.trToVisioOnly
                                         UpdateVisioCell(objManagedProperty, objCurrentWorksheet)
-                                    Case enumDMSyncDirection.Bidirectional
+                                    Case enumDMSyncDirection.trBiDirectional
                                         Select Case SyncConflict
-                                            Case enumDMSyncConflict.ExcelWins
+                                            Case enumDMSyncConflict.trExcelWins
                                                 UpdateVisioCell(objManagedProperty, objCurrentWorksheet)
-                                            Case enumDMSyncConflict.VisioWins
+                                            Case enumDMSyncConflict.trVisioWins
                                                 gProcessModel.EventProgress.RaiseDisplayProgressMessage("Updating " & objManagedProperty.Name & " to  on row " & CStr(m_iCurrentRow))
                                                 UpdateCell(objManagedProperty, objCurrentWorksheet.Cells(m_iCurrentRow, objManagedProperty.CurrentColumnNumber))
                                             ' NoResolution leaves both sides as they are and
                                             ' records the conflict on this instance. The next
                                             ' run sees the same three values and reports the
                                             ' conflict again until one side is edited to match.
-                                            Case enumDMSyncConflict.NoResolution
+                                            Case enumDMSyncConflict.trNeitherWinsAndReport
                                                 gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("Sync Conflict " & m_objElement.Name & " has a Sync conflict in property " & objManagedProperty.Name & " in Worksheet " & objCurrentWorksheet.Name & " on Row " & CStr(m_iCurrentRow) & " and has not been updated.", "Sync Conflict")
                                                 ConflictFlag = True
                                                 objConflictingProperty = objManagedProperty
@@ -202,7 +202,7 @@ Public Class DataManager
             ' Date cells are parsed with CDate from the cell's string value and passed on as
             ' yyyy-MM-dd. A value that cannot be parsed is reported and the shape is not
             ' changed.
-            If objManagedProperty.VisioPropertyType = enumVisioDataTypes.visVisioDataTypeDate Then
+            If objManagedProperty.VisioPropertyType = enumVisioDataTypes.trDate Then
                 Dim strStringValue As String = objCurrentWorksheet.Cells(m_iCurrentRow, objManagedProperty.CurrentColumnNumber).StringValue
                 Try
                     Dim objDate As Date = CDate(strStringValue)
@@ -245,12 +245,12 @@ Public Class DataManager
                     Try
                         'Do the conditions below as otherwise the default horizontal alignment coming from Visio text sets numbers to left alignment.
                         Select Case objManagedProperty.PropertyVisioType
-                            Case enumVisioDataTypes.visVisioDataTypeBoolean
+                            Case enumVisioDataTypes.trBool
                                 .PutValue(CBool(objValue))
-                            Case enumVisioDataTypes.visVisioDataTypeCurrency
+                            Case enumVisioDataTypes.trCurrency
                                 .PutValue(CDbl(objValue))
                                 objStyle.Number = 5
-                            Case enumVisioDataTypes.visVisioDataTypeNumber
+                            Case enumVisioDataTypes.trNumber
                                 .PutValue(CDbl(objValue))
                                 objStyle.Number = 1
                             Case Else
@@ -405,17 +405,17 @@ Public Class DataManager
                 CreateMissingWorksheetsAndColumns()
                 'Need to know if the gModelProcess.Maps collection is empty before ever loading it.
                 Dim iMapCount As Integer = gProcessModel.Maps.Count
-                gProcessModel.EventProgress.RaiseProgressBegin("Load Synchronise Files", ChosenFiles.Count + ChosenFolders.Count, MessageStatus.Information, True)
+                gProcessModel.EventProgress.RaiseProgressBegin("Load Synchronise Files", ChosenFiles.Count + ChosenFolders.Count, MessageStatus.trLow, True)
                 Try
                     LoadFiles() ' The content of the Visio files are synchronised in this method - hopefully!
-                    gProcessModel.EventProgress.RaiseProgressEnd("Completed File Load", MessageStatus.Information)
+                    gProcessModel.EventProgress.RaiseProgressEnd("Completed File Load", MessageStatus.trLow)
                 Catch ex As Exception
-                    gProcessModel.EventProgress.RaiseProgressEnd("Failure to Load all Files", MessageStatus.Information)
+                    gProcessModel.EventProgress.RaiseProgressEnd("Failure to Load all Files", MessageStatus.trLow)
                     bolOK = False
                 End Try
                 If bolOK Then
                     ' Safety Checks
-                    If Me.SyncDirection <> enumDMSyncDirection.ToExcelOnly Then
+                    If Me.SyncDirection <> enumDMSyncDirection.trToExcelOnly Then
                         Dim colPendingApprovalMapNames As New Collection(Of String)
                         For Each objMap As Map In gProcessModel.Maps
                             If objMap.UndergoingApproval Then
@@ -436,9 +436,9 @@ Public Class DataManager
                         End If
                     End If
                     If bolOK Then
-                        gProcessModel.EventProgress.RaiseProgressBegin("Synchronise", gProcessModel.Shapes.Count, MessageStatus.Information, True)
+                        gProcessModel.EventProgress.RaiseProgressBegin("Synchronise", gProcessModel.Shapes.Count, MessageStatus.trLow, True)
                         SynchroniseRows()
-                        gProcessModel.EventProgress.RaiseProgressEnd("Completed Synchronise", MessageStatus.Information)
+                        gProcessModel.EventProgress.RaiseProgressEnd("Completed Synchronise", MessageStatus.trLow)
                         ' The last-sync sheets are rebuilt only after all rows are
                         ' synchronised. They become the baseline that the next run compares
                         ' against.
@@ -450,7 +450,7 @@ Public Class DataManager
                             ' With a ToVisioOnly override the workbook is not saved and the
                             ' function returns False even when the diagrams were updated.
                             ' Create therefore does not open the file in that case.
-                            If DirectionOverride <> enumDMSyncDirection.ToVisioOnly Then
+                            If DirectionOverride <> enumDMSyncDirection.trToVisioOnly Then
                                 mobjDataManagerWorkbook.Save(mstrFullPathAndFileName)
                                 Synchronise = True
                             End If
@@ -597,7 +597,7 @@ Public Class DataManager
                 ' With the default name "text" the alternate column stays 0. Any other name is
                 ' looked up in the header row and created if missing.
                 If AlternateTextColumnName.ToLower <> "text" Then
-                    objDMManagedInstance.AlternateTextColumnNumber = FindPropertyColumn(objWorkSheet, AlternateTextColumnName, enumVisioDataTypes.visVisioDataTypeString)
+                    objDMManagedInstance.AlternateTextColumnNumber = FindPropertyColumn(objWorkSheet, AlternateTextColumnName, enumVisioDataTypes.trString)
                 End If
                 objDMManagedInstance.objManagedObject = objDMManagedObject
                 ' The current and last-sync sheets are searched separately, because sorting,
@@ -863,7 +863,7 @@ Public Class DataManager
         End Try
         ' An override other than DontMind takes priority over the direction stored in the
         ' file. The stored conflict rule and base file are always read.
-        If Me.DirectionOverride <> enumDMSyncDirection.DontMind Then
+        If Me.DirectionOverride <> enumDMSyncDirection.trNotSet Then
             SyncDirection = Me.DirectionOverride
         Else
             SyncDirection = CType(CInt(objWorkSheet.Cells(iSyncDirectionRow, 1).Value), enumDMSyncDirection)
@@ -1206,7 +1206,7 @@ Public Class DataManager
         If objPropertyCell Is Nothing Then
             ' A new date column gets a date number format applied to the whole column before
             ' its header is written.
-            If objVisioType = enumVisioDataTypes.visVisioDataTypeDate Then
+            If objVisioType = enumVisioDataTypes.trDate Then
                 Dim iNewStyle As Integer = mobjDataManagerWorkbook.Styles.Add
                 Dim objNewStyle As Style = mobjDataManagerWorkbook.Styles(iNewStyle)
                 objNewStyle.Number = 15
@@ -1273,7 +1273,7 @@ Public Class DataManager
         ExternalOnly = False
         SpecificProperties = New Collection(Of String)
         AlternateTextColumnName = "text"
-        DirectionOverride = enumDMSyncDirection.DontMind
+        DirectionOverride = enumDMSyncDirection.trNotSet
         Call FileSupport.CallAsposeLicence()
     End Sub
 

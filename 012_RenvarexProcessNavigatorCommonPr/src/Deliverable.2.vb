@@ -19,7 +19,7 @@ Partial Public Class Deliverable
         Get
             ' A map loaded from XML has no Visio shape to read, so the value stored from the XML
             ' is returned.
-            If ParentMap.SourceType = enumObjMode.trObjModeXML Then
+            If ParentMap.SourceType = enumObjMode.trSolutionXML Then
                 Return mstrFormat
             Else
                 If FormatShapeExists Then
@@ -45,7 +45,7 @@ Partial Public Class Deliverable
         Get
             Dim blnShapeExists As Boolean = False
 
-            If ParentMap.SourceType = enumObjMode.trObjModeXML Then
+            If ParentMap.SourceType = enumObjMode.trSolutionXML Then
                 Return mblnFormatShapeExists
             Else
                 ' FormatShape passes on COM errors other than a missing name. Any such failure is
@@ -80,7 +80,7 @@ Partial Public Class Deliverable
             Dim objStringBuilder As New StringBuilder
 
             ' The progress message is sent at debug level and indented by two spaces.
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("  " & Name, MessageStatus.trMessageStatusDebug)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("  " & Name, MessageStatus.trHigh)
 
             If MatchingReference Is Nothing Then
                 objStringBuilder.Append(GetXMLElementOpenWithAttributes(c_strDeliverableTagName, "MR", HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
@@ -196,7 +196,7 @@ Partial Public Class Deliverable
                 objStringBuilder.Append(GetXMLElementWithAttributes(c_strLeftConnectionPointsTagName, CStr(LeftConnectionPoints), "MR", MatchingReference))
             End If
             ' Level and link strength are written only for the PPT save type.
-            If intSolutionXMLSaveType = enumSolutionXMLSaveType.trSolutionXMLSaveTypePPT Then
+            If intSolutionXMLSaveType = enumSolutionXMLSaveType.trMultiFileCatalogue Then
                 If MatchingReference Is Nothing Then
                     objStringBuilder.Append(GetXMLElementWithAttributes(c_strLevelTagName, Level.ToString, "MR", HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                 Else

@@ -446,7 +446,7 @@ Partial Public Class Deliverable
             Else
                 ' At runtime the collection is re-read on every call. Otherwise the first
                 ' collection cached in ah is returned from then on.
-                If genumCallingApplication = enumCallingApplication.trRuntime OrElse ah Is Nothing Then
+                If genumCallingApplication = enumCallingApplication.trMappingEdition OrElse ah Is Nothing Then
                     ah = Connector.Hyperlinks
                 End If
             End If
@@ -542,7 +542,7 @@ Partial Public Class Deliverable
             colInvalid = New Microsoft.VisualBasic.Collection
             ' The list is rebuilt only for a full map. In other modes the list kept from the last
             ' full build is reused.
-            If ParentMap.SourceType = enumObjMode.trFull Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 'we are populating the storyboard
                 'so create list of deliverables
                 ' - we create an Encyclopaedia object so that
@@ -595,7 +595,7 @@ Partial Public Class Deliverable
 
             Next
             'MV001385 Remove invalid shapes
-            If ParentMap.SourceType = enumObjMode.trFull Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If colInvalid.Count > 0 Then
                     For lngCounter1 = 1 To CShort(colInvalid.Count)
                         mencInputDeliverables.Remove(colInvalid.Item(lngCounter1))
@@ -670,7 +670,7 @@ Partial Public Class Deliverable
             Dim colSorted As Microsoft.VisualBasic.Collection
             Dim colInvalid As Microsoft.VisualBasic.Collection
             colInvalid = New Microsoft.VisualBasic.Collection
-            If ParentMap.SourceType = enumObjMode.trFull Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 'we are populating the storyboard
                 'so create list of deliverables
                 'we create an Encyclopaedia object so that
@@ -717,7 +717,7 @@ Partial Public Class Deliverable
 
             Next
             'MV001385 - Remove invalid shapes
-            If ParentMap.SourceType = enumObjMode.trFull Then
+            If ParentMap.SourceType = enumObjMode.trVisio Then
                 If colInvalid.Count > 0 Then
                     For lngCounter1 = 1 To CShort(colInvalid.Count)
                         mencOutputDeliverables.Remove(colInvalid.Item(lngCounter1))

@@ -585,7 +585,7 @@ Partial Public Class Deliverable
                     ParentMap.AddDeleteOffPageConnectionLoadTimeAction(intType, objHyperlink.Address, objHyperlink.SubAddress, UniqueID)
                 Else
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("Cross-library link from " & strLibraryDesignator & " to " & strTargetLibraryDesignator & " not removed",
-                                                                Common.Helper.ProcessNavigatorConstants.MessageStatus.Debug)
+                                                                Common.Helper.ProcessNavigatorConstants.MessageStatus.trHigh)
                 End If
             Else
                 ' A page that is still matched but whose link text is out of date is queued for
@@ -897,7 +897,7 @@ Partial Public Class Deliverable
         UpgradeDeliverableTo2_6_3 = False
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & DirectCast(Me, ElementBase).Name & " From v2.6.3",
-                Common.Helper.ProcessNavigatorConstants.MessageStatus.Information)
+                Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow)
 
         objProperties = Properties
         ' The ParentRef row is hidden before ShapeVersion is set. An exception here leaves the

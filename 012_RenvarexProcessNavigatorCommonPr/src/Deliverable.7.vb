@@ -28,7 +28,7 @@ Partial Public Class Deliverable
 
         Dim objCell As Cell
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.4", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.4", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         If ValidateUpgradeDeliverableTo2_6_4() = True Then
             objProperties = Properties
@@ -135,7 +135,7 @@ Partial Public Class Deliverable
         Dim objPropertyShapeVersion As [Property]
         Dim blnUpgraded As Boolean
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.7", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.7", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         blnUpgraded = False
         ' Set deliverable to new version.
@@ -162,7 +162,7 @@ Partial Public Class Deliverable
         Dim intPosition As Integer
         Dim blnUpgraded As Boolean
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.7.0", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.7.0", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         strSubAddress = Nothing
         blnUpgraded = False
@@ -204,7 +204,7 @@ Partial Public Class Deliverable
                     End If
                     ' The example above becomes "Sub.vdx#Page-1".
                     objHyperlink.Address = strNewFileReference
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Changed file reference " & strFileReference & " to " & strNewFileReference, ProcessNavigatorConstants.MessageStatus.None)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Changed file reference " & strFileReference & " to " & strNewFileReference, ProcessNavigatorConstants.MessageStatus.trNotSet)
                 End If
             End If
         Next objHyperlink
@@ -223,7 +223,7 @@ Partial Public Class Deliverable
         Dim objPropertyShapeVersion As [Property]
         Dim blnUpgraded As Boolean
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.8.1", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.8.1", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         blnUpgraded = False
 
@@ -249,7 +249,7 @@ Partial Public Class Deliverable
         Dim objTextInfo As TextInfo = objCulture.TextInfo
         Dim blnUpgraded As Boolean
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.0", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.0", ProcessNavigatorConstants.MessageStatus.trNotSet)
         blnUpgraded = False
 
         Dim objCell As Cell
@@ -337,7 +337,7 @@ Partial Public Class Deliverable
         Dim blnUpgraded As Boolean
 
         blnUpgraded = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.2", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.2", ProcessNavigatorConstants.MessageStatus.trNotSet)
         With Source
             objCell = .CellsSRC(1, 17, 16)
             VisioSupport.SetFormula(objCell, "Prop.Description", True)
@@ -358,7 +358,7 @@ Partial Public Class Deliverable
         Dim blnUpgraded As Boolean
 
         blnUpgraded = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.2", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.9.2", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         With Properties
             objPropertyShapeVersion = .Item("ShapeVersion")
@@ -374,7 +374,7 @@ Partial Public Class Deliverable
         Dim blnUpgraded As Boolean
 
         blnUpgraded = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.10.0", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.10.0", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         objPropertyDescription = Properties("Description")
         If objPropertyDescription.Value = "" Then
@@ -397,7 +397,7 @@ Partial Public Class Deliverable
         Dim blnUpgraded As Boolean
 
         blnUpgraded = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.10.1", ProcessNavigatorConstants.MessageStatus.None)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.10.1", ProcessNavigatorConstants.MessageStatus.trNotSet)
 
         ' Set shape version
         With Properties
@@ -459,7 +459,7 @@ Partial Public Class Deliverable
 
     Public Overrides ReadOnly Property ElementType As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.Deliverable
+            Return ProcessNavigatorConstants.ShapeType.trDeliverable
         End Get
     End Property
 
@@ -564,15 +564,15 @@ Partial Public Class Deliverable
         ' Each array lists the connection-point row indexes of one side in the order they are
         ' laid out; position in the array, not row index, decides where a point goes along the
         ' side.
-        intXRowIndexes = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.Bottom)
+        intXRowIndexes = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssBottom)
 
-        intXRowIndexesTopSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.Top)
+        intXRowIndexesTopSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.sstop)
 
-        intYRowIndexesRightSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.Right)
+        intYRowIndexesRightSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssRight)
 
-        intYRowIndexesLeftSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.Left)
+        intYRowIndexesLeftSortOrder = ConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssLeft)
 
-        If (lngSide = ProcessNavigatorConstants.ShapeSides.Bottom) Or (lngSide = ProcessNavigatorConstants.ShapeSides.All) Then
+        If (lngSide = ProcessNavigatorConstants.ShapeSides.ssBottom) Or (lngSide = ProcessNavigatorConstants.ShapeSides.ssAll) Then
 
             ' Point count for this side. An empty array has UBound -1, so the count is 0 and
             ' none of the loops below run.
@@ -633,7 +633,7 @@ Partial Public Class Deliverable
             Next
         End If
 
-        If (lngSide = ProcessNavigatorConstants.ShapeSides.Left) Or (lngSide = ProcessNavigatorConstants.ShapeSides.All) Then
+        If (lngSide = ProcessNavigatorConstants.ShapeSides.ssLeft) Or (lngSide = ProcessNavigatorConstants.ShapeSides.ssAll) Then
 
             intTotalNumberConnectionXPoints = UBound(intYRowIndexesLeftSortOrder) + 1
             ' The along-side coordinate for the left side is Y, so every point gets the same Y
@@ -686,7 +686,7 @@ Partial Public Class Deliverable
             Next
         End If
 
-        If (lngSide = ProcessNavigatorConstants.ShapeSides.Top) Or (lngSide = ProcessNavigatorConstants.ShapeSides.All) Then
+        If (lngSide = ProcessNavigatorConstants.ShapeSides.sstop) Or (lngSide = ProcessNavigatorConstants.ShapeSides.ssAll) Then
 
             intTotalNumberConnectionXPoints = UBound(intXRowIndexesTopSortOrder) + 1
             ' Top side: X is spread along the side and Y is split, as on the bottom side.
@@ -737,7 +737,7 @@ Partial Public Class Deliverable
             Next
         End If
 
-        If (lngSide = ProcessNavigatorConstants.ShapeSides.Right) Or (lngSide = ProcessNavigatorConstants.ShapeSides.All) Then
+        If (lngSide = ProcessNavigatorConstants.ShapeSides.ssRight) Or (lngSide = ProcessNavigatorConstants.ShapeSides.ssAll) Then
 
             intTotalNumberConnectionXPoints = UBound(intYRowIndexesRightSortOrder) + 1
             ' Right side: Y is spread along the side and X is split, as on the left side.

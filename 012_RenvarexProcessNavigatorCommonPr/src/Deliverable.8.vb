@@ -111,7 +111,7 @@ Partial Public Class Deliverable
         Dim dblX, dblY As Double
         Dim dblHeight As Double = Me.HeightInMillimeters
         Dim dblWidth As Double = Me.WidthInMillimeters
-        Dim ssTempSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.ssNone
+        Dim ssTempSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.ssUnknown
 
         ' A row index with no connection point leaves the result at ssNone.
         If shpThis.RowExists(VisSectionIndices.visSectionConnectionPts, lngIndex, 0) Then
@@ -134,15 +134,15 @@ Partial Public Class Deliverable
                 If doubleX >= doubleY AndAlso (doubleX <> doubleY OrElse doubleX > 0.5) Then
 
                     If doubleX > 1 - doubleY Then
-                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssRightSide
+                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssRight
                     Else
-                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssBottomSide
+                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssBottom
                     End If
                 Else
                     If doubleX >= 1 - doubleY Then
-                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssLeftSide
+                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssLeft
                     Else
-                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssTopSide
+                        ssTempSide = ProcessNavigatorConstants.ShapeSides.sstop
                     End If
                 End If
 

@@ -187,7 +187,7 @@ Partial Public Class Deliverable
             Dim intN As Short
             ' The ID list is read from the Visio connections only on the first call and only for
             ' an embedded map; later calls and other source types reuse colSuppliers as it stands.
-            If blnCalledSuppliers = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trEmbedded Then
+            If blnCalledSuppliers = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 colSuppliers = New Collection
                 'Get the shape connects
                 colConnects = Source.FromConnects
@@ -235,7 +235,7 @@ Partial Public Class Deliverable
             ' Stale IDs are purged after the loop rather than inside it, because removing from
             ' colSuppliers while indexing it by position would skip entries. Only embedded maps
             ' are purged.
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trEmbedded Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 If objCollection.Count > 0 Then
                     For intN = 1 To objCollection.Count
                         ' Remove takes the string ID, so it removes by key, not by position.
@@ -261,7 +261,7 @@ Partial Public Class Deliverable
             Dim intN As Short
             ' Mirrors Suppliers, but for the other end of the arrow; keep the two properties in
             ' step when changing either.
-            If blnCalledCustomers = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trEmbedded Then
+            If blnCalledCustomers = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 colCustomers = New Collection
                 'Get the connects from the shape
                 colConnects = Source.FromConnects
@@ -303,7 +303,7 @@ Partial Public Class Deliverable
             End With
             ' Stale IDs are purged after the loop so that positional indexing of colCustomers is
             ' not disturbed. Only embedded maps are purged.
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trEmbedded Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 If objCollection.Count > 0 Then
                     For intN = 1 To objCollection.Count
                         colCustomers.Remove(objCollection(intN))
@@ -327,7 +327,7 @@ Partial Public Class Deliverable
             Dim strText As String
             strText = ""
             Select Case gProcessModel.OPCLinkType
-                Case ProcessNavigatorConstants.enumOPCLinkType.trSameAsDeliverableName
+                Case ProcessNavigatorConstants.enumOPCLinkType.trNameOnly
                     strText = Name
                 Case Else
                     strText = Properties("OFFPAGELINKREFERENCE").Value
@@ -557,7 +557,7 @@ Partial Public Class Deliverable
                 If objParentActivity IsNot Nothing Then
                     ' Reading Parent with no match erases the stored Parent and ParentRef, but
                     ' only for embedded maps that have a parent activity.
-                    If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trEmbedded Then
+                    If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                         objProperties.Item("Parent").Value = ""
                         objProperties.Item("ParentRef").Value = ""
                     End If
@@ -642,7 +642,7 @@ Partial Public Class Deliverable
         Get
             ' Standalone maps keep the status in a field; embedded maps read the shape cell, where
             ' any nonzero value means internal.
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trStandalone Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 InternalStatus = mintInternalStatus
             Else
                 ' With no Source shape on an embedded map, the getter returns the enum's zero

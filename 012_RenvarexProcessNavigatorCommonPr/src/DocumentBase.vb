@@ -27,7 +27,7 @@ Public MustInherit Class DocumentBase
     Private mstrFullPathAndFileName As String '** Not always representative for Excel
     Private mstrPath As String
 
-    Private mintObjMode As ProcessNavigatorConstants.enumObjMode = ProcessNavigatorConstants.enumObjMode.File
+    Private mintObjMode As ProcessNavigatorConstants.enumObjMode = ProcessNavigatorConstants.enumObjMode.trSolutionXML
     ''' <summary>
     ''' Unless a subclass overrides this, every document reports a match.
     ''' </summary>
@@ -50,7 +50,7 @@ Public MustInherit Class DocumentBase
     Public ReadOnly Property EngineName() As String
         Get
             '** Note: This will change with future versions
-            If SourceType <> ProcessNavigatorConstants.enumObjMode.MappedVisio AndAlso ProcessNavigatorSupport.IsAsposeDrawingEnabled Then
+            If SourceType <> ProcessNavigatorConstants.enumObjMode.trVisio AndAlso ProcessNavigatorSupport.IsAsposeDrawingEnabled Then
                 Return ENGINENAME_ASPOSE
             Else
                 '** In all other cases, we'll use the Visio engine
@@ -226,8 +226,8 @@ Public MustInherit Class DocumentBase
 
             ' A Map undergoing approval never stores LOADED. That value is replaced by
             ' APPROVAL_OUTSTANDING, and listeners are told the replaced value.
-            If value = ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_LOADED AndAlso TypeOf Me Is Map AndAlso CType(Me, Map).UndergoingApproval Then
-                value = ProcessNavigatorConstants.enumLoadStatus.LOAD_STATUS_APPROVAL_OUTSTANDING
+            If value = ProcessNavigatorConstants.enumLoadStatus.trFull AndAlso TypeOf Me Is Map AndAlso CType(Me, Map).UndergoingApproval Then
+                value = ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval
             End If
             mintLoadStatus = value
 
@@ -309,7 +309,7 @@ Public MustInherit Class DocumentBase
         ' source types it stays Nothing, yet SaveLoadTimeActions and
         ' AddIsVisioExportLoadTimeAction both need it. The CType requires the file interface
         ' to be a SolutionXmlFileInterface.
-        If intXMLSourceType = ProcessNavigatorConstants.enumXMLSourceType.XML_SOURCE_FILE Then
+        If intXMLSourceType = ProcessNavigatorConstants.enumXMLSourceType.trVDX Then
             mLoadTimeProcessingInterface = New LoadTimeProcessingInterface(CType(mVisioFileInterface, SolutionXmlFileInterface))
         End If
         Call Initialise()
@@ -317,7 +317,7 @@ Public MustInherit Class DocumentBase
 
     Friend Sub New(ByRef docObj As Visio.Document)
 
-        mintObjMode = ProcessNavigatorConstants.enumObjMode.MappedVisio
+        mintObjMode = ProcessNavigatorConstants.enumObjMode.trVisio
         Me.mdocSource = docObj
         ' The file interface is disposed at End Using. LoadTimeProcessingInterface can only
         ' use it during its own construction.
@@ -389,15 +389,15 @@ Public MustInherit Class DocumentBase
             If Me.EngineName = ENGINENAME_VISIO Then
                 '** Get Visio and web version details
                 Select Case Me.EngineVersion.Major
-                    Case 5 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_5
-                    Case 6 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_VISUALSTUDIO_6
-                    Case 10 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2002
-                    Case 11 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2003
-                    Case 12 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2007
-                    Case 14 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2010
-                    Case 15 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2013
-                    Case 16 : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_VISIO_2016
-                    Case Else : lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_UNKNOWN
+                    Case 5 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio5
+                    Case 6 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2000
+                    Case 10 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2002
+                    Case 11 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2003
+                    Case 12 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2007
+                    Case 14 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2010
+                    Case 15 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2013
+                    Case 16 : lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2016
+                    Case Else : lngVisioVersion = VisioSupport.enumVisioVersion.trUnknown
                 End Select
 
                 blnUseSubFolder = VisioSupport.GetHTMLUseSubFolder(lngVisioVersion)
@@ -405,7 +405,7 @@ Public MustInherit Class DocumentBase
                 ' Exporting therefore does not leave the Visio document marked as modified.
                 blnSaved = Me.Document.Saved
             ElseIf Me.EngineName = ENGINENAME_ASPOSE Then
-                lngVisioVersion = VisioSupport.enumVisioVersion.VISIO_VERSION_UNKNOWN
+                lngVisioVersion = VisioSupport.enumVisioVersion.trUnknown
 
                 '** Doesn't make sense not to soft link when using Aspose
                 blnUseSubFolder = True
@@ -429,7 +429,7 @@ Public MustInherit Class DocumentBase
 
                     strStartURL = objPage.ExportToHTML(strMultiMapRoot, strTargetRoot, lngVisioVersion, blnUseSubFolder, blnAddHeaderAndFooter, strHeaderFileName, strFooterFileName, lngMetaTagOptions, blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircleLinks)
 
-                    gProcessModel.EventProgress.RaiseProgressIncrement("Completed " & FileName, ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION, Nothing)
+                    gProcessModel.EventProgress.RaiseProgressIncrement("Completed " & FileName, ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 
                     ' Only the first exported foreground page's URL is returned. Later pages
                     ' are still exported.
@@ -454,10 +454,10 @@ Public MustInherit Class DocumentBase
 
         ' Formats other than these two do nothing.
         Select Case enumExportFormat
-            Case ProcessNavigatorConstants.ExportFormats.html
+            Case ProcessNavigatorConstants.ExportFormats.trMultipleExcel
                 ExportToMultipleExcel()
 
-            Case ProcessNavigatorConstants.ExportFormats.vsdm
+            Case ProcessNavigatorConstants.ExportFormats.trVisio
                 ExportToVisio()
 
         End Select
@@ -477,10 +477,10 @@ Public MustInherit Class DocumentBase
         ' The export is skipped when a .vsd with the same name already exists and is newer
         ' than the source.
         If FileSupport.FileExists(strNewFile) AndAlso FileSupport.GetFileDateModified(Me.FullPathAndFileName) < FileSupport.GetFileDateModified(strNewFile) Then
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & Me.FileName & "' is older than " & FileSupport.GetFileName(strNewFile) & "'", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & Me.FileName & "' is older than " & FileSupport.GetFileName(strNewFile) & "'", ProcessNavigatorConstants.MessageStatus.trLow)
             Exit Sub
         Else
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & Me.FileName & "' is newer than " & FileSupport.GetFileName(strNewFile) & "'", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & Me.FileName & "' is newer than " & FileSupport.GetFileName(strNewFile) & "'", ProcessNavigatorConstants.MessageStatus.trLow)
         End If
 
         Try
@@ -505,17 +505,17 @@ Public MustInherit Class DocumentBase
 
                     docVSD = VisioSupport.OpenDocument(g_appVisio, Me.FullPathAndFileName, False)
                     If docVSD IsNot Nothing Then
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Retrieving page names", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Retrieving page names", ProcessNavigatorConstants.MessageStatus.trLow)
                         Dim strPageNames() As String = VisioSupport.GetPageNames(docVSD)
 
                         '*** Remove VBA from exported document (I think that this must happen before we add solution XML)
                         VisioSupport.RemoveVBA(docVSD)
 
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inserting SolutionXML shell", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inserting SolutionXML shell", ProcessNavigatorConstants.MessageStatus.trLow)
                         docVSD.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>2.7</Version></Map></SolutionXML>"
 
 
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving to Visio VSD format", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving to Visio VSD format", ProcessNavigatorConstants.MessageStatus.trLow)
                         Dim blnTriedToCloseAgainstUser As Boolean = False
                         Try
                             docVSD.SaveAsEx(strNewFile, 2)
@@ -530,11 +530,11 @@ Public MustInherit Class DocumentBase
                                     Throw objException
                             End Select
                         End Try
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.trLow)
                         VisioSupport.CloseDocument(docVSD, MsgBoxResult.No)
                     End If
 
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing any undocked stencils opened by previous document", ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing any undocked stencils opened by previous document", ProcessNavigatorConstants.MessageStatus.trLow)
                     VisioSupport.CloseRogueStencilWindows(g_appVisio, objStencilWindowIDCollection)
 
             End Select
@@ -565,11 +565,11 @@ Public MustInherit Class DocumentBase
     ''' Save the LoadTimeProcessingInstructions by updating the XML part of the VSDX
     ''' </summary>
     Public Function SaveLoadTimeActions() As ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue
-        Dim toReturn As ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue = ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.Success
+        Dim toReturn As ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue = ProcessNavigatorConstants.enumSaveLoadTimeActionsReturnValue.trLoadTimeActionsSaved
         ' The file is opened for read and write at FullPathAndFileName, so it must be
         ' reachable and writable there.
         Using xmlFileInterface As SolutionXmlFileInterface = VisioFileInterface.GetVisioFileInterface(Me.FullPathAndFileName, FileAccess.ReadWrite, False)
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.STATUS_OK)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
             toReturn = mLoadTimeProcessingInterface.Save(xmlFileInterface)
         End Using
         ' Dirty is cleared whatever Save returns. It stays set only if an exception escapes.
@@ -694,13 +694,13 @@ Public MustInherit Class DocumentBase
         Dim strFind As String = replaceHyperlinkItem.Find
         Dim strReplace As String = replaceHyperlinkItem.Replace
         Dim blnCaseSensitive = replaceHyperlinkItem.CaseSensitive
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Replacing hyperlinks containing " & strFind & " with " & strReplace, ProcessNavigatorConstants.MessageStatus.STATUS_INFORMATION)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Replacing hyperlinks containing " & strFind & " with " & strReplace, ProcessNavigatorConstants.MessageStatus.trLow)
         Call ReplaceHyperlink(strFind, strReplace, blnCaseSensitive)
 
     End Sub
     Protected Sub ProcessUpdateToVSDMHyperlinkLoadTimeAction(ByVal updateToVSDMHyperlinkItem As UpdateToVSDMHyperlinkLTPItem)
         Dim strOldAddress As String = Nothing
-        If SourceType = ProcessNavigatorConstants.enumObjMode.MappedVisio Then
+        If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
             Dim pageVis As Visio.Page = Nothing
             Dim shapeVis As Visio.Shape = Nothing
             Dim hyperlinkVis As Visio.Hyperlink = Nothing
@@ -751,7 +751,7 @@ Public MustInherit Class DocumentBase
                 Next '/ Shape
             Next '/ VisPage
 
-        ElseIf SourceType = ProcessNavigatorConstants.enumObjMode.File Then
+        ElseIf SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
             Dim hyperlinkEntity As Hyperlink = Nothing
             For Each allHmeWithHyperlink As ElementBase In From e In AllElements Where e.Hyperlinks.Count > 0
                 For intHyperlinkPosition As Int16 = 1 To allHmeWithHyperlink.Hyperlinks.Count
@@ -760,7 +760,7 @@ Public MustInherit Class DocumentBase
                     UpdateHyperlinkAddress(hyperlinkEntity.Address, updateToVSDMHyperlinkItem)
                     '** Push new hyperlink to our hyperlink cache
 
-                    If intHyperlinkPosition = 1 AndAlso (allHmeWithHyperlink.ElementType = ProcessNavigatorConstants.ShapeType.typActivity OrElse allHmeWithHyperlink.ElementType = ProcessNavigatorConstants.ShapeType.typDeliverable) AndAlso String.Compare(strOldAddress, hyperlinkEntity.Address, False) <> 0 Then
+                    If intHyperlinkPosition = 1 AndAlso (allHmeWithHyperlink.ElementType = ProcessNavigatorConstants.ShapeType.trActivity OrElse allHmeWithHyperlink.ElementType = ProcessNavigatorConstants.ShapeType.trDeliverable) AndAlso String.Compare(strOldAddress, hyperlinkEntity.Address, False) <> 0 Then
                         allHmeWithHyperlink.HyperlinkAddress = hyperlinkEntity.Address
                     End If
                 Next

@@ -164,7 +164,7 @@ Public MustInherit Class DocumentsBase
 
                 ' An entry already loaded from Visio is returned as it is. Only a missing entry or
                 ' one loaded from XML goes on to be opened in Visio.
-                If docDoc Is Nothing OrElse docDoc.SourceType = ProcessNavigatorConstants.enumObjMode.XMLEnum Then
+                If docDoc Is Nothing OrElse docDoc.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 
 
                     ' Gets the filename
@@ -254,22 +254,22 @@ Public MustInherit Class DocumentsBase
 
                                 ' The version label is used only in the progress message below.
                                 Select Case vrVisioVersion
-                                    Case VisioSupport.enumVisioVersion.V03
+                                    Case VisioSupport.enumVisioVersion.trVisio2003
                                         strVersion = "2003"
-                                    Case VisioSupport.enumVisioVersion.V07
+                                    Case VisioSupport.enumVisioVersion.trVisio2007
                                         strVersion = "2007"
-                                    Case VisioSupport.enumVisioVersion.V10
+                                    Case VisioSupport.enumVisioVersion.trVisio2010
                                         strVersion = "2010"
-                                    Case VisioSupport.enumVisioVersion.V13
+                                    Case VisioSupport.enumVisioVersion.trVisio2013
                                         strVersion = "2013"
-                                    Case VisioSupport.enumVisioVersion.V16
+                                    Case VisioSupport.enumVisioVersion.trVisio2016
                                         strVersion = "2016"
                                     Case Else
                                         strVersion = g_appVisio.version
                                 End Select
 
                                 ' Loads the document in Visio
-                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading in Visio : " & strVersion, ProcessNavigatorConstants.MessageStatus.Information)
+                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading in Visio : " & strVersion, ProcessNavigatorConstants.MessageStatus.trLow)
 
                                 Try
                                     ' 20110523 - #195 When the user declines a save of a Visio document, the ThisDocument_Before_close event is raised.
@@ -371,9 +371,9 @@ Public MustInherit Class DocumentsBase
                         ' entry in its place.
                         If docDoc Is Nothing = False Then
 
-                            If docDoc.SourceType = ProcessNavigatorConstants.enumObjMode.XMLEnum Then
+                            If docDoc.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 
-                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing from XML scope", ProcessNavigatorConstants.MessageStatus.Verbose)
+                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing from XML scope", ProcessNavigatorConstants.MessageStatus.trMedium)
 
                                 Delete(strFullPathAndFileName)
 
@@ -384,7 +384,7 @@ Public MustInherit Class DocumentsBase
 
 
                         ' Adds the new Visio document to the PN Object Collection
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding to ProcessObjects", ProcessNavigatorConstants.MessageStatus.Verbose)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding to ProcessObjects", ProcessNavigatorConstants.MessageStatus.trMedium)
 
                         If Not IsLoaded(strFullPathAndFileName) Then
 
@@ -518,7 +518,7 @@ Public MustInherit Class DocumentsBase
     Protected Sub BeginVisioScope(strFullPathAndFilename As String, strTemplateFileName As String)
 
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Initialising Visio scope for " & strFullPathAndFilename, ProcessNavigatorConstants.MessageStatus.Information)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Initialising Visio scope for " & strFullPathAndFilename, ProcessNavigatorConstants.MessageStatus.trLow)
 
         Dim objPOBJCollectionWrapper As Short
         Dim objDocument As DocumentBase
@@ -551,7 +551,7 @@ Public MustInherit Class DocumentsBase
                 ' 20130916 - ISSUE #59: Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
                 If Not objDocument.Document.Saved Then
 
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("File has changed. Saving ...", ProcessNavigatorConstants.MessageStatus.Information)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("File has changed. Saving ...", ProcessNavigatorConstants.MessageStatus.trLow)
 
                     ' Save failures are reported but not rethrown, so the in-scope notification
                     ' below still fires for a read-only file.
@@ -614,7 +614,7 @@ Public MustInherit Class DocumentsBase
                     Select Case COMEx.ErrorCode
 
                         Case -2147418111 ' RPC_E_CALL_REJECTED
-                            If RunMode = ProcessNavigatorConstants.enumRunMode.Client Then
+                            If RunMode = ProcessNavigatorConstants.enumRunMode.trNormal Then
 
                                 Dim errorMessage As String
 
@@ -623,7 +623,7 @@ Public MustInherit Class DocumentsBase
 
                                 System.Windows.Forms.MessageBox.Show(errorMessage)
 
-                                gProcessModel.EventProgress.ReportEvent(errorMessage, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumMessageType.Error)
+                                gProcessModel.EventProgress.ReportEvent(errorMessage, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 
                                 ' Required to cause the loop to repeat
                                 blnExitRoutine = False
@@ -666,13 +666,13 @@ Public MustInherit Class DocumentsBase
         ' first.
         DoEvents()
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Ending Visio scope for " & strFullPathAndFilename, ProcessNavigatorConstants.MessageStatus.Information)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Ending Visio scope for " & strFullPathAndFilename, ProcessNavigatorConstants.MessageStatus.trLow)
 
         Dim objDoc As DocumentBase
         objDoc = Me.Item(strFullPathAndFilename)
 
 
-        If objDoc.SourceType = ProcessNavigatorConstants.enumObjMode.VisioEnum Then
+        If objDoc.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
 
 
             ' Saves the drawing
@@ -681,7 +681,7 @@ Public MustInherit Class DocumentsBase
                 ' 20130916 - ISSUE #59: Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
                 If Not objDoc.Document.Saved Then
 
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving ...", ProcessNavigatorConstants.MessageStatus.Verbose)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving ...", ProcessNavigatorConstants.MessageStatus.trMedium)
 
                     Try
 
@@ -701,7 +701,7 @@ Public MustInherit Class DocumentsBase
 
 
             ' Removes the document from the VisioDocumentCollection instance
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing file in Visio session", ProcessNavigatorConstants.MessageStatus.Verbose)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing file in Visio session", ProcessNavigatorConstants.MessageStatus.trMedium)
 
             Dim appEndObjectVisio As Visio.Application
 
@@ -731,7 +731,7 @@ Public MustInherit Class DocumentsBase
             If blnReload Then
 
                 ' Re-adds the model to ProcessObjects
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading from Xml", ProcessNavigatorConstants.MessageStatus.Verbose)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading from Xml", ProcessNavigatorConstants.MessageStatus.trMedium)
                 Add(strFullPathAndFilename)
             End If
 
@@ -789,16 +789,16 @@ Public MustInherit Class DocumentsBase
         Dim objPOBJCollectionWrapper As Short
 
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.Verbose)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         ' BEGIN ISSUE #65: Use error proofed process for accessor to the Visio object
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.Verbose)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         If objPOBJCollectionWrapper = 7 Then
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new process map in Visio", ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new process map in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
             Try
                 g_appVisio.Documents.add(strFullPathAndFileName)
@@ -829,7 +829,7 @@ Public MustInherit Class DocumentsBase
 
         If objPOBJCollectionWrapper = 7 Then
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
             Try
                 VisioSupport.OpenDocument(g_appVisio, strFullPathAndFileName)
@@ -859,7 +859,7 @@ Public MustInherit Class DocumentsBase
 
         If objPOBJCollectionWrapper = 7 Then
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
             Try
                 docDoc = VisioSupport.OpenDocument(g_appVisio, strFullPathAndFileName)

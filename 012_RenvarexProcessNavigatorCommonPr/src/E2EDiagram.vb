@@ -20,7 +20,7 @@ Public Class E2EDiagram : Inherits DocumentBase
         ' Visio page collections are 1-based. Every page is wrapped before ProcessActions
         ' runs, so actions that use E2EDiagramPages(1) find it.
         For shtPageIndex As Short = 1 To DirectCast(Document, Visio.IVDocument).Pages.Count
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & DirectCast(Document, Visio.IVDocument).Pages.Item(shtPageIndex).Name, ProcessNavigatorConstants.MessageStatus.ProgressMessage)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & DirectCast(Document, Visio.IVDocument).Pages.Item(shtPageIndex).Name, ProcessNavigatorConstants.MessageStatus.trMedium)
             AddE2EPage(DirectCast(Document, Visio.IVDocument).Pages.Item(shtPageIndex), blnEnableUpgrade)
         Next shtPageIndex
 
@@ -53,7 +53,7 @@ Public Class E2EDiagram : Inherits DocumentBase
         Dim blnActionProbablyCauseError As Boolean = False
 
         Try
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", ProcessNavigatorConstants.MessageStatus.ProgressMessage)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", ProcessNavigatorConstants.MessageStatus.trMedium)
 
             If loadTimeProcessingInterface.HasItems Then
 
@@ -77,13 +77,13 @@ Public Class E2EDiagram : Inherits DocumentBase
                     End Try
                 Next itemUpdateToVSDMHyperlinksLTPItem
                 ' The solution XML is written back only when running inside the Visio add-in.
-                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.VisioAddIn Then
+                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                     Using objSolutionXmlFileInterface As New VisioAPISolutionXmlFileInterface(Document)
                         objSolutionXmlFileInterface.UpdateSolutionXML(Me)
                     End Using
                 End If
             End If
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage(String.Concat("Finished load-time actions"), ProcessNavigatorConstants.MessageStatus.ProgressMessage)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage(String.Concat("Finished load-time actions"), ProcessNavigatorConstants.MessageStatus.trMedium)
         Catch ex As Exception
             gProcessModel.EventProgress.RaiseUnanticipatedException("An error has occurred processing actions in the Map " & FullPathAndFileName, ex)
 
@@ -1315,7 +1315,7 @@ Public Class E2EDiagram : Inherits DocumentBase
 
     Friend Sub New(ByRef xmlnodeE2EDiagram As Xml.XmlNode, ByVal strSourceFile As String, ByRef objVisioFileInterface As VisioFileInterface)
 
-        MyBase.New(ProcessNavigatorConstants.enumXMLSourceType.SolutionXML, objVisioFileInterface)
+        MyBase.New(ProcessNavigatorConstants.enumXMLSourceType.trVDX, objVisioFileInterface)
 
         Dim xmlnamespacemanManager As New Xml.XmlNamespaceManager(xmlnodeE2EDiagram.OwnerDocument.NameTable)
         xmlnamespacemanManager.AddNamespace("visio", xmlnodeE2EDiagram.NamespaceURI)
@@ -1329,14 +1329,14 @@ Public Class E2EDiagram : Inherits DocumentBase
         ' If there is no version element, the version stays "1" from the field initialiser.
         If Not nodeVersion Is Nothing Then mstrVersion = CType(VisioFileInterface, SolutionXmlFileInterface).XmlDecodeString(nodeVersion.InnerText)
 
-        LoadStatus = ProcessNavigatorConstants.enumLoadStatus.Loaded
+        LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
     End Sub
 
     Public ReadOnly Property Version As String
         Get
             ' The version is reloaded from the document only for host-file objects whose
             ' version is Nothing.
-            If SourceType = ProcessNavigatorConstants.enumObjMode.FromHostFile Then    ' Versions are only maintained in solutions (not yet in catalogue though)
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then    ' Versions are only maintained in solutions (not yet in catalogue though)
                 If mstrVersion Is Nothing Then
                     Using objSolutionXmlFileInterface As SolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Document)
                         mstrVersion = objSolutionXmlFileInterface.Version

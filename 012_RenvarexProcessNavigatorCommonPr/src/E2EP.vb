@@ -123,7 +123,7 @@ Public Class E2EP
 
     Public Overrides ReadOnly Property ElementType() As ProcessNavigatorConstants.ShapeType
         Get
-            ElementType = ProcessNavigatorConstants.ShapeType.objtypE2EP
+            ElementType = ProcessNavigatorConstants.ShapeType.trE2EP
         End Get
     End Property
 
@@ -285,7 +285,7 @@ Public Class E2EP
                 strbDataStorageXML.Append(GetXMLElementWithAttributes(c_strPageYTagName, Me.PageY, "MR", HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & UniqueID))
             End If
             '  </PageY>
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.XMLSaveTypeFilterable Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 '  <Properties>
                 If Me.MatchingReference(Nothing, Nothing) IsNot Nothing Then
                     strbDataStorageXML.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, Me.MatchingReference(Nothing, Nothing)))
@@ -377,7 +377,7 @@ Public Class E2EP
             CurrentExecutionPath.Path = objToken.ReceivingElement.Name
         Else
 
-            If objToken.ReceivingElement.ElementType = ProcessNavigatorConstants.ShapeType.objtypIntersection Then
+            If objToken.ReceivingElement.ElementType = ProcessNavigatorConstants.ShapeType.trRelationship Then
                 ' Do not include intersections in an Execution Path's name
                 ' as they can result in very long e2ep names and the 
                 ' intersection name itself is rarely of real value
@@ -393,12 +393,12 @@ Public Class E2EP
         End If
 
         Select Case objToken.ReceivingElement.ElementType
-            Case ProcessNavigatorConstants.ShapeType.objtypActivity
+            Case ProcessNavigatorConstants.ShapeType.trActivity
                 If E2EPActivities.Contains(CType(objToken.ReceivingElement, Activity)) Then
                 Else
                     E2EPActivities.Add(CType(objToken.ReceivingElement, Activity))
                 End If
-            Case ProcessNavigatorConstants.ShapeType.objtypDeliverable
+            Case ProcessNavigatorConstants.ShapeType.trDeliverable
                 If E2EPDeliverables.Contains(CType(objToken.ReceivingElement, Deliverable)) Then
                 Else
                     E2EPDeliverables.Add(CType(objToken.ReceivingElement, Deliverable))

@@ -53,7 +53,7 @@ Partial Public Class E2ERoutesFinder
         For Each routeCollection As Collection(Of ElementBase) In mcolE2ERoutes
             ' Every route holds at least the start element, so the last index is valid.
             Dim objEndPoint As VariableConnectionPointsElementBase = routeCollection(routeCollection.Count - 1)
-            If objEndPoint.ElementType = ProcessNavigatorConstants.ShapeType.kDeliverable Then
+            If objEndPoint.ElementType = ProcessNavigatorConstants.ShapeType.trDeliverable Then
                 bolHere = False
                 ' With bolUnique, routes ending at one deliverable give one entry. For example,
                 ' two routes ending at D3 give 1 instead of 2.

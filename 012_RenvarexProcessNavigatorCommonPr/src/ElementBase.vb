@@ -249,9 +249,9 @@ Partial Public MustInherit Class ElementBase
         End If
         ' Only these two source types load properties here; any other leaves them unset.
         Select Case ParentMap.XMLSourceType
-            Case enumXMLSourceType.trSolutionXML
+            Case enumXMLSourceType.trVDX
                 InitialisePropertiesFromSolutionXML(ParentMap.VisioFileInterface)
-            Case enumXMLSourceType.trVisibleNodeInfo
+            Case enumXMLSourceType.trCatalogue
                 objTempXMLNode = xmlnodeObject.SelectSingleNode(UseVisioXMLNamespace(c_strPropertiesTagName), NamespaceManager)
                 If Not objTempXMLNode Is Nothing Then
                     mobjProperties = New Properties(objTempXMLNode, Me)
@@ -376,7 +376,7 @@ Partial Public MustInherit Class ElementBase
             Try
                 ' Node shapes are kept named "Node" in Visio; any failure to rename is
                 ' ignored.
-                If ElementType = ProcessNavigatorConstants.ShapeType.sobjNode Then
+                If ElementType = ProcessNavigatorConstants.ShapeType.trNode Then
                     If CType(Source, IVShape).Name <> c_strNodeTagName Then
                         CType(Source, IVShape).Name = c_strNodeTagName
                     End If
@@ -462,33 +462,33 @@ Partial Public MustInherit Class ElementBase
             'the correct new class.
             strElementType = CType("Not a known Renvarex shape.", String)
             Select Case Me.ElementType
-                Case ShapeType.sobjActivity
+                Case ShapeType.trActivity
                     strElementType = CType(c_strActivityTagName, String)
-                Case ShapeType.sobjDeliverable
+                Case ShapeType.trDeliverable
                     strElementType = CType(c_strDeliverableTagName, String)
-                Case ShapeType.sobjFeedbackEmail
+                Case ShapeType.trFeedbackEmail
                     strElementType = CType(c_strFeedbackEmailTagName, String)
-                Case ShapeType.sobjFlexiLane
+                Case ShapeType.trFlexilane
                     strElementType = CType(c_strFlexilaneTagName, String)
-                Case ShapeType.sobjHyperlinkCircle
+                Case ShapeType.trHyperlinkCircle
                     strElementType = CType(c_strHyperlinkCircleTagName, String)
-                Case ShapeType.sobjLane
+                Case ShapeType.trLane
                     strElementType = CType("Lane", String)
-                Case ShapeType.sobjLinksPageBorder
+                Case ShapeType.trLinksPage
                     strElementType = CType("LinksPageBorder", String)
-                Case ShapeType.sobjNode
+                Case ShapeType.trNode
                     strElementType = CType(c_strNodeTagName, String)
-                Case ShapeType.sobjObjChildrenOverview
+                Case ShapeType.trNonRenvarexShape
                     strElementType = CType("Not a known Renvarex shape.", String)
-                Case ShapeType.sobjOffPageConnector
+                Case ShapeType.trOffPageConnector
                     strElementType = CType("OffPageConnector2", String)
-                Case ShapeType.sobjRelationship
+                Case ShapeType.trRelationship
                     strElementType = "Connector"
-                Case ShapeType.sobjSwimlane
+                Case ShapeType.trSwimlane
                     strElementType = CType(c_strSwimlaneTagName, String)
-                Case ShapeType.sobjUnknownShapePlaceholder
+                Case ShapeType.trUnknownShapePlaceHolder
                     strElementType = CType(c_strUnknownShapePlaceholderTagName, String)
-                Case ShapeType.sobjE2EP
+                Case ShapeType.trE2EP
                     strElementType = CType(c_strE2EPTagName, String)
             End Select
 
@@ -759,7 +759,7 @@ Partial Public MustInherit Class ElementBase
     ''' </summary>
     Public Property Style As String
         Get
-            If Me.ParentMap.SourceType = enumObjMode.trObjModeXML Then
+            If Me.ParentMap.SourceType = enumObjMode.trSolutionXML Then
                 Return mstrStyle
             Else
                 Dim objMaster As Master = CType(Source, IVShape).Master
@@ -771,7 +771,7 @@ Partial Public MustInherit Class ElementBase
         End Get
         Set(ByVal value As String)
             ' Assignments on a Visio-backed map are dropped silently.
-            If Me.ParentMap.SourceType = enumObjMode.trObjModeXML Then
+            If Me.ParentMap.SourceType = enumObjMode.trSolutionXML Then
                 mstrStyle = value
             End If
         End Set
@@ -788,7 +788,7 @@ Partial Public MustInherit Class ElementBase
         Get
             Dim bolOnSeabed As Boolean = True
             Try
-                If Me.ElementType = ProcessNavigatorConstants.ShapeType.sobjNode Or Me.ElementType = ProcessNavigatorConstants.ShapeType.sobjE2EP Then
+                If Me.ElementType = ProcessNavigatorConstants.ShapeType.trNode Or Me.ElementType = ProcessNavigatorConstants.ShapeType.trE2EP Then
                     bolOnSeabed = False
                 Else
                     If Me.Children.Count Then
@@ -920,7 +920,7 @@ Partial Public MustInherit Class ElementBase
                 ' Reached once SimPassCountThisRun exceeds 3, so an element on a loop passes
                 ' at most four times in one run.
                 gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " has occurred 3 times on this run so will not pass its token.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
                 Return False
             End If
 
@@ -933,7 +933,7 @@ Partial Public MustInherit Class ElementBase
                 If SimIncomingBranchesCovered.Contains(objRelationship) = False Then
                     bolReturn = False
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " is an And Gate and is waiting to receive a token from " & objRelationship.ConnectName & " before passing its token.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
                 Else
                     SimCountdownToFire -= 1
                 End If
@@ -942,7 +942,7 @@ Partial Public MustInherit Class ElementBase
                 If SimMandatoryInputs().Count > 0 Then
                     SimCountdownToFire = CType(0, Integer)
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " is an And Gate and has received all " & SimMandatoryInputs().Count & " tokens.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
                 End If
             End If
 
@@ -1130,11 +1130,11 @@ Partial Public MustInherit Class ElementBase
                                                                 ": " &
                                                                 Me.ConnectName &
                                                                 " passing token to: ",
-                                                                ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                                                                ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Dim objElement As ElementBase
         'If a relationship, it passes to the connected element.
-        If Me.ElementType = ProcessNavigatorConstants.ShapeType.sobjRelationship Then
+        If Me.ElementType = ProcessNavigatorConstants.ShapeType.trRelationship Then
             ' A connector hands the token straight to its target element with the same ID and
             ' probability. Nothing is sent when the target is not set.
             objElement = CType(Me, Relationship).TargetConnectedElement.Element
@@ -1155,7 +1155,7 @@ Partial Public MustInherit Class ElementBase
             'Neighbour Chase
 
             'Next two blocks support drill down chasing of double hop lines
-            If Me.SimWaitForTokenReturnOnDrillDown = False And Me.Children.Count > 0 And Me.ElementType = ProcessNavigatorConstants.ShapeType.sobjActivity Then
+            If Me.SimWaitForTokenReturnOnDrillDown = False And Me.Children.Count > 0 And Me.ElementType = ProcessNavigatorConstants.ShapeType.trActivity Then
 
                 ' First visit to an activity that has a child page. The token is sent down
                 ' into that page instead of to the outputs, and the flag makes the next visit
@@ -1168,14 +1168,14 @@ Partial Public MustInherit Class ElementBase
                 ' The descent only happens, and the method only exits, when the token came
                 ' over a connector. Otherwise the flag is still set and the code below runs as
                 ' usual.
-                If objTokenReceived.GivingElement.ElementType = ProcessNavigatorConstants.ShapeType.sobjRelationship Then
+                If objTokenReceived.GivingElement.ElementType = ProcessNavigatorConstants.ShapeType.trRelationship Then
                     Dim objRelationship As Relationship = CType(objTokenReceived.GivingElement, Relationship)
 
                     Dim objGivingElement As ElementBase = objRelationship.SourceConnectedElement.Element
 
                     ' The source deliverable's child copies that are marked as inputs become
                     ' the entry points on the child page.
-                    If objGivingElement.ElementType = ProcessNavigatorConstants.ShapeType.sobjDeliverable Then
+                    If objGivingElement.ElementType = ProcessNavigatorConstants.ShapeType.trDeliverable Then
 
                         'Either the token was received directly from a relationship pointing at the input
                         'or we need to send the event process down to its children
@@ -1269,7 +1269,7 @@ Partial Public MustInherit Class ElementBase
                                                      objTokenReceived.TokenID,
                                                      objTokenReceived.PathProbability,
                                                      True)
-                    If Me.ElementType = ProcessNavigatorConstants.ShapeType.sobjDeliverable Then
+                    If Me.ElementType = ProcessNavigatorConstants.ShapeType.trDeliverable Then
                         ' The deliverable's parent rides on the returning token. This lets the
                         ' element that receives it send the token on only along the connector
                         ' that reaches that parent.
@@ -1572,7 +1572,7 @@ Partial Public MustInherit Class ElementBase
         ' Dereferences the picked connector's target element, so a connector whose target is
         ' not set throws here.
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("  Picking " & CType(objBranch.TargetConnectedElement.Element, ElementBase).Name & " from one of " & colRelationships.Count & " mutually exclusive branches",
-                    ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                    ProcessNavigatorConstants.MessageStatus.trMedium)
         Return objBranch
 
     End Function
@@ -1596,7 +1596,7 @@ Partial Public MustInherit Class ElementBase
                 Me.ConnectName &
                 " : " &
                 objToken.TokenID,
-                ProcessNavigatorConstants.MessageStatus.trMessageStatusVerbose)
+                ProcessNavigatorConstants.MessageStatus.trMedium)
 
             '------------
             'Register that something is going on @ the element level
@@ -1618,7 +1618,7 @@ Partial Public MustInherit Class ElementBase
             '----------------------------------------
             'Register the branch the token came down on so that 
             '    AND GATE elements know to fire
-            If objToken.GivingElement.ElementType = ProcessNavigatorConstants.ShapeType.sobjRelationship Then
+            If objToken.GivingElement.ElementType = ProcessNavigatorConstants.ShapeType.trRelationship Then
 
                 If Not Me.SimIncomingBranchesCovered.Contains(CType(objToken.GivingElement, Relationship)) Then
                     Me.SimIncomingBranchesCovered.Add(CType(objToken.GivingElement, Relationship))

@@ -108,7 +108,7 @@ Friend Class ExcelExportHelper
 			End Try
 
 			' Raised for every map, whether it was exported, skipped or failed.
-			gProcessModel.EventProgress.RaiseProgressIncrement(objMap.FullPathAndFileName & " completed", ProcessNavigatorConstants.MessageStatus.trStatusComplete, Nothing)
+			gProcessModel.EventProgress.RaiseProgressIncrement(objMap.FullPathAndFileName & " completed", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
 			intMap += 1
 		Loop
 	End Sub
@@ -127,7 +127,7 @@ Friend Class ExcelExportHelper
 	''' </summary>
 	Private Function OutputMap(ByVal objMap As Map, ByVal blnIncludeFilenames As Boolean) As Boolean
 
-		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Exporting " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trStatusComplete)
+		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Exporting " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
 
 		' ========================================
 		' Check the map can be exported
@@ -533,15 +533,15 @@ Friend Class ExcelExportHelper
 	Private Function GetExcelEdge(ByVal intPNSide As ProcessNavigatorConstants.ShapeSides) As String
 		Dim strSide As String = Nothing
 		Select Case intPNSide
-			Case ProcessNavigatorConstants.ShapeSides.trBottom
+			Case ProcessNavigatorConstants.ShapeSides.ssBottom
 				strSide = "Bottom"
-			Case ProcessNavigatorConstants.ShapeSides.trLeft
+			Case ProcessNavigatorConstants.ShapeSides.ssLeft
 				strSide = "Left"
-			Case ProcessNavigatorConstants.ShapeSides.trRight
+			Case ProcessNavigatorConstants.ShapeSides.ssRight
 				strSide = "Right"
-			Case ProcessNavigatorConstants.ShapeSides.trTop
+			Case ProcessNavigatorConstants.ShapeSides.sstop
 				strSide = "Top"
-			Case ProcessNavigatorConstants.ShapeSides.trUndetermined
+			Case ProcessNavigatorConstants.ShapeSides.ssUnknown
 				strSide = ""
 		End Select
 		Return strSide
@@ -1578,14 +1578,14 @@ Friend Class ExcelExportHelper
 					End If
 
 					Select Case objDataType
-						Case ProcessNavigatorConstants.enumVisioDataTypes.trString, ProcessNavigatorConstants.enumVisioDataTypes.trFixedList
+						Case ProcessNavigatorConstants.enumVisioDataTypes.trString, ProcessNavigatorConstants.enumVisioDataTypes.trListFix
 							strDataType = c_mstrDataTypeString
 							Try
 								strValue = objProperty.Value()
 							Catch objException As Exception
 								strValue = ""
 							End Try
-						Case ProcessNavigatorConstants.enumVisioDataTypes.trBoolean
+						Case ProcessNavigatorConstants.enumVisioDataTypes.trBool
 							strDataType = c_mstrDataTypeBoolean
 							Try
 								' Booleans are written as "1" or "0". Text CBool cannot convert
@@ -1599,7 +1599,7 @@ Friend Class ExcelExportHelper
 							Catch objException As Exception
 								strValue = ""
 							End Try
-						Case ProcessNavigatorConstants.enumVisioDataTypes.trDateTime
+						Case ProcessNavigatorConstants.enumVisioDataTypes.trDate
 							strDataType = c_mstrDataTypeDateTime
 							Try
 								' NoCurrentDateDefault makes a time-only value parse with date

@@ -748,7 +748,7 @@ Public Class ExcelImportHelper
         ' trUnknown covers every master matched neither by name nor by a model element's style.
         ' That includes the "UnknownShapePlaceholder" text Validation substitutes for blank
         ' masters, unless a model element carries that style.
-        If enumShapeType = ProcessNavigatorConstants.ShapeType.trUnknown Then
+        If enumShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
           ' The standard template page is now established at this level and does not need
           ' to be deleted later.
 
@@ -858,7 +858,7 @@ Public Class ExcelImportHelper
                 ' We need to establish in which map the element is to be found later on.
                 mcolElementMaps.Add(objMap.FullPathAndFileName, objObject.UniqueID)
 
-              Case ProcessNavigatorConstants.ShapeType.trLinksPageBorder
+              Case ProcessNavigatorConstants.ShapeType.trLinksPage
                 ' For links pages we need to sort out additional information.
                 Dim strFilename As String
                 strFilename = GetNodesContainingFilename(strReference)
@@ -972,13 +972,13 @@ Public Class ExcelImportHelper
               Dim objProperty As [Property] = objObject.Properties(strPropName)
               Select Case strPropType
                 Case c_mstrDataTypeDateTime
-                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trVisDateTime
+                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trDate
                 Case c_mstrDataTypeBoolean
-                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trVisBoolean
+                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trBool
                 Case c_mstrDataTypeNumber
-                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trVisNumber
+                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trNumber
                 Case c_mstrDataTypeString
-                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trVisString
+                  enumDataType = ProcessNavigatorConstants.enumVisioDataTypes.trString
               End Select
               objProperty.VisioDataType = enumDataType
               objProperty.Value = strPropValue
@@ -990,7 +990,7 @@ Public Class ExcelImportHelper
           ' Set Connection points
           ' Unknown shapes, Activities and Deliverables take variable connection points
           Select Case enumShapeType
-            Case ProcessNavigatorConstants.ShapeType.trUnknown, _
+            Case ProcessNavigatorConstants.ShapeType.trNoShapeType, _
                  ProcessNavigatorConstants.ShapeType.trActivity, _
                  ProcessNavigatorConstants.ShapeType.trDeliverable
               ProcessConnectionPoints(i, CType(objObject, VariableConnectionPointsElementBase))
@@ -1077,9 +1077,9 @@ Public Class ExcelImportHelper
 #Region " Overview "
 
   Private Function DeduceShapeTypeFromMasterDescription(ByVal strMasterString As String) As ProcessNavigatorConstants.ShapeType
-    ' This function can effectively be disabled by setting enumRtnValue = ShapeType.trUnknown
+    ' This function can effectively be disabled by setting enumRtnValue = ShapeType.trNoShapeType
 
-    Dim enumRtnValue As ProcessNavigatorConstants.ShapeType = ProcessNavigatorConstants.ShapeType.trUnknown
+    Dim enumRtnValue As ProcessNavigatorConstants.ShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType
 
     ' Does the shape master begin with one of our generic shape master names? If so, use that type
     enumRtnValue = GetShapeTypeFromTypeString(strMasterString)
@@ -1105,7 +1105,7 @@ Public Class ExcelImportHelper
   ''' give trFlexilane.
   ''' </summary>
   Private Function GetShapeTypeFromTypeString(ByVal strMasterString As String) As ProcessNavigatorConstants.ShapeType
-    Dim enumRtnValue As ProcessNavigatorConstants.ShapeType = ProcessNavigatorConstants.ShapeType.trUnknown
+    Dim enumRtnValue As ProcessNavigatorConstants.ShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType
 
     Select Case strMasterString.ToUpper
       Case "ACTIVITY", "EXTERNAL ACTIVITY", "DECISION"
@@ -1121,17 +1121,17 @@ Public Class ExcelImportHelper
       Case "NODE"
         enumRtnValue = ProcessNavigatorConstants.ShapeType.trNode
       Case "LINKSPAGEBORDER"
-        enumRtnValue = ProcessNavigatorConstants.ShapeType.trLinksPageBorder
+        enumRtnValue = ProcessNavigatorConstants.ShapeType.trLinksPage
       Case "CONNECTOR"
-        enumRtnValue = ProcessNavigatorConstants.ShapeType.trConnector
+        enumRtnValue = ProcessNavigatorConstants.ShapeType.trRelationship
       Case "OFFPAGECONNECTOR"
-        enumRtnValue = ProcessNavigatorConstants.ShapeType.trOffPageConnector2
+        enumRtnValue = ProcessNavigatorConstants.ShapeType.trOffPageConnector
     End Select
 
     ' Substring checks apply only when no exact name matched, and they run in this order.
     ' DELIVERABLE and HANDOVER are tested before ACTIVITY, so "Activity Deliverable" becomes a
     ' deliverable.
-    If enumRtnValue = ProcessNavigatorConstants.ShapeType.trUnknown Then
+    If enumRtnValue = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
       'Check if master string contains any known words
       If strMasterString.ToUpper().Contains("DELIVERABLE") Then
         enumRtnValue = ProcessNavigatorConstants.ShapeType.trDeliverable
@@ -1164,16 +1164,16 @@ Public Class ExcelImportHelper
     Dim intValue As Integer
 
     Select Case intSide
-      Case ProcessNavigatorConstants.ShapeSides.trTopSide
+      Case ProcessNavigatorConstants.ShapeSides.sstop
         intValue = GetConnectionPointsValue(mintTopConnectionPointsColumn, intIndex)
 
-      Case ProcessNavigatorConstants.ShapeSides.trBottomSide
+      Case ProcessNavigatorConstants.ShapeSides.ssBottom
         intValue = GetConnectionPointsValue(mintBottomConnectionPointsColumn, intIndex)
 
-      Case ProcessNavigatorConstants.ShapeSides.trLeftSide
+      Case ProcessNavigatorConstants.ShapeSides.ssLeft
         intValue = GetConnectionPointsValue(mintLeftConnectionPointsColumn, intIndex)
 
-      Case ProcessNavigatorConstants.ShapeSides.trRightSide
+      Case ProcessNavigatorConstants.ShapeSides.ssRight
         intValue = GetConnectionPointsValue(mintRightConnectionPointsColumn, intIndex)
     End Select
 
@@ -1199,23 +1199,23 @@ Public Class ExcelImportHelper
 
     Dim intValue As Integer
 
-    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.trTopSide)
+    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.sstop)
     ' Zero means the cell gave no count, so the element keeps its own default for that side.
     If intValue <> 0 Then
       objElement.TopConnectionPoints = intValue
     End If
 
-    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.trBottomSide)
+    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.ssBottom)
     If intValue <> 0 Then
       objElement.BottomConnectionPoints = intValue
     End If
 
-    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.trLeftSide)
+    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.ssLeft)
     If intValue <> 0 Then
       objElement.LeftConnectionPoints = intValue
     End If
 
-    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.trRightSide)
+    intValue = GetConnectionPointsOnSide(intIndex, ProcessNavigatorConstants.ShapeSides.ssRight)
     If intValue <> 0 Then
       objElement.RightConnectionPoints = intValue
     End If
@@ -2032,7 +2032,7 @@ Public Class ExcelImportHelper
               End If
               ' Unknown shape types are recorded under the placeholder's type string, matching
               ' the placeholder elements the first pass created for them.
-              If enumSourceShapeType = ProcessNavigatorConstants.ShapeType.trUnknown Then
+              If enumSourceShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
                 .ShapeType = GetShapeStringFromType(ProcessNavigatorConstants.ShapeType.trUnknownShapePlaceholder)
               Else
                 .ShapeType = GetShapeStringFromType(enumSourceShapeType)
@@ -2041,7 +2041,7 @@ Public Class ExcelImportHelper
               ' to left. An unrecognised edge name maps to trUnknownSide, for which
               ' GetConnectionPointsOnSide returns 0.
               If strSourceEdge Is Nothing Then
-                .Side = ProcessNavigatorConstants.ShapeSides.trRightSide
+                .Side = ProcessNavigatorConstants.ShapeSides.ssRight
               Else
                 .Side = GetShapeSide(strSourceEdge)
               End If
@@ -2073,14 +2073,14 @@ Public Class ExcelImportHelper
               If strTargetUniqueID IsNot Nothing Then
                 .ElementID = strTargetUniqueID
               End If
-              If enumTargetShapeType = ProcessNavigatorConstants.ShapeType.trUnknown Then
+              If enumTargetShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
                 .ShapeType = GetShapeStringFromType(ProcessNavigatorConstants.ShapeType.trUnknownShapePlaceholder)
               Else
                 .ShapeType = GetShapeStringFromType(enumTargetShapeType)
               End If
 
               If strTargetEdge Is Nothing Then
-                .Side = ProcessNavigatorConstants.ShapeSides.trLeftSide
+                .Side = ProcessNavigatorConstants.ShapeSides.ssLeft
               Else
                 .Side = GetShapeSide(strTargetEdge)
               End If
@@ -2124,15 +2124,15 @@ Public Class ExcelImportHelper
         strRtnValue = "HyperlinkCircle"
       Case ProcessNavigatorConstants.ShapeType.trLane
         strRtnValue = "Lane"
-      Case ProcessNavigatorConstants.ShapeType.trLinksPageBorder
+      Case ProcessNavigatorConstants.ShapeType.trLinksPage
         strRtnValue = "LinksPageBorder"
       Case ProcessNavigatorConstants.ShapeType.trNode
         strRtnValue = "Node"
-      Case ProcessNavigatorConstants.ShapeType.trOffPage
+      Case ProcessNavigatorConstants.ShapeType.trNonRenvarexShape
         strRtnValue = "Not a known Renvarex shape."
-      Case ProcessNavigatorConstants.ShapeType.trOffPageConnector2
+      Case ProcessNavigatorConstants.ShapeType.trOffPageConnector
         strRtnValue = "OffPageConnector2"
-      Case ProcessNavigatorConstants.ShapeType.trConnector
+      Case ProcessNavigatorConstants.ShapeType.trRelationship
         strRtnValue = "Connector"
       Case ProcessNavigatorConstants.ShapeType.trSwimlane
         strRtnValue = "Swimlane"
@@ -2153,8 +2153,8 @@ Public Class ExcelImportHelper
     ' to Unknown, Activity or Deliverable; Deliverable to Unknown or Activity. Every other pair
     ' is refused, including Deliverable to Deliverable and any pair involving a Node, swimlane
     ' or other type.
-    If enumShapeType1 = ProcessNavigatorConstants.ShapeType.trUnknown Then
-      If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trUnknown Then
+    If enumShapeType1 = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
+      If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
         blnRtnVal = True
       Else
         If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trActivity OrElse _
@@ -2165,7 +2165,7 @@ Public Class ExcelImportHelper
     Else
       Select Case enumShapeType1
         Case ProcessNavigatorConstants.ShapeType.trActivity
-          If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trUnknown Then
+          If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
             blnRtnVal = True
           Else
             If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trActivity OrElse _
@@ -2174,7 +2174,7 @@ Public Class ExcelImportHelper
             End If
           End If
         Case ProcessNavigatorConstants.ShapeType.trDeliverable
-          If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trUnknown Then
+          If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
             blnRtnVal = True
           Else
             If enumShapeType2 = ProcessNavigatorConstants.ShapeType.trActivity Then
@@ -2187,18 +2187,18 @@ Public Class ExcelImportHelper
   End Function
 
   Private Function GetShapeSide(ByVal strSide As String) As ProcessNavigatorConstants.ShapeSides
-    Dim enumRtnValue As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.trUnknownSide
+    Dim enumRtnValue As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.ssUnknown
 
     ' Edge names match case-insensitively; any other text gives trUnknownSide.
     Select Case strSide.ToUpper
       Case "TOP"
-        enumRtnValue = ProcessNavigatorConstants.ShapeSides.trTopSide
+        enumRtnValue = ProcessNavigatorConstants.ShapeSides.sstop
       Case "BOTTOM"
-        enumRtnValue = ProcessNavigatorConstants.ShapeSides.trBottomSide
+        enumRtnValue = ProcessNavigatorConstants.ShapeSides.ssBottom
       Case "LEFT"
-        enumRtnValue = ProcessNavigatorConstants.ShapeSides.trLeftSide
+        enumRtnValue = ProcessNavigatorConstants.ShapeSides.ssLeft
       Case "RIGHT"
-        enumRtnValue = ProcessNavigatorConstants.ShapeSides.trRightSide
+        enumRtnValue = ProcessNavigatorConstants.ShapeSides.ssRight
     End Select
 
     Return enumRtnValue
@@ -2427,7 +2427,7 @@ Public Class ExcelImportHelper
             ' IsValidConnection returns True only when both types are Unknown, Activity or
             ' Deliverable, so this Select always assigns objPredecessorObject.
             Select Case enumElementType
-              Case ProcessNavigatorConstants.ShapeType.trUnknown
+              Case ProcessNavigatorConstants.ShapeType.trNoShapeType
                 objPredecessorObject = CType(objMap.UnknownShapePlaceholders(strPredecessorRef), VariableConnectionPointsElementBase)
 
               Case ProcessNavigatorConstants.ShapeType.trActivity
@@ -2439,15 +2439,15 @@ Public Class ExcelImportHelper
             End Select
 
             'set up the connection in the appropriate objects
-            If enumPredecessorType = ProcessNavigatorConstants.ShapeType.trUnknown Then
+            If enumPredecessorType = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
               ' An unknown placeholder on either end records the link itself. An unknown
               ' successor takes the predecessor as an input on its left side, and an unknown
               ' predecessor takes the successor as an output on its right side. Both apply when
               ' both ends are unknown.
-              CType(objElement, UnknownShapePlaceholder).AddInputElement(objPredecessorObject, ProcessNavigatorConstants.ShapeSides.trLeftSide)
+              CType(objElement, UnknownShapePlaceholder).AddInputElement(objPredecessorObject, ProcessNavigatorConstants.ShapeSides.ssLeft)
             End If
-            If enumElementType = ProcessNavigatorConstants.ShapeType.trUnknown Then
-              CType(objPredecessorObject, UnknownShapePlaceholder).AddOutputElement(CType(objElement, VariableConnectionPointsElementBase), ProcessNavigatorConstants.ShapeSides.trRightSide)
+            If enumElementType = ProcessNavigatorConstants.ShapeType.trNoShapeType Then
+              CType(objPredecessorObject, UnknownShapePlaceholder).AddOutputElement(CType(objElement, VariableConnectionPointsElementBase), ProcessNavigatorConstants.ShapeSides.ssRight)
             End If
 
             ' Typed links are recorded on both ends. Activity after Activity gives an input

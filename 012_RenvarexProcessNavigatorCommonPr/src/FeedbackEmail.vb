@@ -103,7 +103,7 @@ Public Class FeedbackEmail
     ''' </remarks>
     Public Overrides ReadOnly Property ElementType() As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.shptFeedbackEmail
+            Return ProcessNavigatorConstants.ShapeType.trFeedbackEmail
         End Get
     End Property ' ElementType
 
@@ -294,7 +294,7 @@ Public Class FeedbackEmail
     ''' Each step stamps its target version into the ShapeVersion property and always returns True.
     ''' </summary>
     Private Function UpgradeFeedbackEmailTo2_4_1() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.trLow)
         Dim blnSuccess As Boolean = False
 
         ' Besides stamping the new version, this step tags the Visio shape with the feedback
@@ -307,7 +307,7 @@ Public Class FeedbackEmail
     End Function
 
     Private Function UpgradeFeedbackEmailTo2_5_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.trLow)
         Dim blnSuccess As Boolean = False
 
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_5_0
@@ -317,7 +317,7 @@ Public Class FeedbackEmail
 
     Private Function UpgradeFeedbackEmailTo2_4_2() As Boolean
         Dim blnSuccess As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.trLow)
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_4_2
         blnSuccess = True
         Return blnSuccess
@@ -325,14 +325,14 @@ Public Class FeedbackEmail
 
     Private Function UpgradeFeedbackEmailTo2_4_3() As Boolean
         Dim blnSuccess As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.2", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.4.2", ProcessNavigatorConstants.MessageStatus.trLow)
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_4_3
         blnSuccess = True
         Return blnSuccess
     End Function
 
     Private Function UpgradeFeedbackEmailTo2_6_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trLow)
         Dim blnSuccess As Boolean = False
 
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_6_0
@@ -341,7 +341,7 @@ Public Class FeedbackEmail
     End Function
 
     Private Function UpgradeFeedbackEmailTo2_5_1() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trLow)
         Dim blnSuccess As Boolean = False
 
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_5_1
@@ -350,7 +350,7 @@ Public Class FeedbackEmail
     End Function
 
     Private Function UpgradeFeedbackEmailTo2_7_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.dpmInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trLow)
         Dim blnSuccess As Boolean = False
         Me.Properties("ShapeVersion").Value = c_mstrFeedbackEmailVersion2_7_0
         blnSuccess = True

@@ -44,7 +44,7 @@ Public Class Flexilane
             Dim eLayout As Swimlane.trSwimlaneLayout
             Dim varLayout As String
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 eLayout = mintLayout
             Else
                 varLayout = Properties(c_strLayoutTagName).Value
@@ -67,7 +67,7 @@ Public Class Flexilane
             Dim strWidth As String
             Dim cellArg As Visio.Cell
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mintLayout = value
             Else
                 ' Returning early when the layout is unchanged stops a repeated set from
@@ -103,7 +103,7 @@ Public Class Flexilane
             Dim sngY1 As Double
             Dim sngY1Value As Double
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 LabelHeight = mshtLabelHeight
             Else
                 'Ensure that if any change has been made then they are taken account of
@@ -121,7 +121,7 @@ Public Class Flexilane
             Dim strNewValue As String
             Dim cellArg As Visio.Cell
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mshtLabelHeight = value
             Else
                 'value = percentage multiplier for height of LABEL section
@@ -144,7 +144,7 @@ Public Class Flexilane
             ' added or removed later are not reflected. Keys are lane numbers, so two children
             ' with the same LaneNumber make Add throw. Outside DIAGRAM_MODE the collection
             ' filled by the constructor is returned as it is.
-            If mblnCalledLanes = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.DIAGRAM_MODE Then
+            If mblnCalledLanes = False And ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 mcolLanes = New Collection
                 intMaxCount = Source.Shapes.Count
                 For intCount = 1 To intMaxCount
@@ -160,7 +160,7 @@ Public Class Flexilane
     End Property
     Public Property LaneColour() As Boolean
         Get
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 LaneColour = mblnLaneColour
             Else
                 ' Any nonzero result reads as True.
@@ -170,7 +170,7 @@ Public Class Flexilane
         Set(ByVal value As Boolean)
             Dim cellArg As Visio.Cell
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mblnLaneColour = value
             Else
                 cellArg = Source.Cells("Actions.C3")
@@ -183,7 +183,7 @@ Public Class Flexilane
 
     Public Property VisibleLanesCount() As Integer
         Get
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 VisibleLanesCount = mintVisibleLanesCount
             Else
                 ' CInt rounds a fractional cell result to the nearest integer, with halves
@@ -194,7 +194,7 @@ Public Class Flexilane
         Set(ByVal value As Integer)
             Dim cellArg As Visio.Cell
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mintVisibleLanesCount = value
             Else
                 cellArg = Source.Cells("Prop.CountOfSwimlanes")
@@ -213,7 +213,7 @@ Public Class Flexilane
             Dim strWidth As String = Nothing
             Dim strCellState As String
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 SizedToPage = mblnSizedToPage
             Else
                 ' In horizontal layout the shape's Height cell carries the width template and
@@ -270,7 +270,7 @@ Public Class Flexilane
         Set(ByVal value As Boolean)
             ' Outside solution mode the value is derived from the formulas and a set is
             ' ignored. SizeToPage applies the formulas instead.
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.SOLUTION_MODE Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mblnSizedToPage = value
             Else
                 'Can't set SizedToPage
@@ -823,7 +823,7 @@ Public Class Flexilane
 
     Public Overrides ReadOnly Property ElementType() As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.FLEXILANE
+            Return ProcessNavigatorConstants.ShapeType.trFlexilane
         End Get
     End Property
 #End Region

@@ -54,7 +54,7 @@ Public Class HyperlinkCircle
 
     Public Overrides ReadOnly Property ElementType As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.HyperlinkCircle
+            Return ProcessNavigatorConstants.ShapeType.trHyperlinkCircle
         End Get
     End Property
 
@@ -166,7 +166,7 @@ Public Class HyperlinkCircle
 
             ' The properties block is written only for save types at or above XMLForFullLoad,
             ' so this depends on the order of values in the enum.
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.XMLForFullLoad Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If Me.MatchingReference Is Nothing Then
                     strXMLString.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                 Else
@@ -240,7 +240,7 @@ Public Class HyperlinkCircle
 #Region " Private Methods "
 
     Private Function UpgradeHyperlinkCircleTo2_4_1() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.Verbose)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.trMedium)
         Dim blnStatus As Boolean = False
 
         '  Add Type tag
@@ -255,7 +255,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_5_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.Verbose) '  Modified to match version //TTP8313
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version //TTP8313
         Dim blnStatus As Boolean = False
 
         '  No changes required as Version 2.4 just had changes to trigger the process model
@@ -272,7 +272,7 @@ Public Class HyperlinkCircle
         Dim blnStatus As Boolean = False
 
         '  Version 2.5.1 can now create Height and Width cells if missing //TTP8356
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.Verbose) '  Modified to match version //TTP8313 // Remove _FL 8228
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version //TTP8313 // Remove _FL 8228
 
         '  Update the version property
         Properties("ShapeVersion").Value = c_mstrHyperlinkCircleVersion2_5_1
@@ -283,7 +283,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_6_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.Verbose)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trMedium)
         Dim blnStatus As Boolean = False
 
         '  Update the version property
@@ -298,7 +298,7 @@ Public Class HyperlinkCircle
         Dim blnStatus As Boolean = False
 
         '  Version 2.5.2 now stores Icon Type for HLC //TTP8352
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.Verbose) '  Modified to match version // Remove _FL 8228
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version // Remove _FL 8228
 
         '  Update the version property
         Properties("ShapeVersion").Value = c_mstrHyperlinkCircleVersion2_5_2
@@ -309,7 +309,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_7_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.0", ProcessNavigatorConstants.MessageStatus.Verbose)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.0", ProcessNavigatorConstants.MessageStatus.trMedium)
         Dim blnStatus As Boolean = False
 
         '  Update the version property
@@ -398,7 +398,7 @@ Public Class Lane
         Get
             ' In XML import mode values come from the fields filled by the XML constructor.
             ' Otherwise they are read live from the Visio shape on every call.
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.XMLImportMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Return mintLaneNumber
             Else
                 Return DirectCast(Me.Source, Microsoft.Office.Interop.Visio.IVShape).Cells("Prop.Lane").ResultInt(Microsoft.Office.Interop.Visio.VisUnitCodes.visNoCast, -1)
@@ -408,7 +408,7 @@ Public Class Lane
 
     Public Property Width As Double
         Get
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.XMLImportMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Return mdblWidth
             Else
                 Dim dblContainerWidth As Double = TryCast(TryCast(Me.Source, Microsoft.Office.Interop.Visio.IVShape).ContainingShape, Microsoft.Office.Interop.Visio.IVShape).Cells(c_strWidthTagName).ResultIU
@@ -422,7 +422,7 @@ Public Class Lane
             End If
         End Get
         Set(ByVal value As Double)
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.XMLImportMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mdblWidth = value
             Else
                 Dim dblOriginalPinX As Double
@@ -452,7 +452,7 @@ Public Class Lane
 
     Public Property LaneText As String
         Get
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.XMLImportMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Return mstrLaneText
             Else
                 Return DirectCast(Me.Source, Microsoft.Office.Interop.Visio.IVShape).Text
@@ -460,7 +460,7 @@ Public Class Lane
         End Get
         Set(ByVal value As String)
 
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.XMLImportMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mstrLaneText = value
 
             ElseIf Me.Source IsNot Nothing Then
@@ -643,7 +643,7 @@ Public Class Lane
 
     Public Overrides ReadOnly Property ElementType As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.Lane
+            Return ProcessNavigatorConstants.ShapeType.trLane
         End Get
     End Property
 

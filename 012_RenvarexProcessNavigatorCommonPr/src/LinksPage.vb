@@ -130,7 +130,7 @@ Public Class LinksPage
 	Private Function UpgradeLinksPageTo2_2_1() As Boolean
 		Dim blnReturn As Boolean = False
 
-		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " + Me.Name + " From v2.2.0", ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.Debug)
+		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " + Me.Name + " From v2.2.0", ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.trHigh)
 
 		' The property is removed before ShapeVersion is stamped, so the stored version only
 		' advances after the removal.
@@ -144,7 +144,7 @@ Public Class LinksPage
 	Private Function UpgradeLinksPageTo2_3_0() As Boolean
 		Dim blnReturn As Boolean = False
 
-		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " + Me.Name + " From v2.2.1", ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.Debug)
+		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " + Me.Name + " From v2.2.1", ProcessNavigator.Common.Helper.ProcessNavigatorConstants.MessageStatus.trHigh)
 
 		Me.Properties("ShapeVersion").Value = c_mstrLinksPageVersion2_3_0
 
@@ -154,7 +154,7 @@ Public Class LinksPage
 
 	Public Overrides ReadOnly Property ElementType() As ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeType
 		Get
-			Return (ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeType.LinkPage)
+			Return (ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeType.trLinksPage)
 		End Get
 	End Property
 

@@ -211,7 +211,7 @@ Public Class Map
             TopLevelActivities = New Collection
 
             For Each mppTopLevelPage In MapPages
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(mppTopLevelPage.Name, MessageStatus.trTechnicalInfo)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(mppTopLevelPage.Name, MessageStatus.trMedium)
                 If mppTopLevelPage.IsTopLevel Then
                     ' Added without keys, page by page in MapPages order and by page rank
                     ' within each top-level page.
@@ -274,7 +274,7 @@ Public Class Map
             ' The E2E branch always saves with trSave and ignores intSolutionXMLSaveType.
             If mbolTreatAsE2E Then
                 ediE2EDiagram = New E2EDiagram
-                strXML.Append(ediE2EDiagram.SolutionXML2FirstTime(ProcessNavigatorConstants.enumSolutionXMLSaveType.trSave, m_strCatalogueFullPathAndFileName))
+                strXML.Append(ediE2EDiagram.SolutionXML2FirstTime(ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX, m_strCatalogueFullPathAndFileName))
                 ediE2EDiagram = Nothing
             Else
                 strXML.Append(GetXMLElementOpen(c_strMapTagName))
@@ -282,7 +282,7 @@ Public Class Map
                 strXML.Append(GetXMLElementOpen(c_strMapPagesTagName))
 
                 For Each mppMapPage As MapPage In MapPages
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mppMapPage.Relationships.Count.ToString, MessageStatus.trException)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mppMapPage.Relationships.Count.ToString, MessageStatus.trMedium)
 
                     For Each rshRelationship As Relationship In mppMapPage.Relationships
                         ' Secondary relationship properties are refreshed before each page is
@@ -296,7 +296,7 @@ Public Class Map
                 strXML.Append(GetXMLElementClose(c_strMapPagesTagName))
                 strXML.Append(GetXMLElement(c_strMatchingReferenceTagName, MatchingReference))
 
-                If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trSave Then
+                If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX Then
                     Dim dteNow As DateTime = Now
                     ' Saved as ticks of local time, and only for trSave; catalogue exports
                     ' carry no save time.
@@ -308,7 +308,7 @@ Public Class Map
 
                 ' Written as "True"/"False", which InitFromXMLNode reads back with CBool. Only
                 ' trSave writes it.
-                If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trSave Then strXML.Append(GetXMLElement(c_strUndergoingApprovalTagName, CStr(UndergoingApproval)))
+                If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX Then strXML.Append(GetXMLElement(c_strUndergoingApprovalTagName, CStr(UndergoingApproval)))
 
                 strXML.Append(GetXMLElementClose(c_strMapTagName))
             End If
@@ -403,7 +403,7 @@ Public Class Map
 
     Public ReadOnly Property Styles() As Styles
         Get
-            If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 ' Styles exist only for trSource maps; a new instance is built on every read.
                 Return New Styles(Me)
             Else
@@ -461,9 +461,9 @@ Public Class Map
 
         Dim xmlnodeFileDetails As System.Xml.XmlNode
         Select Case XMLSourceType
-            Case ProcessNavigatorConstants.enumXMLSourceType.trVisioFile
+            Case ProcessNavigatorConstants.enumXMLSourceType.trVDX
                 mdteVisioTimeSaved = visioFileInterface.VisioTimeSavedDate
-            Case ProcessNavigatorConstants.enumXMLSourceType.trXMLCatalogue
+            Case ProcessNavigatorConstants.enumXMLSourceType.trCatalogue
                 ' A catalogue map must sit inside a File element with a FullPathAndFileName
                 ' child, as WriteSingleFileCatalogue writes it. The passed strSourceFile is
                 ' replaced by that text, and a missing element throws here.
@@ -481,13 +481,13 @@ Public Class Map
 
         'Process Load-Time Actions.
         Select Case XMLSourceType
-            Case ProcessNavigatorConstants.enumXMLSourceType.trVisioFile
+            Case ProcessNavigatorConstants.enumXMLSourceType.trVDX
                 ' Load-time actions run only for trVisioFile sources, while
                 ' mVisioFileInterface is still set; it is cleared right after. Catalogue maps
                 ' keep their LoadStatus unchanged.
                 ProcessActions()
                 mVisioFileInterface = Nothing
-                LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trPropertiesLoadedFromVDX
+                LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
         End Select
 
     End Sub
@@ -551,14 +551,14 @@ Public Class Map
         Dim intPageCount As Short
 
         If blnEnableUpgrade Then
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading Masters", MessageStatus.trException)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading Masters", MessageStatus.trMedium)
             Dim mstThisMaster As Master
             Dim sisCount As Short
             sisCount = Document.Masters.Count
             For intPageCount = 1 To sisCount
                 mstThisMaster = Document.Masters(intPageCount)
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(mstThisMaster.Name, MessageStatus.trException)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(mstThisMaster.Name, MessageStatus.trMedium)
 
                 ' Only masters that pass both VisioSupport checks are upgraded. A failure on
                 ' one master is reported and the loop continues.
@@ -581,17 +581,17 @@ Public Class Map
 
         intMaxPageCount = Document.Pages.Count
 
-        gProcessModel.EventProgress.RaiseProgressBegin("Loading map", intMaxPageCount, MessageStatus.trException, True)
+        gProcessModel.EventProgress.RaiseProgressBegin("Loading map", intMaxPageCount, MessageStatus.trMedium, True)
 
         '** Load the pages in the map.
         For intPageCount = 1 To intMaxPageCount
 
             'Let the user know the page that we are loading.
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages.Item(intPageCount).Name, MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages.Item(intPageCount).Name, MessageStatus.trMedium)
 
             ' Per-page progress increments are raised only for trMaestroEngine.
-            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
-                gProcessModel.EventProgress.RaiseProgressIncrement("", MessageStatus.trException, Nothing)
+            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
+                gProcessModel.EventProgress.RaiseProgressIncrement("", MessageStatus.trMedium, Nothing)
             End If
 
             ' Pages whose name already exists (case-insensitive) are skipped.
@@ -600,7 +600,7 @@ Public Class Map
         Next intPageCount
 
         'Tell the user we have finished
-        gProcessModel.EventProgress.RaiseProgressEnd("", MessageStatus.trException, False)
+        gProcessModel.EventProgress.RaiseProgressEnd("", MessageStatus.trMedium, False)
 
         ' NoVbaSupported is re-read from the document on each call.
         If NoVbaSupported = False Then
@@ -658,7 +658,7 @@ Public Class Map
     Public Function CreatePage(ByRef strPageName As String) As MapPage
         Dim pagPageVisio As Page
 
-        If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+        If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
             'name conflict - in process model maps we allow named pages to be overwritten.
             'May be different for Maestro.  Problem is that named pages will clash with 
             'background and foreground pages in AE
@@ -709,7 +709,7 @@ Public Class Map
             mppMapPage = New MapPage(pagObj, Me)
 
             'Let the user know how many shapes we need to process.
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Shapes - " & pagObj.Shapes.Count.ToString, MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Shapes - " & pagObj.Shapes.Count.ToString, MessageStatus.trMedium)
 
             ' Shapes are handed to the page from the highest index to the lowest. CShort
             ' throws on pages with more than 32767 shapes.
@@ -718,11 +718,11 @@ Public Class Map
                 mppMapPage.Add(shpShape, blnEnableUpgrade)
 
                 'Let the user know the shape that we are processing.
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(shpShape.Name.ToString, MessageStatus.trTechnicalInfo)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(shpShape.Name.ToString, MessageStatus.trMedium)
             Next zzzintIndex
 
             '*** Add relationship information
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mppMapPage.Relationships.Count.ToString, MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mppMapPage.Relationships.Count.ToString, MessageStatus.trMedium)
 
             ' Relationships are initialised only after every shape on the page has been added.
             For Each rshRelationship As Relationship In mppMapPage.Relationships
@@ -916,7 +916,7 @@ Public Class Map
                 For Each shpShapeVisio In mpgMapPage.Source.Shapes
                     If Not (shpShapeVisio.Master Is Nothing) Then
                         If MasterMatches(shpShapeVisio.Master, strFind, blnReplaceVariants) Then
-                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting " & shpShapeVisio.Text, MessageStatus.trException)
+                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting " & shpShapeVisio.Text, MessageStatus.trMedium)
                             VisioSupport.DeleteShape(shpShapeVisio)
                         End If
                     End If
@@ -927,7 +927,7 @@ Public Class Map
             colShapesReplace = New Collection
 
             'Open the stencil that holds the replacement shape.
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Verifying new master exists.", MessageStatus.trException)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Verifying new master exists.", MessageStatus.trMedium)
             Try
                 docStencil = Document.Application.Documents.OpenEx(strStencil, VisOpenSaveArgs.visOpenCopy)
             Catch ex As Exception
@@ -967,14 +967,14 @@ Public Class Map
                             If blnFindMasterExists Then
 
                                 gProcessModel.EventProgress.RaiseDisplayProgressMessage("Searching for instances of shapes that have Master.Name beginning with " & strFind, _
-                                                                                        MessageStatus.trException)
+                                                                                        MessageStatus.trMedium)
 
                                 For Each mpgMapPage As MapPage In MapPages
                                     For Each shpShapeVisio In mpgMapPage.Source.Shapes
                                         If Not (shpShapeVisio.Master Is Nothing) Then
                                             If MasterMatches(shpShapeVisio.Master, strFind, blnReplaceVariants) Then
                                                 If Not shpShapeVisio.OneD Then
-                                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found " & shpShapeVisio.Text, MessageStatus.trException)
+                                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found " & shpShapeVisio.Text, MessageStatus.trMedium)
                                                     colShapesReplace.Add(shpShapeVisio)
                                                 Else
                                                     gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("An error occurred during a Shape Replace operation in the file '" & FullPathAndFileName & "'.", _
@@ -986,13 +986,13 @@ Public Class Map
                                     Next
                                 Next
                                 If blnReplaceVariants Then
-                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting all Masters beginning with " & strFind, MessageStatus.trException)
+                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting all Masters beginning with " & strFind, MessageStatus.trMedium)
                                 Else
-                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting the Master " & strFind, MessageStatus.trException)
+                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting the Master " & strFind, MessageStatus.trMedium)
                                 End If
                                 DeleteMaster(strFind, blnReplaceVariants)
 
-                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating Master", MessageStatus.trException)
+                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating Master", MessageStatus.trMedium)
                                 'Create the Master in the drawing.
                                 newMasterVisio = Document.Masters.Drop(newMaster, 0, 0)
 
@@ -1000,7 +1000,7 @@ Public Class Map
                                 ' deleted and the new one created, so this list is fixed while
                                 ' shapes are added and removed.
                                 For Each shpShapeVisio In colShapesReplace
-                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processing " & shpShapeVisio.Text, MessageStatus.trException)
+                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processing " & shpShapeVisio.Text, MessageStatus.trMedium)
 
                                     Dim blnReplaceShape As Boolean = False
                                     Dim strShapeType As String = VisioSupport.GetShapeType(shpShapeVisio)
@@ -1011,7 +1011,7 @@ Public Class Map
                                     Dim strNodeName As String = Nothing
                                     Dim mpgMapPagedestination As MapPage = Nothing
 
-                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new instance", MessageStatus.trException)
+                                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new instance", MessageStatus.trMedium)
                                     'Create a new instance on the same page as the old shape
                                     Dim blnActivityFound As Boolean
                                     blnActivityFound = False
@@ -1124,21 +1124,21 @@ Public Class Map
                                                         'Copy cell
                                                         cllTempCell = VisioSupport.GetOrMakeCustomProperty(shpReplacementShape, rowGeneric.Name, True, False)
                                                         'Copy value
-                                                        VisioSupport.CopyCellFormula(cllTempCell, rowGeneric.Cell(VisCellIndices.visCustPropsValue), shpShapeVisio, VisioSupport.enumCellType.trFormula)
+                                                        VisioSupport.CopyCellFormula(cllTempCell, rowGeneric.Cell(VisCellIndices.visCustPropsValue), shpShapeVisio, VisioSupport.enumCellType.trString)
                                                         'Copy label
-                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsLabel), rowGeneric.Cell(VisCellIndices.visCustPropsLabel), shpShapeVisio, VisioSupport.enumCellType.trFormula)
+                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsLabel), rowGeneric.Cell(VisCellIndices.visCustPropsLabel), shpShapeVisio, VisioSupport.enumCellType.trString)
                                                         'Copy prompt
-                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsPrompt), rowGeneric.Cell(VisCellIndices.visCustPropsPrompt), shpShapeVisio, VisioSupport.enumCellType.trFormula)
+                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsPrompt), rowGeneric.Cell(VisCellIndices.visCustPropsPrompt), shpShapeVisio, VisioSupport.enumCellType.trString)
                                                         'Copy format
                                                         If rowGeneric.Name.ToUpper <> "ICONTYPE" Then
                                                             ' The Format cell is left as the new master has it
                                                             ' only for a row named exactly ICONTYPE (any case).
                                                             ' Every other copied row takes the old shape's
                                                             ' Format.
-                                                            VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsFormat), rowGeneric.Cell(VisCellIndices.visCustPropsFormat), shpShapeVisio, VisioSupport.enumCellType.trFormula)
+                                                            VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsFormat), rowGeneric.Cell(VisCellIndices.visCustPropsFormat), shpShapeVisio, VisioSupport.enumCellType.trString)
                                                         End If
                                                         'Copy sort key
-                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsSortKey), rowGeneric.Cell(VisCellIndices.visCustPropsSortKey), shpShapeVisio, VisioSupport.enumCellType.trFormulaForce)
+                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsSortKey), rowGeneric.Cell(VisCellIndices.visCustPropsSortKey), shpShapeVisio, VisioSupport.enumCellType.trNumber)
 
                                                         'Copy hidden status
                                                         Select Case rowGeneric.Name.ToLower
@@ -1150,11 +1150,11 @@ Public Class Map
                                                             Case "responsibility", "accountability", "consulted", "informed", "application", "additionalinfo", "tr_overallapprovaldate", "tr_approvalstatus", "tr_overallapproval"
                                                                 VisioSupport.SetFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsInvis), "=FALSE", True)
                                                             Case Else
-                                                                VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsInvis), rowGeneric.Cell(VisCellIndices.visCustPropsInvis), shpShapeVisio, VisioSupport.enumCellType.trFormulaForce)
+                                                                VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsInvis), rowGeneric.Cell(VisCellIndices.visCustPropsInvis), shpShapeVisio, VisioSupport.enumCellType.trNumber)
                                                         End Select
 
                                                         'Copy ask
-                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsAsk), rowGeneric.Cell(VisCellIndices.visCustPropsAsk), shpShapeVisio, VisioSupport.enumCellType.trFormulaForce)
+                                                        VisioSupport.CopyCellFormula(cllTempCell.ContainingRow.Cell(VisCellIndices.visCustPropsAsk), rowGeneric.Cell(VisCellIndices.visCustPropsAsk), shpShapeVisio, VisioSupport.enumCellType.trNumber)
                                                     End If
                                                 Next
                                             End If
@@ -1168,7 +1168,7 @@ Public Class Map
                                             intTargetCount = shpReplacementShape.Section(VisSectionIndices.visSectionHyperlink).Count - 1
 
                                             For counterNumber = 0 To shpShapeVisio.Section(VisSectionIndices.visSectionHyperlink).Count - 1
-                                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Copying Hyperlink " & counterNumber, MessageStatus.trException)
+                                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Copying Hyperlink " & counterNumber, MessageStatus.trMedium)
                                                 rowGeneric = shpShapeVisio.Section(VisSectionIndices.visSectionHyperlink).Row(counterNumber)
                                                 Dim intReplacementShapeIndex As Integer
                                                 Dim rowHyperlink As Row
@@ -1185,13 +1185,13 @@ Public Class Map
                                                 End If
 
                                                 'new hyperlink
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkSubAddress), rowGeneric.Cell(VisCellIndices.visHLinkSubAddress), shpShapeVisio, VisioSupport.enumCellType.trFormula)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkInvisible), rowGeneric.Cell(VisCellIndices.visHLinkInvisible), shpShapeVisio, VisioSupport.enumCellType.trFormulaForce)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkAddress), rowGeneric.Cell(VisCellIndices.visHLinkAddress), shpShapeVisio, VisioSupport.enumCellType.trFormula)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkExtraInfo), rowGeneric.Cell(VisCellIndices.visHLinkExtraInfo), shpShapeVisio, VisioSupport.enumCellType.trFormula)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkFrame), rowGeneric.Cell(VisCellIndices.visHLinkFrame), shpShapeVisio, VisioSupport.enumCellType.trFormula)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkNewWin), rowGeneric.Cell(VisCellIndices.visHLinkNewWin), shpShapeVisio, VisioSupport.enumCellType.trFormulaForce)
-                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkDescription), rowGeneric.Cell(VisCellIndices.visHLinkDescription), shpShapeVisio, VisioSupport.enumCellType.trFormula)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkSubAddress), rowGeneric.Cell(VisCellIndices.visHLinkSubAddress), shpShapeVisio, VisioSupport.enumCellType.trString)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkInvisible), rowGeneric.Cell(VisCellIndices.visHLinkInvisible), shpShapeVisio, VisioSupport.enumCellType.trNumber)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkAddress), rowGeneric.Cell(VisCellIndices.visHLinkAddress), shpShapeVisio, VisioSupport.enumCellType.trString)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkExtraInfo), rowGeneric.Cell(VisCellIndices.visHLinkExtraInfo), shpShapeVisio, VisioSupport.enumCellType.trString)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkFrame), rowGeneric.Cell(VisCellIndices.visHLinkFrame), shpShapeVisio, VisioSupport.enumCellType.trString)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkNewWin), rowGeneric.Cell(VisCellIndices.visHLinkNewWin), shpShapeVisio, VisioSupport.enumCellType.trNumber)
+                                                VisioSupport.CopyCellFormula(rowHyperlink.Cell(VisCellIndices.visHLinkDescription), rowGeneric.Cell(VisCellIndices.visHLinkDescription), shpShapeVisio, VisioSupport.enumCellType.trString)
                                             Next
                                         End If
 
@@ -1246,7 +1246,7 @@ Public Class Map
                                             intTargetCount = shpReplacementShape.Section(VisSectionIndices.visSectionConnectionPts).Count - 1
 
                                             For counterNumber = 0 To shpShapeVisio.Section(VisSectionIndices.visSectionConnectionPts).Count - 1
-                                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Copying Connection Point " & counterNumber, MessageStatus.trException)
+                                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Copying Connection Point " & counterNumber, MessageStatus.trMedium)
                                                 rowGeneric = shpShapeVisio.Section(VisSectionIndices.visSectionConnectionPts).Row(counterNumber)
                                                 Dim intReplacementShapeIndex As Integer
                                                 Dim rowScratch As Row
@@ -1279,18 +1279,18 @@ Public Class Map
                                         End If
 
                                         'set Position
-                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Position", MessageStatus.trException)
+                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Position", MessageStatus.trMedium)
                                         cllTempCell = shpReplacementShape.Cells("PinX")
-                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("PinX"), shpShapeVisio, VisioSupport.enumCellType.trResult)
+                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("PinX"), shpShapeVisio, VisioSupport.enumCellType.trMeasurement)
                                         cllTempCell = shpReplacementShape.Cells("PinY")
-                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("PinY"), shpShapeVisio, VisioSupport.enumCellType.trResult)
+                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("PinY"), shpShapeVisio, VisioSupport.enumCellType.trMeasurement)
 
                                         'set Size
-                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Size", MessageStatus.trException)
+                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Size", MessageStatus.trMedium)
                                         cllTempCell = shpReplacementShape.Cells("Width")
-                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("Width"), shpShapeVisio, VisioSupport.enumCellType.trResult)
+                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("Width"), shpShapeVisio, VisioSupport.enumCellType.trMeasurement)
                                         cllTempCell = shpReplacementShape.Cells("Height")
-                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("Height"), shpShapeVisio, VisioSupport.enumCellType.trResult)
+                                        VisioSupport.CopyCellFormula(cllTempCell, shpShapeVisio.Cells("Height"), shpShapeVisio, VisioSupport.enumCellType.trMeasurement)
 
                                         Dim arsFromConnects As Connects
                                         Dim arsConnect As Connect
@@ -1344,7 +1344,7 @@ Public Class Map
                                         End If
 
                                         'set Text
-                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Text", MessageStatus.trException)
+                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Setting Text", MessageStatus.trMedium)
                                         Select Case strReplace.ToLower
                                             Case "grid"
                                                 shpReplacementShape.SendToBack()
@@ -1392,7 +1392,7 @@ Public Class Map
                                         ' The old shape is removed only when the replacement
                                         ' was dropped; a failed drop leaves the old shape and
                                         ' its connections untouched.
-                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting old shape.", MessageStatus.trException)
+                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting old shape.", MessageStatus.trMedium)
                                         'Delete the shape.
                                         mpgMapPagedestination.DeleteShape(shpShapeVisio)
                                         ' The wrapper entry is removed from the MapPage first,
@@ -1553,7 +1553,7 @@ Public Class Map
             Dim strStream As Stream = FileSupport.StringToStream(strResult)
             ' The workbook goes next to the map with an .xls extension, for example "Map.vsd"
             ' becomes "Map.xls". Failures are reported, not thrown.
-            strError = FileSupport.SaveWorkbookToFile(strStream, System.IO.Path.ChangeExtension(FullPathAndFileName, "xls"), ProcessNavigatorConstants.enumExcelFileFormat.trXMLSpreadsheet)
+            strError = FileSupport.SaveWorkbookToFile(strStream, System.IO.Path.ChangeExtension(FullPathAndFileName, "xls"), FileSupport.enumOfficeFileFormat.trFFExcel1997)
             If strError <> "" Then
                 gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("File cannot be converted from xml to xls", "")
             End If
@@ -1684,7 +1684,7 @@ Public Class Map
         If gstrNewHTMLRoot <> "" Then
 
             If EngineName = ENGINENAME_ASPOSE Then
-                actVisioVersion = VisioSupport.enumVisioVersion.trVersion11
+                actVisioVersion = VisioSupport.enumVisioVersion.trVisio2003
                 blnUseSubFolder = True
             ElseIf EngineName = ENGINENAME_VISIO Then
                 ' Enum.Parse accepts any numeric string, so a major version with no named
@@ -1724,7 +1724,7 @@ Public Class Map
                     blnExportFirstLibraryReturned = True
                 End If
 
-                gProcessModel.EventProgress.RaiseProgressIncrement("Page " & mppMapPage.Name & " completed", MessageStatus.trException, Nothing)
+                gProcessModel.EventProgress.RaiseProgressIncrement("Page " & mppMapPage.Name & " completed", MessageStatus.trMedium, Nothing)
 
                 intCounter = intCounter + 1
             Loop
@@ -1751,7 +1751,7 @@ Public Class Map
         Get
             ' Exported-XML maps report the save time read when they were loaded; other maps
             ' ask the live document.
-            If SourceType = ProcessNavigatorConstants.enumObjMode.trExportedXML Then
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 VisioTimeSaved = mdteVisioTimeSaved
             Else
                 VisioTimeSaved = Document.TimeSaved
@@ -1765,7 +1765,7 @@ Public Class Map
             ' document; other maps without a stored value report False.
             If Not mblnUndergoingApproval.HasValue Then
 
-                If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+                If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
 
                     Using solutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Document)
                         mblnUndergoingApproval = solutionXmlFileInterface.UndergoingApproval
@@ -1783,7 +1783,7 @@ Public Class Map
             ' trSource maps, and background pages never.
             mblnUndergoingApproval = value
 
-            If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
 
                 For Each mppMapPage As MapPage In MapPages
                     If (mppMapPage.IsBackground = False) Then
@@ -1797,7 +1797,7 @@ Public Class Map
 
     Public ReadOnly Property Version() As String
         Get
-            If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 ' Read from the document once and then cached.
                 If mstrVersion Is Nothing Then
                     Using solutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Document)
@@ -1813,7 +1813,7 @@ Public Class Map
     Public ReadOnly Property NoVbaSupported As Boolean
         Get
             ' Not cached: each read in trSource opens a new solution XML interface.
-            If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+            If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 Using solutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Document)
                     mblnNoVbaSupported = solutionXmlFileInterface.NoVbaSupported
                 End Using
@@ -1862,7 +1862,7 @@ Public Class Map
             'Check and cancel if there are no ltas.
             If loadTimeProcessingInterface.HasItems Then
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processing load-time actions", MessageStatus.trException)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processing load-time actions", MessageStatus.trMedium)
 
                 Dim arrGenerateFromCatalogues As GenerateFromCatalogueLTPItem() = loadTimeProcessingInterface.ReadGenerateFromCatalogue()
 
@@ -1921,7 +1921,7 @@ Public Class Map
                 Dim arrAddBackButtons As AddBackButtonLTPItem() = loadTimeProcessingInterface.ReadAddBackButtons()
 
                 For Each addBackButton As AddBackButtonLTPItem In arrAddBackButtons
-                    If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                    If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                         Try
                             ProcessMEAddBackButtonLoadTimeAction(addBackButton)
                         Catch ex As Exception
@@ -1987,7 +1987,7 @@ Public Class Map
                 Next
 
                 ' these LTA's can only be called by Maestro.
-                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                     ' Processing Shape Replace
                     Try
                         Dim ArrImportShape As ReplaceShapeLTPItem() = loadTimeProcessingInterface.ReadReplaceShapes()
@@ -2071,14 +2071,14 @@ Public Class Map
                 gProcessModel.EventProgress.RaiseUnanticipatedException("An error occurred removing duplicate Feedback E-mails", ex)
             End Try
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", MessageStatus.trMedium)
         Catch ex As Exception
             gProcessModel.EventProgress.RaiseUnanticipatedException("An error has occurred processing actions in the Map " & Me.FullPathAndFileName, ex)
         Finally
             ' The flag is reset even when processing failed.
             mblncheckLTA = False
 
-            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                 Using solutionXmlFileInterface As VisioAPISolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Document)
                     ' Under trMaestroEngine the solution XML is rewritten from this map after
                     ' every run, and the document is saved only when a MakeDirty item was
@@ -2103,7 +2103,7 @@ Public Class Map
 
         ' Only trMaestroEngine deletes anything; for other callers the queue stays empty and
         ' the function returns False.
-        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
             For Each mpgMapPage In Me.MapPages
                 If mpgMapPage.FeedbackEmails.Count > 1 Then
                     For Each fdbFeedbackemail In mpgMapPage.FeedbackEmails
@@ -2153,7 +2153,7 @@ Public Class Map
                     strMessage = "An overlapping Feedback E-mail shape has been removed from page " & fdbFeedbackemail.MapPage.Name
                 End If
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(strMessage, MessageStatus.trException)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(strMessage, MessageStatus.trMedium)
             Catch
 
             End Try
@@ -2168,7 +2168,7 @@ Public Class Map
 
         If Not isVisioExport Is Nothing Then
             mblnIsVisioExport = True
-            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+            If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                 blnProcessSetVisioExportLoadTimeAction = True
             End If
         End If
@@ -2231,22 +2231,22 @@ Public Class Map
             xmlMapnode = xmlFileNode.SelectSingleNode(c_strMapTagName)
 
             'Create an object to hold the map.
-            Dim mapMap As New Map(xmlMapnode, ProcessNavigatorConstants.enumXMLSourceType.trXMLCatalogue, strFullPathAndFileName, Nothing)
+            Dim mapMap As New Map(xmlMapnode, ProcessNavigatorConstants.enumXMLSourceType.trCatalogue, strFullPathAndFileName, Nothing)
 
             Dim arrGeneratePageFromCatalogue As GeneratePageFromCatalogueLTPItem() = generateFileFromCatalogueItem.ReadGeneratePageFromCatalogue()
 
             intMaxPageCount = arrGeneratePageFromCatalogue.Count()
-            gProcessModel.EventProgress.RaiseProgressBegin("Importing Pages from XML Catalogue", intMaxPageCount, MessageStatus.trException, True)
+            gProcessModel.EventProgress.RaiseProgressBegin("Importing Pages from XML Catalogue", intMaxPageCount, MessageStatus.trMedium, True)
 
             For Each generatePageFromCatalogue As GeneratePageFromCatalogueLTPItem In arrGeneratePageFromCatalogue
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Importing Page " & generatePageFromCatalogue.PageRef, MessageStatus.trException)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Importing Page " & generatePageFromCatalogue.PageRef, MessageStatus.trMedium)
 
                 ProcessGeneratePageFromCatalogue(generatePageFromCatalogue, mapMap)
 
                 intPageCount = intPageCount + 1
 
-                gProcessModel.EventProgress.RaiseProgressIncrement("Imported Page " & generatePageFromCatalogue.PageRef, MessageStatus.trException, Nothing)
+                gProcessModel.EventProgress.RaiseProgressIncrement("Imported Page " & generatePageFromCatalogue.PageRef, MessageStatus.trMedium, Nothing)
 
             Next
         Catch e As Exception
@@ -2262,10 +2262,10 @@ Public Class Map
                                                   "|*|" & e.ToString & "|*|" & strException)
             gProcessModel.EventProgress.RaiseUnanticipatedException("Import from Catalogue Fail", e)
 
-            gProcessModel.EventProgress.RaiseProgressEnd("Import Fail", MessageStatus.trException, False)
+            gProcessModel.EventProgress.RaiseProgressEnd("Import Fail", MessageStatus.trMedium, False)
 
         Finally
-            gProcessModel.EventProgress.RaiseProgressEnd("Completed Import from Catalogue", MessageStatus.trException, False)
+            gProcessModel.EventProgress.RaiseProgressEnd("Completed Import from Catalogue", MessageStatus.trMedium, False)
 
         End Try
 
@@ -2302,7 +2302,7 @@ Public Class Map
 
                     If TypeOf childLoadTimeProcessing Is AddOldOffPageConnectorLTPItem Then
                         ' create on/off-page connector for the Original Instance
-                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                             ProcessMEAddOffPageConnectorLoadTimeAction(CType(childLoadTimeProcessing, AddOldOffPageConnectorLTPItem))
                             boolAddedConnections = True
                         Else
@@ -2311,7 +2311,7 @@ Public Class Map
 
                     ElseIf TypeOf childLoadTimeProcessing Is ClearOffPageConnectorsLTPItem Then
                         ' remove on/off-page connectors
-                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                             ProcessMEClearOffPageConnectorsLoadTimeAction(CType(childLoadTimeProcessing, ClearOffPageConnectorsLTPItem))
                             boolAddedConnections = True
 
@@ -2321,7 +2321,7 @@ Public Class Map
 
                     ElseIf TypeOf childLoadTimeProcessing Is ClearDeliverableOffPageConnectorsLTPItem Then
                         ' remove the on/off-page connectors of a single deliverable
-                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                             ProcessMEClearDeliverableOffPageConnectorsLoadTimeAction(CType(childLoadTimeProcessing, ClearDeliverableOffPageConnectorsLTPItem))
                             boolAddedConnections = True
 
@@ -2332,14 +2332,14 @@ Public Class Map
                     ElseIf TypeOf childLoadTimeProcessing Is AddOffPageConnectionLTPItem Then
                         ' Create an off-page connection on a deliverable
                         ProcessAddOffPageConnectionLoadTimeAction(CType(childLoadTimeProcessing, AddOffPageConnectionLTPItem))
-                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                             boolAddedConnections = True
                         End If
 
                     ElseIf TypeOf childLoadTimeProcessing Is DeleteOffPageConnectionLTPItem Then
                         ' remove on/off-page connector
                         ProcessDeleteOffPageConnectionLoadTimeAction(CType(childLoadTimeProcessing, DeleteOffPageConnectionLTPItem))
-                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMaestroEngine Then
+                        If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                             boolAddedConnections = True
                         End If
 
@@ -2356,7 +2356,7 @@ Public Class Map
 
     Private Sub ProcessAEClearOffPageConnectorsLoadTimeAction(ByVal clearOffPageConnectors As ClearOffPageConnectorsLTPItem)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing old Off-Page Connectors", MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing old Off-Page Connectors", MessageStatus.trMedium)
 
         For Each delDeliverable As Deliverable In Me.Deliverables
             delDeliverable.HasOldOffPageConnectors = False
@@ -2368,7 +2368,7 @@ Public Class Map
 
     Private Sub ProcessMEClearOffPageConnectorsLoadTimeAction(ByVal clearOffPageConnectors As ClearOffPageConnectorsLTPItem)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing old Off-Page Connectors", MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing old Off-Page Connectors", MessageStatus.trMedium)
         ClearOffPageConnectors()
 
     End Sub
@@ -2382,7 +2382,7 @@ Public Class Map
         ' remaining off-page connector items.
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing Off-Page Connectors for " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing Off-Page Connectors for " & delDeliverable.Name, MessageStatus.trMedium)
         delDeliverable.HasOldOffPageConnectors = False
         delDeliverable.RemoveInputOffPageConnector(False)
         delDeliverable.RemoveOutputOffPageConnector(False)
@@ -2395,7 +2395,7 @@ Public Class Map
 
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing Off-Page Connectors for " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing Off-Page Connectors for " & delDeliverable.Name, MessageStatus.trMedium)
         delDeliverable.ClearOffPageConnectors()
     End Sub
 
@@ -2407,7 +2407,7 @@ Public Class Map
 
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connector to " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connector to " & delDeliverable.Name, MessageStatus.trMedium)
 
         delDeliverable.HasOldOffPageConnectors = True
 
@@ -2433,7 +2433,7 @@ Public Class Map
         strDeliverableUniqueId = AddOldOffPageConnector.UniqueId
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connector to " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connector to " & delDeliverable.Name, MessageStatus.trMedium)
 
         Try
             delDeliverable.AddOldOffPageConnector(CType(intType, Deliverable.trConnectedStatus), strLabel, strHyperlinkAddress, strHyperlinkSubAddress)
@@ -2497,16 +2497,16 @@ Public Class Map
             ' Cross-library descriptions are prefixed "<designator>:: ".
             strHyperlinkDescription = strTargetLibraryDesignator & ":: " & strHyperlinkDescription
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Cross Library Off-Page Connection to " & delDeliverable.Name, MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Cross Library Off-Page Connection to " & delDeliverable.Name, MessageStatus.trMedium)
 
             'Log to ContainsLibraryLinks
-            delDeliverable.Properties.Item("ContainsLibraryLinks", True).VisioDataType = ProcessNavigatorConstants.enumVisioDataTypes.trBoolean
+            delDeliverable.Properties.Item("ContainsLibraryLinks", True).VisioDataType = ProcessNavigatorConstants.enumVisioDataTypes.trBool
             delDeliverable.Properties.Item("ContainsLibraryLinks", True).Value = CStr(True)
 
         End If
 
         If boolAddConnection And Not boolisLibraryLink Then _
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connection to " & delDeliverable.Name, MessageStatus.trTechnicalInfo)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Off-Page Connection to " & delDeliverable.Name, MessageStatus.trMedium)
 
         If boolAddConnection Then
             Dim boolOpenInNewWindow As Boolean = False
@@ -2540,7 +2540,7 @@ Public Class Map
 
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing Off-Page Connection from " & delDeliverable.Name, MessageStatus.trTechnicalInfo)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing Off-Page Connection from " & delDeliverable.Name, MessageStatus.trMedium)
         delDeliverable.DeleteOffPageConnection(CType(intType, Deliverable.trConnectedStatus), strHyperlinkAddress, strHyperlinkSubAddress)
 
     End Sub
@@ -2561,7 +2561,7 @@ Public Class Map
         strNodeUniqueId = addBackButton.NodeUniqueId
 
         nodNode = Me.Nodes.Item(strNodeUniqueId)
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Back Button to " & nodNode.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Back Button to " & nodNode.Name, MessageStatus.trMedium)
         ' The position is narrowed from Double to Single before the button is placed.
         nodNode.AddBackButton(CSng(XPos), CSng(YPos), strTargetAddress, strTargetSubAddress)
 
@@ -2579,7 +2579,7 @@ Public Class Map
 
         strNodeUniqueId = addBackButton.NodeUniqueId
         nodNode = Me.Nodes.Item(strNodeUniqueId)
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Back Button to " & nodNode.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding Back Button to " & nodNode.Name, MessageStatus.trMedium)
 
         ' Under other callers only the node's back-button addresses are stored; no shape is
         ' added.
@@ -2598,7 +2598,7 @@ Public Class Map
         strDeliverableUniqueId = setDeliverableTypeCell.SourceDeliverableUniqueId
 
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying Type cell for  " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying Type cell for  " & delDeliverable.Name, MessageStatus.trMedium)
 
         delDeliverable.Properties.Item("DeliverableType").Value = strDeliverableType
     End Sub
@@ -2614,7 +2614,7 @@ Public Class Map
         strDeliverableUniqueId = setDeliverableParentCell.SourceDeliverableUniqueId
 
         delDeliverable = Me.Deliverables.Item(strDeliverableUniqueId)
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying Parent cell for  " & delDeliverable.Name, MessageStatus.trException)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying Parent cell for  " & delDeliverable.Name, MessageStatus.trMedium)
 
         delDeliverable.Properties.Item("Parent").Value = strDeliverableTarget
 
@@ -2712,7 +2712,7 @@ Public Class Map
                     Case "display"
                         For Each elmElement As ElementBase In AllElements
                             ' Nodes never get display-property shapes.
-                            If elmElement.ElementType <> ProcessNavigatorConstants.ShapeType.trNodeType Then
+                            If elmElement.ElementType <> ProcessNavigatorConstants.ShapeType.trNode Then
                                 Dim strDisplay As String = ""
                                 Dim lngNumberOfProperties As Integer = 0
                                 Dim pxmlProperties As New PropertiesXML
@@ -2831,7 +2831,7 @@ Public Class Map
                             End If
 
                             If strProperty.ToLower = "text" Then
-                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Renaming " & elmElement.Name & " to " & strPropertyValue, MessageStatus.trException)
+                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Renaming " & elmElement.Name & " to " & strPropertyValue, MessageStatus.trMedium)
                                 elmElement.Name = strPropertyValue
                             Else
                                 'Only set the Property if it hasn't already been set (can set the property initially at the AE stage)
@@ -2857,12 +2857,12 @@ Public Class Map
                                     ' create flag throws if the property is missing.
                                     If strPropertyValue.ToLower = "trsimdelete" Then
                                         'Simulates deleting the property for the upgrade process.
-                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting " & strProperty & " for " & elmElement.Name, MessageStatus.trException)
+                                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting " & strProperty & " for " & elmElement.Name, MessageStatus.trMedium)
                                         elmElement.Properties.Item(strProperty).Value = strPropertyValue
                                     Else
 
                                         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying " & strProperty & " property cell for " & elmElement.Name & _
-                                            " from " & preChangeStrPropertyValue & " to " & strPropertyValue & " with Visio data type " & CInt(postNewPropertyType), MessageStatus.trTechnicalInfo)
+                                            " from " & preChangeStrPropertyValue & " to " & strPropertyValue & " with Visio data type " & CInt(postNewPropertyType), MessageStatus.trMedium)
 
                                         If boolIsFormula Then
                                             elmElement.Properties.Item(strProperty, True, True).SetValue(strPropertyValue, True, True)
@@ -2905,11 +2905,11 @@ Public Class Map
                 If matchFound = False Then
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("The Shape with MatchingReference " & strMatchingReference & _
                            " could not be located and therefore the Property " & strProperty & " has not been updated to " & _
-                           strPropertyValue, MessageStatus.trException)
+                           strPropertyValue, MessageStatus.trMedium)
                 End If
 
             Else
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(strProperty & " is excluded from updates.", MessageStatus.trDebug)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(strProperty & " is excluded from updates.", MessageStatus.trHigh)
             End If
 
         Catch ex As Exception
@@ -2957,7 +2957,7 @@ Public Class Map
             If blnPropertyHasChanged Then
                 gProcessModel.EventProgress.RaiseDisplayProgressMessage("Modifying " & _
                    strPropertyName & " property cell for  " & elmElement.Name & " from " & strOldPropertyValue & _
-                   " to " & strPropertyValue, MessageStatus.trException)
+                   " to " & strPropertyValue, MessageStatus.trMedium)
                 elmElement.Properties.Item(strPropertyName, True, True).Value = strPropertyValue
             End If
         End If
@@ -3058,7 +3058,7 @@ Public Class Map
         Dim strShapeType As String
         Dim strOldLinkAddress As String = Nothing
 
-        If SourceType = ProcessNavigatorConstants.enumObjMode.trSource Then
+        If SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
             ' ****************** Maestro Engine *********************
             intPageIndex = 1
             Do Until intPageIndex > Document.Pages.Count
@@ -3103,7 +3103,7 @@ Public Class Map
                 pagPageVisio = Nothing
                 intPageIndex = intPageIndex + 1
             Loop
-        ElseIf SourceType = ProcessNavigatorConstants.enumObjMode.trExportedXML Then
+        ElseIf SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
             ' ****************** Maestro EXPORTED XML ****************
             Dim enmComparison As StringComparison
 
@@ -3200,7 +3200,7 @@ Public Class Map
         If strNewValue Is Nothing Then strNewValue = ""
         mLoadTimeProcessingInterface.AddUpdateCustomProperty(strMatchingReference, strPropertyName, strNewValue, CInt(enumVisioDataType), False)
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Changing " & strPropertyName & " to " & strNewValue & _
-            " for shape with MatchingReference " & strMatchingReference, MessageStatus.trTechnicalInfo)
+            " for shape with MatchingReference " & strMatchingReference, MessageStatus.trMedium)
     End Sub
 
     Public Sub AddReplaceShapeLoadTimeAction(ByVal strFind As String, ByVal strReplace As String, ByVal strStencil As String, ByVal blnPreserveProperties As Boolean, ByVal blnReplaceVariants As Boolean, ByVal blnUpdateBackground As Boolean, ByVal strBackgroundShape As String)
@@ -3232,7 +3232,7 @@ Public Class Map
         Dim blnException As Boolean = False
 
         Try
-            strOutput = Me.SolutionXML2(ProcessNavigatorConstants.enumSolutionXMLSaveType.trExportToCatalogue)
+            strOutput = Me.SolutionXML2(ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue)
         Catch ex As System.IO.IOException
             blnException = True
             ProcessLockedFileException(Me, AssemblyConstants.enumAEFunctionality.trExportToXMLCatalogue, ex)
@@ -3289,7 +3289,7 @@ Public Class Map
             Using visioFileInterface = Renvarex.DataAccess.VisioFileInterface.VisioFileInterface.GetVisioFileInterface(Me.FullPathAndFileName, FileAccess.Read, False)
 
                 For Each mppMapPage As MapPage In Me.MapPages
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(mppMapPage.Name, MessageStatus.trException)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(mppMapPage.Name, MessageStatus.trMedium)
                     mppMapPage.LoadPropertiesFromVDX(visioFileInterface)
                 Next
 
@@ -3298,7 +3298,7 @@ Public Class Map
             ' The flags are set only after the file interface is disposed; listeners are told
             ' last.
             PropertiesInitialised = True
-            LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trPropertiesLoadedFromVDX
+            LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
             gProcessModel.Maps.FirePropertiesLoaded(Me.FullPathAndFileName)
 
         End If

@@ -45,7 +45,7 @@ Partial Public Class Style
 
 	Public Property Name As String
 		Get
-			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Model Then
+			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mstrName
 			Else : Return mstyleSource.Name
 			End If
@@ -60,7 +60,7 @@ Partial Public Class Style
 
 	Public Property LineColour As Color
 		Get
-			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Model Then
+			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mcolorLineColour
 			Else
 				' When the style has no line section the getter returns the default Color,
@@ -81,7 +81,7 @@ Partial Public Class Style
 
 	Public Property TextColour As Color
 		Get
-			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Model Then
+			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mcolorTextColour
 			Else
 				If mstyleSource.IncludesText Then
@@ -99,7 +99,7 @@ Partial Public Class Style
 
 	Public Property FillColour As Color
 		Get
-			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Model Then
+			If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mcolorFillColour
 			Else
 				If mstyleSource.IncludesFill Then
@@ -636,7 +636,7 @@ Public Class Hyperlink : Implements IHyperlink
 			Dim sbtextHTMLAddress As String = Nothing
                ' The HTML address is worked out only for save types above Normal, and the
                ' HTMLAddress element further down is written under the same condition.
-               If intSolutionXMLSaveType > ProcessNavigatorConstants.enumSolutionXMLSaveType.Normal Then
+               If intSolutionXMLSaveType > ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX Then
                    Dim mdRoot As String = ProcessNavigatorSupport.MultiMapRoot(True)
                    Dim inet As String = ProcessNavigatorSupport.Intranet(True)
                    Dim strHTMLFileName As String = GetHTMLFileNameFromVSD(mdRoot, inet, OwnerHyperlinks.OwnerShape.PageBase.ParentDocumentBase.FullPathAndFileName, OwnerHyperlinks.OwnerShape.PageBase.Name)
@@ -647,11 +647,11 @@ Public Class Hyperlink : Implements IHyperlink
                    ' engine name other than Aspose or Visio leaves the version at its default and
                    ' blnUseSubFolder False.
                    If OwnerHyperlinks.OwnerShape.PageBase.ParentDocumentBase.EngineName = "Aspose" Then
-                       enumRegisteredVisioVersion = VisioSupport.enumVisioVersion.NotDefined
+                       enumRegisteredVisioVersion = VisioSupport.enumVisioVersion.trUnknown
                        blnUseSubFolder = True
 
                    ElseIf OwnerHyperlinks.OwnerShape.PageBase.ParentDocumentBase.EngineName = "Visio" Then
-                       If OwnerHyperlinks.OwnerShape.PageBase.ParentDocumentBase.SourceType = ProcessNavigatorConstants.enumObjMode.Instance Then
+                       If OwnerHyperlinks.OwnerShape.PageBase.ParentDocumentBase.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                            ' For a running instance the engine's major version number is parsed
                            ' into the enum; a numeric string parses even when it is not a defined
                            ' member.
@@ -688,7 +688,7 @@ Public Class Hyperlink : Implements IHyperlink
 			strReturn.Append(GetXMLElement(c_strSubAddressTagName, Me.SubAddress))
 
                'HTMLAddress Node
-               If intSolutionXMLSaveType > ProcessNavigatorConstants.enumSolutionXMLSaveType.Normal Then strReturn.Append(GetXMLElement(c_strHTMLAddressTagName, sbtextHTMLAddress))
+               If intSolutionXMLSaveType > ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX Then strReturn.Append(GetXMLElement(c_strHTMLAddressTagName, sbtextHTMLAddress))
 
                strReturn.Append(GetXMLElement(c_strExtraInfoTagName, Me.ExtraInfo))
 

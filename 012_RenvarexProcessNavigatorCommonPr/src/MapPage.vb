@@ -289,7 +289,7 @@ Partial Public Class MapPage
 
             objPageRankOrderedActivities = New Collection
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Sequencing activities for " & ParentMap.FullPathAndFileName & ":" & Me.Name, ProcessNavigatorConstants.MessageStatus.StatusMessage)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Sequencing activities for " & ParentMap.FullPathAndFileName & ":" & Me.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
             'First remove any pageranks that are already in place
             For Each objActivity In mcolActivities
                 objActivity.PageRank = -1
@@ -398,13 +398,13 @@ Partial Public Class MapPage
             If Not mbolExcludeTreeFromSolutionXML Then
                 ' The tag order here is fixed, but MapPage(XmlNode) finds each child by name and
                 ' does not rely on it. An empty collection is written as an empty element.
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Name & " to SolutionXML", ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Name & " to SolutionXML", ProcessNavigatorConstants.MessageStatus.trMedium)
 
                 'Output start of map page tag and name attribute
                 strSolutionXML.Append(mdlMain.GetXMLElementOpenWithAttributes(c_strMapPageTagName, _
                                                                         c_strNameTagName, mdlMain.HTMLEncodeString(MatchingReference)))
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Activities - " & Me.mcolActivities.Count.ToString, ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Activities - " & Me.mcolActivities.Count.ToString, ProcessNavigatorConstants.MessageStatus.trMedium)
                 If mcolActivities.Count = 0 Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty(c_strActivitiesTagName))
                 Else
@@ -415,7 +415,7 @@ Partial Public Class MapPage
                     strSolutionXML.Append(mdlMain.GetXMLElementClose(c_strActivitiesTagName))
                 End If
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Deliverables - " & Me.mcolDeliverables.Count.ToString, ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Deliverables - " & Me.mcolDeliverables.Count.ToString, ProcessNavigatorConstants.MessageStatus.trMedium)
                 If mcolDeliverables.Count = 0 Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty(c_strDeliverablesTagName))
                 Else
@@ -426,7 +426,7 @@ Partial Public Class MapPage
                     strSolutionXML.Append(mdlMain.GetXMLElementClose(c_strDeliverablesTagName))
                 End If
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Other Objects...", ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Other Objects...", ProcessNavigatorConstants.MessageStatus.trMedium)
 
                 If mdicE2EPs.Count = 0 Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty(c_strE2EPsTagName))
@@ -466,7 +466,7 @@ Partial Public Class MapPage
                 strSolutionXML.Append(mdlMain.GetXMLElement(c_strIDTagName, ID))
                 strSolutionXML.Append(mdlMain.GetXMLElement(c_strMatchingReferenceName, MatchingReference))
 
-                If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trAll Then
+                If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                     strSolutionXML.Append(mdlMain.GetXMLElement(c_strHTMLURLTagName, HTMLURL))
 
                     'OK, need to trim the full file name down to something like the generated html file name
@@ -509,11 +509,11 @@ Partial Public Class MapPage
                 If mobjNode Is Nothing Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty("Node"))
                 Else
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Page Node", ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Page Node", ProcessNavigatorConstants.MessageStatus.trMedium)
                     strSolutionXML.Append(mobjNode.SolutionXML2(intSolutionXMLSaveType))
                 End If
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Non-Renvarex Shapes - " & mcolNonRenvarexShapes.Count.ToString, ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Non-Renvarex Shapes - " & mcolNonRenvarexShapes.Count.ToString, ProcessNavigatorConstants.MessageStatus.trMedium)
                 If mcolNonRenvarexShapes.Count = 0 Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty(c_strNonRenvarexShapesTagName))
                 Else
@@ -524,7 +524,7 @@ Partial Public Class MapPage
                     strSolutionXML.Append(mdlMain.GetXMLElementClose(c_strNonRenvarexShapesTagName))
                 End If
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mcolRelationships.Count.ToString, ProcessNavigatorConstants.MessageStatus.StatusMessage)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mcolRelationships.Count.ToString, ProcessNavigatorConstants.MessageStatus.trMedium)
                 If mcolRelationships.Count = 0 Then
                     strSolutionXML.Append(mdlMain.GetXMLElementEmpty(c_strRelationshipsTagName))
                 Else
@@ -2147,7 +2147,7 @@ Partial Public Class MapPage
         Dim strNewPageContent As String
         Dim strReturn As String = Nothing
 
-        If lngMetaTagOptions <> ProcessNavigatorConstants.enumHTMLMetaTagOptions.trDoNotSet Then
+        If lngMetaTagOptions <> ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNoPNMetaTags Then
             ' Nothing is written when trDoNotSet is passed or when the file reads as an empty
             ' string.
             strPageContent = OpenHTMLFile(strHTMLMapName)
@@ -2168,7 +2168,7 @@ Partial Public Class MapPage
                 strNewPageContent = strNewPageContent & Right(strPageContent, Len(strPageContent) - (lngNewContext - 1))
 
                 'R2.21-965 Special case handling for the page title
-                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                     ' This expects a lowercase <title>...</title> pair, because IndexOf is
                     ' case-sensitive. The title becomes the HTML-encoded node name, which is empty
                     ' when the page has no node.
@@ -2202,8 +2202,8 @@ Partial Public Class MapPage
         ' active objects on the page
         For Each objActivity In Activities
             strActivities = IIf(strActivities <> "", strActivities & ", ", "") & GetHTMLSafeContentString(objActivity.Name)
-            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNamesAndProperties Or _
-                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsWithProperties Or _
+                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                 Dim objProperties As Properties = objActivity.Properties
                 For Each objProp In objProperties
                     ' Only visible properties with a non-empty value are listed. Hyperlink
@@ -2215,7 +2215,7 @@ Partial Public Class MapPage
                     End If
                 Next
                 ' also collect hyperlinks
-                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                     Dim objHyperlinkCollection As Hyperlinks = objActivity.Hyperlinks
                     For Each objHyperlink In objHyperlinkCollection
                         If objHyperlink.Address <> "" Then
@@ -2229,8 +2229,8 @@ Partial Public Class MapPage
         ' deliverables on the page (from here in shape name variables will contain concatenated names, shape property variables will contain shape properties, or hyperlinks)
         For Each objDeliverable In Deliverables
             strDeliverables = IIf(strDeliverables <> "", strDeliverables & ", ", "") & GetHTMLSafeContentString(objDeliverable.Name)
-            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNamesAndProperties Or _
-                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsWithProperties Or _
+                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                 Dim objProperties As Properties = objDeliverable.Properties
                 For Each objProp In objProperties
                     If objProp.Visible Then
@@ -2240,7 +2240,7 @@ Partial Public Class MapPage
                     End If
                 Next
                 ' also collect hyperlinks
-                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+                If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                     Dim objHyperlinkCollection As Hyperlinks = objDeliverable.Hyperlinks
                     For Each objHyperlink In objHyperlinkCollection
                         If objHyperlink.Address <> "" Then
@@ -2254,8 +2254,8 @@ Partial Public Class MapPage
         objNode = Me.Node
         If objNode IsNot Nothing Then
             strNodeContent = GetHTMLSafeContentString(objNode.Name)
-            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNamesAndProperties Or _
-                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsWithProperties Or _
+                lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
                 Dim objProperties As Properties = objNode.Properties
                 For Each objProp In objProperties
                     If objProp.Visible Then
@@ -2266,7 +2266,7 @@ Partial Public Class MapPage
                 Next
             End If
         End If
-        If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNProperties Then
+        If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsSingleDescription Then
             ' trPNProperties yields one Description tag holding activities, deliverables and
             ' properties. The other options yield Activities, Deliverables and Node tags, with a
             ' Properties tag added for trNamesAndProperties. Names inside each group are joined
@@ -2276,7 +2276,7 @@ Partial Public Class MapPage
             GetPNMetaTagContent = "<META NAME=""Activities"" CONTENT=""" & strActivities & """ />" & vbCrLf & _
                 "<META NAME=""Deliverables"" CONTENT=""" & strDeliverables & """ />" & vbCrLf & _
                 "<META NAME=""Node"" CONTENT=""" & strNodeContent & c_mstrMetaTagEnd
-            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNamesAndProperties Then
+            If lngMetaTagOptions = ProcessNavigatorConstants.enumHTMLMetaTagOptions.trPNMetaTagsWithProperties Then
                 GetPNMetaTagContent = GetPNMetaTagContent & vbCrLf & _
                     "<META NAME=""Properties"" CONTENT=""" & strProperties & c_mstrMetaTagEnd
             End If
@@ -2405,11 +2405,11 @@ Partial Public Class MapPage
         Dim objDeliverable As Deliverable
         Dim objOPC As OffPageConnector
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Activities...", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Activities...", ProcessNavigatorConstants.MessageStatus.trMedium)
         For Each objActivity In Activities
             objActivity.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
         Next
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deliverables...", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deliverables...", ProcessNavigatorConstants.MessageStatus.trMedium)
         For Each objDeliverable In Deliverables
             objDeliverable.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
             objOPC = objDeliverable.InputOffPageConnector
@@ -2418,7 +2418,7 @@ Partial Public Class MapPage
             If Not objOPC Is Nothing Then objOPC.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
         Next
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Swimlanes...", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Swimlanes...", ProcessNavigatorConstants.MessageStatus.trMedium)
         Dim objFlexilane As Flexilane
         For Each objFlexilane In Flexilanes
             objFlexilane.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
@@ -2427,12 +2427,12 @@ Partial Public Class MapPage
             Me.Swimlane.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
         End If
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Node...", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Node...", ProcessNavigatorConstants.MessageStatus.trMedium)
         If Me.Node IsNot Nothing Then
             Me.Node.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
         End If
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Links Page Border...", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Links Page Border...", ProcessNavigatorConstants.MessageStatus.trMedium)
         If Me.LinksPage IsNot Nothing Then
             Me.LinksPage.InitialisePropertiesFromSolutionXML(objVisioFileInterface)
         End If
@@ -2551,7 +2551,7 @@ Partial Public Class MapPage
                         Dim strShapeType As String = shpCell.ResultStr("")
 
                         xmlDoc = New XmlDocument
-                        xmlDoc.LoadXml(objUnknownShapePlaceholder(ProcessNavigatorConstants.enumSolutionXMLSaveType.trNoPositions))
+                        xmlDoc.LoadXml(objUnknownShapePlaceholder(ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX))
 
                         xmlFirstNode = xmlDoc.FirstChild
 
@@ -2585,7 +2585,7 @@ Partial Public Class MapPage
             ' shape still goes. The order is node, links page, flexilanes, deliverables,
             ' activities, placeholders, hyperlink circles, then feedback emails.
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Node", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Node", ProcessNavigatorConstants.MessageStatus.trMedium)
                 If Me.Node IsNot Nothing Then
                     Me.Node.OutputTo(objTemplateMapPage)
                 End If
@@ -2594,7 +2594,7 @@ Partial Public Class MapPage
             End Try
 
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Links Page Border", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Links Page Border", ProcessNavigatorConstants.MessageStatus.trMedium)
                 If Me.LinksPage IsNot Nothing Then
                     Me.LinksPage.OutputTo(objTemplateMapPage)
                 End If
@@ -2603,7 +2603,7 @@ Partial Public Class MapPage
             End Try
 
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Swimlanes", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Swimlanes", ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objFlexilane In Flexilanes
                     Try
                         objFlexilane.OutputTo(objTemplateMapPage)
@@ -2616,10 +2616,10 @@ Partial Public Class MapPage
             End Try
 
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(c_strDeliverablesTagName, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(c_strDeliverablesTagName, ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objDeliverable In Deliverables
                     Try
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deliverable: " & objDeliverable.Name, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deliverable: " & objDeliverable.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                         objDeliverable.OutputTo(objTemplateMapPage)
                     Catch objException As Exception
                         gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
@@ -2629,10 +2629,10 @@ Partial Public Class MapPage
                 gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
             End Try
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(c_strActivitiesTagName, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(c_strActivitiesTagName, ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objActivity In Activities
                     Try
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Activity: " & objActivity.Name, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Activity: " & objActivity.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                         objActivity.OutputTo(objTemplateMapPage)
                     Catch objException As Exception
                         gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
@@ -2642,10 +2642,10 @@ Partial Public Class MapPage
                 gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
             End Try
             Try
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unknown Shapes", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unknown Shapes", ProcessNavigatorConstants.MessageStatus.trMedium)
                 For Each objUnknownShape In UnknownShapePlaceholders
                     Try
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unknown Shape: " & objUnknownShape.Name, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unknown Shape: " & objUnknownShape.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                         objUnknownShape.OutputTo(objTemplateMapPage)
                     Catch objException As Exception
                         gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
@@ -2673,13 +2673,13 @@ Partial Public Class MapPage
                 Catch ex As FeedbackEmailAlreadyExistsException
                     ' A feedback email that already exists on the target is reported as progress,
                     ' not as an error.
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(ex.Message, ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(ex.Message, ProcessNavigatorConstants.MessageStatus.trMedium)
                 Catch objException As Exception
                     gProcessModel.EventProgress.RaiseUnanticipatedException("A problem was encountered while creating this shape.", objException)
                 End Try
             Next objTemplateFeedbackEmail
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Turning off Property Cache", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Turning off Property Cache", ProcessNavigatorConstants.MessageStatus.trMedium)
             objTemplateMapPage.PropertiesCacheWrite = False
 
             ' lay out the page if any element has no position
@@ -2689,10 +2689,10 @@ Partial Public Class MapPage
             ' applied to the target page.
             If AllElements.Any(Function(e) e.PageX IsNot Nothing AndAlso e.PageY IsNot Nothing AndAlso (e.PageX = "" OrElse e.PageY = "")) Then
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Auto-Layout", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Auto-Layout", ProcessNavigatorConstants.MessageStatus.trMedium)
                 objTemplateMapPage.LayoutShapes()
 
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("System Events", ProcessNavigatorConstants.MessageStatus.StatusProgress)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("System Events", ProcessNavigatorConstants.MessageStatus.trMedium)
                 ProcessNavigatorSupport.DoEvents()
             End If
         End If

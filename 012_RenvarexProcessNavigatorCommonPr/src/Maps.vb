@@ -86,7 +86,7 @@ Public Class Maps
 
                 ' The catalogue supplies no Visio file interface, so the map is built from the XML
                 ' alone.
-                Dim objMap As New Map(xnMap, enumXMLSourceType.xtrFromCatalogue, strFullPathandFileName, Nothing)
+                Dim objMap As New Map(xnMap, enumXMLSourceType.trCatalogue, strFullPathandFileName, Nothing)
                 ProcessNewlyAddedMap(objMap, objMap.FullPathAndFileName)
 
             Next
@@ -110,7 +110,7 @@ Public Class Maps
 
         ' Check whether the file has already been added.
         If IsLoaded(strFullPathAndFileName) Then
-            Item(strFullPathAndFileName).LoadStatus = enumLoadStatus.Already_Loaded
+            Item(strFullPathAndFileName).LoadStatus = enumLoadStatus.trFull
             Exit Sub
         End If
 
@@ -123,7 +123,7 @@ Public Class Maps
                 ' the exception goes on to the caller.
                 objVisioInterface = Renvarex.DataAccess.VisioFileInterface.VisioFileInterface.GetVisioFileInterface(strFullPathAndFileName, FileAccess.ReadWrite, False)
             Catch objIOException As System.IO.IOException
-                gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, enumLoadStatus.VDX_in_use__try_again_later)
+                gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, enumLoadStatus.trLockedByOtherProcess)
                 Throw objIOException
             End Try
 
@@ -135,11 +135,11 @@ Public Class Maps
                 If Not blnNoNode Then
                     ' only create this map object if there is no map object in this document. This always should be the case
                     ' ################ RAISE THE EVENT FOR FILEIMPORT HERE
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading File " & FileSupport.GetRelativePathFromMMR(strFullPathAndFileName), MessageStatus.FullDiagnostics)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading File " & FileSupport.GetRelativePathFromMMR(strFullPathAndFileName), MessageStatus.trHigh)
                     ' The Map is built while the file interface is still open. The Finally below
                     ' disposes the interface, so the constructor must read all it needs from it
                     ' here.
-                    objMap = New Map(xnMap, enumXMLSourceType.xtrFromCorrectVDX, strFullPathAndFileName, objVisioInterface)
+                    objMap = New Map(xnMap, enumXMLSourceType.trVDX, strFullPathAndFileName, objVisioInterface)
                     ' ################ End RAISE THE EVENT
                 End If
             End If
@@ -325,9 +325,9 @@ Public Class Maps
             ' find output deliverables that are not matched to a partner
 
             For Each objPage As MapPage In Me.MapPages
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPage.ParentMap.FullPathAndFileName & ":" & objPage.Name, MessageStatus.Diagnostics)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPage.ParentMap.FullPathAndFileName & ":" & objPage.Name, MessageStatus.trMedium)
                     For Each objOutputDeliverable In objPage.PageOutputs
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage(objOutputDeliverable.Name, MessageStatus.Diagnostics)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage(objOutputDeliverable.Name, MessageStatus.trMedium)
                         blnDeliverableMatched = False
                         For Each objPair As MatchedDeliverablePair In colMatchedPairs
                             If objPair.OutputDeliverable.GlobalUniqueID = objOutputDeliverable.GlobalUniqueID Then
@@ -361,9 +361,9 @@ Public Class Maps
             mcolE2ESourceDeliverables = UnMatchedInputs
 
             For Each objMapPage As MapPage In Me.MapPages
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finding E2E Triggers in " & FileSupport.GetRelativePathFromMMR(objMapPage.ParentMap.FullPathAndFileName) & ":" & objMapPage.Name, MessageStatus.Diagnostics)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finding E2E Triggers in " & FileSupport.GetRelativePathFromMMR(objMapPage.ParentMap.FullPathAndFileName) & ":" & objMapPage.Name, MessageStatus.trMedium)
                 For Each objDeliverable As Deliverable In objMapPage.Deliverables
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objDeliverable.Name, MessageStatus.FullDiagnostics)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objDeliverable.Name, MessageStatus.trHigh)
                     If objDeliverable.ConnectedStatus = Deliverable.trConnectedStatus.trInput And objDeliverable.InternalStatus = Deliverable.trInternalStatus.trExternal Then
                         mcolE2ESourceDeliverables.Add(objDeliverable, objDeliverable.GlobalUniqueID)
                     End If
@@ -503,7 +503,7 @@ Public Class Maps
         Dim intMaxNodeRank As Integer
         Dim lngCounter As Integer
         Dim lngNDX As Integer
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Refreshing Auto-Number", MessageStatus.FullDiagnostics)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Refreshing Auto-Number", MessageStatus.trHigh)
 
         ' Reset the counters
         For Each objNode In objNodeCollectionAtLevel
@@ -551,7 +551,7 @@ Public Class Maps
 
             Dim objNodeCollectionAtLevel As Collection(Of Node) = NodesAtLevel(intLevel)
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Sequencing Nodes", MessageStatus.FullDiagnostics)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Sequencing Nodes", MessageStatus.trHigh)
 
             ' Reset the counters
             For Each objNode In objNodeCollectionAtLevel
@@ -634,8 +634,8 @@ Public Class Maps
             mencMatchedDeliverablePairsLockedFiles = New Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia
 
             ' ******************************************* Name Matching
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Identifying Process Pathways", MessageStatus.Diagnostics)
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Applying Name Matching", MessageStatus.Diagnostics)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Identifying Process Pathways", MessageStatus.trMedium)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Applying Name Matching", MessageStatus.trMedium)
             For Each objPage In Me.MapPages
                 blnSkipPage = False
                 ' Once a file is recorded as locked, its remaining pages are skipped too.
@@ -682,11 +682,11 @@ Public Class Maps
                         Next
                     End If
                 End If
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPage.Name, MessageStatus.Diagnostics)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPage.Name, MessageStatus.trMedium)
             Next objPage
 
             ' ******************************************* Level Matching
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Applying Level Matching", MessageStatus.Diagnostics)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Applying Level Matching", MessageStatus.trMedium)
             ' Actually join the candidate deliverables in Level 1
             For Each objOutputDeliverable In colOutputCandidates
                 For Each objInputDeliverable In colInputCandidates
@@ -707,10 +707,10 @@ Public Class Maps
                         End If
                     End If
                 Next objInputDeliverable
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objOutputDeliverable.Name, MessageStatus.Diagnostics)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objOutputDeliverable.Name, MessageStatus.trMedium)
             Next objOutputDeliverable
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished Identifying Process Pathways", MessageStatus.Diagnostics)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished Identifying Process Pathways", MessageStatus.trMedium)
             dtmLastCalcFlag = gProcessModel.gLastCalcFlag
             Return mcolMatchedDeliverablePairs
         End Get
@@ -830,9 +830,9 @@ Public Class Maps
             Dim objMap As Map
             Dim objActivity As Activity
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finding Activities at the root of the hierarchy.", MessageStatus.Diagnostics)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finding Activities at the root of the hierarchy.", MessageStatus.trMedium)
             For Each objMap In mencStore
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objMap.FullPathAndFileName, MessageStatus.Diagnostics)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(objMap.FullPathAndFileName, MessageStatus.trMedium)
                 ' Rather than error, raise warning to user and prevent error by excluding all activities involved in a transitive closure
                 ' from Drilldown
                 Try
@@ -1093,9 +1093,9 @@ Public Class Maps
                 .MiniHelp = "Opens the Process Navigator Support Home Web Page"
                 If blnUseQueueMarkerAddon Then
                     .AddOnName = "QUEUEMARKEREVENT"
-                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trGoToSupportHome)
+                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trWebSupportHome)
                 Else
-                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trGoToSupportHome) & """)"
+                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trWebSupportHome) & """)"
                 End If
             End With
 
@@ -1106,9 +1106,9 @@ Public Class Maps
                 .MiniHelp = "Opens the Process Navigator FAQs Web Page"
                 If blnUseQueueMarkerAddon Then
                     .AddOnName = "QUEUEMARKEREVENT"
-                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trGoToFAQs)
+                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trWebSupportFAQs)
                 Else
-                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trGoToFAQs) & """)"
+                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trWebSupportFAQs) & """)"
                 End If
             End With
 
@@ -1119,9 +1119,9 @@ Public Class Maps
                 .MiniHelp = "Opens the Process Navigator Knowledge Base Web Page"
                 If blnUseQueueMarkerAddon Then
                     .AddOnName = "QUEUEMARKEREVENT"
-                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trGoToTechnicalKB)
+                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trWebSupportKB)
                 Else
-                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trGoToTechnicalKB) & """)"
+                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trWebSupportKB) & """)"
                 End If
             End With
 
@@ -1132,9 +1132,9 @@ Public Class Maps
                 .MiniHelp = "Opens the Process Navigator Support Forum Web Page"
                 If blnUseQueueMarkerAddon Then
                     .AddOnName = "QUEUEMARKEREVENT"
-                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trGoToSupportForum)
+                    .AddOnArgs = String.Format("PNOPENWEBPAGEFROMENUM{0}{1}", strDelimiter, ProcessNavigatorConstants.enumWebPage.trWebSupportForum)
                 Else
-                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trGoToSupportForum) & """)"
+                    .AddOnName = "ThisDocument.QueueMarkerEvent(""PNOPENWEBPAGEFROMENUM" & strDelimiter & CInt(ProcessNavigatorConstants.enumWebPage.trWebSupportForum) & """)"
                 End If
             End With
 

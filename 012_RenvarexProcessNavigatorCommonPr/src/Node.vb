@@ -87,7 +87,7 @@ Public Class Node
         Get
             Dim strName As String = Nothing
             If Me.ParentMap IsNot Nothing Then
-                If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXMLMode Then
+                If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                     strName = mstrName
                 End If
             End If
@@ -114,7 +114,7 @@ Public Class Node
             ' swallowed below, which leaves the base name changed and the shape text
             ' unchanged.
             MyBase.Name = Value
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXMLMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 mstrName = Value
             Else
                 Dim shpTitleBar As Shape = Me.TitleBarShape
@@ -614,7 +614,7 @@ Public Class Node
             End If
             ' Level is written only when external references are traversed; reading it can
             ' throw CircularityException.
-            If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trTraverseExternalReferences Then
+            If intSolutionXMLSaveType = ProcessNavigatorConstants.enumSolutionXMLSaveType.trMultiFileCatalogue Then
                 If Me.MatchingReference IsNot Nothing Then
                     strResult.Append(GetXMLElementWithAttributes(c_strLevelTagName, Me.Level.ToString, "MR", Me.MatchingReference))
                 Else
@@ -627,7 +627,7 @@ Public Class Node
                 strResult.Append(GetXMLElementWithAttributes(c_strNameTagName, Me.Name, "MR", HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
             End If
             ' Properties are written only for save types at or above trBackButton.
-            If Not intSolutionXMLSaveType < ProcessNavigatorConstants.enumSolutionXMLSaveType.trBackButton Then
+            If Not intSolutionXMLSaveType < ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If Me.MatchingReference IsNot Nothing Then
                     strResult.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, Me.MatchingReference))
                 Else
@@ -971,7 +971,7 @@ Public Class Node
     ''' </summary>
     Public Property TextStyle() As String
         Get
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXMLMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Return Me.mstrTextStyle
             Else
                 Dim shpTitleBar As Shape = Me.TitleBarShape
@@ -1252,7 +1252,7 @@ Public Class Node
             Dim strComparator As String
             Dim bolSameStyle As Boolean
 
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXMLMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Return Me.mstrBorderStyle
             Else
                 shpNodeBorder = Me.BorderTopShape
@@ -1636,7 +1636,7 @@ Public Class Node
             Dim hprHyperlink As Hyperlink
             Dim strHyperlinkAddress As String = Nothing
 
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisioFileMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 shpButton = Me.BackButton
                 If shpButton Is Nothing Then
                 Else
@@ -1659,7 +1659,7 @@ Public Class Node
             Return strHyperlinkAddress
         End Get
         Set(ByVal value As String)
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisioFileMode Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 If Me.BackButton Is Nothing Then
                 Else
                     With Me.BackButton
@@ -1682,7 +1682,7 @@ Public Class Node
             Dim shpBackButton As Shape
             Dim hprHyperlink As Hyperlink
 
-            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisioFileMode Then
+            If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 shpBackButton = Me.BackButton
 
                 If shpBackButton Is Nothing Then
@@ -1700,7 +1700,7 @@ Public Class Node
             Return strHyperlinkSubAddress
         End Get
         Set(ByVal value As String)
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisioFileMode Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 If Me.BackButton Is Nothing Then
                 Else
                     Me.BackButton.AddHyperlink()
@@ -1882,7 +1882,7 @@ Public Class Node
         Dim intResult As Integer
         Dim intID As Integer
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.3.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.3.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         If ValidateUpgradeNodeTo2_3_1() Then
             Dim intRowCounter As Short
@@ -1992,7 +1992,7 @@ Public Class Node
         Dim objNumberFormat As NumberFormatInfo = objCultureInfo.NumberFormat
         Dim shpObject As Visio.Shape
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.3.2", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.3.2", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         If ValidateUpgradeNodeTo2_3_2() Then
 
@@ -2036,7 +2036,7 @@ Public Class Node
     Private Function UpgradeNodeTo2_4_0() As Boolean
         Dim bolResult As Boolean = False
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.4.0", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.4.0", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         'Upgrade Version Number 
         Me.Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_4_0
@@ -2050,7 +2050,7 @@ Public Class Node
     ''' </summary>
     Private Function UpgradeNodeTo2_8_3() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.8.2", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.8.2", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         'In a global change earlier the enumGeneratedHyperlink property was renamed to ExternalFileName.
         'Added no values. Only removals. So no need to check existing value.
@@ -2063,7 +2063,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_9_0() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.8.3", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.8.3", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_9_0
         bolResult = True
@@ -2087,7 +2087,7 @@ Public Class Node
         shpLocal = Me.Source
 
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Me.Name = "", c_strNodeTagName, Me.Name) & " to v2.8.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Me.Name = "", c_strNodeTagName, Me.Name) & " to v2.8.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         'Look for vdx references
         'Vsd will normally get picked up on a scan for links \ ole but vdx references need to be vsd
@@ -2123,7 +2123,7 @@ Public Class Node
                     End If
 
                     Me.BackButtonHyperlinkAddress = strAddress
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Changed file reference " & strBackButtonHyperlink & " to " & strAddress, ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Changed file reference " & strBackButtonHyperlink & " to " & strAddress, ProcessNavigatorConstants.MessageStatus.trMedium)
 
                 End If
             End If
@@ -2155,7 +2155,7 @@ Public Class Node
         Dim x As Integer
         Dim cell As Cell = Nothing
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.8.2", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & IIf(Name = "", c_strNodeTagName, Name) & " to v2.8.2", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         intNodeID = Me.Source.ID
         shpVersion = Me.VersionBarShape
@@ -2297,7 +2297,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_9_1() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.9.0", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.9.0", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_9_1
         bolResult = True
@@ -2307,7 +2307,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_10_0() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.9.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.9.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_10_0
         bolResult = True
@@ -2317,7 +2317,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_11_0() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.10.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.10.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_11_0
         bolResult = True
@@ -2327,7 +2327,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_10_1() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.10.0", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.10.0", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_10_1
         bolResult = True
@@ -2337,7 +2337,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_12_0() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.11.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.11.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_12_0
         bolResult = True
@@ -2352,7 +2352,7 @@ Public Class Node
     ''' </summary>
     Private Function UpgradeNodeTo2_12_1() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.12.0", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.12.0", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Dim shpChild As Shape = Nothing
         Dim secTextFields As Visio.Section = Nothing
@@ -2389,7 +2389,7 @@ Public Class Node
 
     Private Function UpgradeNodeTo2_13_0() As Boolean
         Dim bolResult As Boolean = False
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.12.1", ProcessNavigatorConstants.MessageStatus.TrDetailMessage)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Me.Name & " From v2.12.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Properties.Item("ShapeVersion").Value = c_mstrNodeVersion2_13_0
         bolResult = True

@@ -41,7 +41,7 @@ Partial Public Class NonRenvarexShape
     End Sub
     Public Overrides ReadOnly Property ElementType() As Helper.ProcessNavigatorConstants.ShapeType
         Get
-            Return Helper.ProcessNavigatorConstants.ShapeType.DefaultShape
+            Return Helper.ProcessNavigatorConstants.ShapeType.trNonRenvarexShape
         End Get
     End Property
     ''' <summary>
@@ -83,7 +83,7 @@ Partial Public Class NonRenvarexShape
                     End If
 
                     'hyperlink address (but only outside of a solutionXML file, never face to face with VS, to prevent spurious cellchange events being fired on load)
-                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.xmlForMapFile Then
+                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                         If Not MatchingReference() Is Nothing Then
                             .Append(GetXMLElementWithAttributes(c_strHyperlinkAddressTagName, Me.HyperlinkAddress, "MR", MatchingReference()))
                         Else
@@ -95,7 +95,7 @@ Partial Public Class NonRenvarexShape
                     .Append(Me.Hyperlinks.SolutionXML(intSolutionXMLSaveType))
 
                     'hyperlink sub address (but only outside of a solutionXML file, never face to face with VS, to prevent spurious cellchange events being fired on load)
-                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.xmlForMapFile Then
+                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                         If Not MatchingReference() Is Nothing Then
                             .Append(GetXMLElementWithAttributes(c_strHyperlinkSubAddressTagName, Me.HyperlinkSubAddress, "MR", MatchingReference()))
                         Else
@@ -104,7 +104,7 @@ Partial Public Class NonRenvarexShape
                     End If
 
                     'Level
-                    If intSolutionXMLSaveType = Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.xmlForNavigationFile Then
+                    If intSolutionXMLSaveType = Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.trMultiFileCatalogue Then
                         ' Level is written only for the navigation-file save type, not for
                         ' other save types at or above map-file.
                         If Not MatchingReference() Is Nothing Then
@@ -136,7 +136,7 @@ Partial Public Class NonRenvarexShape
                     End If
 
                     'properties
-                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.xmlForMapFile Then
+                    If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                         ' The properties block is written only for map-file and later save
                         ' types. It is opened with the same reference as the shape itself.
                         If Not MatchingReference() Is Nothing Then

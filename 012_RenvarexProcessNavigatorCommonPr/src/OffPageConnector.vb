@@ -179,7 +179,7 @@ Partial Public Class OffPageConnector
 
             ' The properties block is written only for map-file and later save types, and each
             ' property gets the connector's reference.
-            If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.xmlForMapFile Then
+            If intSolutionXMLSaveType >= Helper.ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 'properties
                 If Not Me.MatchingReference() Is Nothing Then
                     sbXML.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, MatchingReference()))
@@ -223,7 +223,7 @@ Partial Public Class OffPageConnector
     End Property
     Public Overrides ReadOnly Property ElementType() As Helper.ProcessNavigatorConstants.ShapeType
         Get
-            Return Helper.ProcessNavigatorConstants.ShapeType.OffPageConnector
+            Return Helper.ProcessNavigatorConstants.ShapeType.trOffPageConnector
         End Get
     End Property
 

@@ -747,19 +747,19 @@ Public MustInherit Class PageBase
                 Dim useVml = String.Compare(svgMode, "VML", True) = 0
 
                 ' reexport svg, mostly for hyperlink handling
-                reexportSVG = (lngVisioVersion > VisioSupport.enumVisioVersion.Visio2010 AndAlso useSvg AndAlso
+                reexportSVG = (lngVisioVersion > VisioSupport.enumVisioVersion.trVisio2010 AndAlso useSvg AndAlso
                             incSvgElements AndAlso Me.ParentDocumentBase.EngineName = "Visio")
 
                 ' convert image transparency to svg opacity
-                svgOpacity = ((lngVisioVersion >= VisioSupport.enumVisioVersion.Visio2010 OrElse Me.ParentDocumentBase.EngineName = "Aspose") AndAlso
+                svgOpacity = ((lngVisioVersion >= VisioSupport.enumVisioVersion.trVisio2010 OrElse Me.ParentDocumentBase.EngineName = "Aspose") AndAlso
                     useSvg AndAlso incSvgElements)
 
                 ' Requires the Visio engine, because ResetShapeData is handed Me.Source.Shapes,
                 ' which needs the live Visio page.
-                Dim svgResetShapeData As Boolean = (lngVisioVersion >= VisioSupport.enumVisioVersion.Visio2010 AndAlso useSvg AndAlso
+                Dim svgResetShapeData As Boolean = (lngVisioVersion >= VisioSupport.enumVisioVersion.trVisio2010 AndAlso useSvg AndAlso
                              incSvgElements AndAlso Me.ParentDocumentBase.EngineName = "Visio")
 
-                Dim svgResetShapeMouseOvers As Boolean = (lngVisioVersion >= VisioSupport.enumVisioVersion.Visio2010 AndAlso useSvg AndAlso
+                Dim svgResetShapeMouseOvers As Boolean = (lngVisioVersion >= VisioSupport.enumVisioVersion.trVisio2010 AndAlso useSvg AndAlso
                             incSvgElements)
 
                 ' Not useVml asks for an EMZ export for every format except VML.
@@ -785,13 +785,13 @@ Public MustInherit Class PageBase
                     Dim postProcessingTasks As PostProcessTasks = PostProcessTasks.None
                     ' The href="#" rewrite is done only for Visio 2003 output that has
                     ' main_2.html.
-                    If lngVisioVersion = VisioSupport.enumVisioVersion.Visio2003 Then
+                    If lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2003 Then
                         If blnFindDataXML Then postProcessingTasks = postProcessingTasks Or PostProcessTasks.ReplaceHrefHashWithJSVoid
                     End If
-                    If lngVisioVersion >= VisioSupport.enumVisioVersion.Visio2003 Then
+                    If lngVisioVersion >= VisioSupport.enumVisioVersion.trVisio2003 Then
                         postProcessingTasks = postProcessingTasks Or PostProcessTasks.UpdateDataXML
                     End If
-                    If lngVisioVersion >= VisioSupport.enumVisioVersion.Visio2007 Then
+                    If lngVisioVersion >= VisioSupport.enumVisioVersion.trVisio2007 Then
                         postProcessingTasks = postProcessingTasks Or PostProcessTasks.FixMultipleHyperlinks
                     End If
 
@@ -861,7 +861,7 @@ Public MustInherit Class PageBase
                     ' Only trNone strips the existing NAME meta tags from the map page;
                     ' AddPNMetaTags then runs for every option.
                     Select Case lngMetaTagOptions
-                        Case ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNone
+                        Case ProcessNavigatorConstants.enumHTMLMetaTagOptions.trNoPNMetaTags
                             RemoveUnwantedMetaTags(strHTMLMapName)
                     End Select
 
@@ -2009,14 +2009,14 @@ Public MustInherit Class PageBase
         ' address intended. However, as PN allows diagrams to be split into workbooks, it can
         ' be useful to preserve address as some pages are moved elsewhere.
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Transforming address " & hlinkObj.Address & " with subaddress " & hlinkObj.SubAddress, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Transforming address " & hlinkObj.Address & " with subaddress " & hlinkObj.SubAddress, ProcessNavigatorConstants.MessageStatus.trLow)
 
         strProcAddress = hlinkObj.Address
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("1 Address: " & strProcAddress, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("1 Address: " & strProcAddress, ProcessNavigatorConstants.MessageStatus.trLow)
         strProcSubAddress = hlinkObj.SubAddress
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("2 SubAddress: " & strProcSubAddress, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("2 SubAddress: " & strProcSubAddress, ProcessNavigatorConstants.MessageStatus.trLow)
         strProcExtraInfo = hlinkObj.ExtraInfo
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("3 Extra Info: " & strProcExtraInfo, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("3 Extra Info: " & strProcExtraInfo, ProcessNavigatorConstants.MessageStatus.trLow)
         ' An empty address means the current document. Only the exact types MapPage,
         ' ProcessHierarchyPage and PlanningChartPage are matched; any other type keeps the empty
         ' address.
@@ -2029,7 +2029,7 @@ Public MustInherit Class PageBase
             ElseIf (Me.GetType() Is GetType(PlanningChartPage)) Then
                 strProcAddress = CType(Me, PlanningChartPage).ParentPlanningChart.FullPathAndFileName
             End If
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("4 Hyperlink Address changed to : " & strProcAddress, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("4 Hyperlink Address changed to : " & strProcAddress, ProcessNavigatorConstants.MessageStatus.trLow)
         End If
 
         If (blnShapeUpdateHyperlinks) Then
@@ -2037,7 +2037,7 @@ Public MustInherit Class PageBase
             ' strProcDocPath stays Nothing.
             If FileSupport.IsRelativePath(strProcAddress) Then
                 ' deal with relative path
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("5 Hyperlink is relative: " & strProcExtraInfo, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("5 Hyperlink is relative: " & strProcExtraInfo, ProcessNavigatorConstants.MessageStatus.trLow)
                 If (Me.GetType() Is GetType(MapPage)) Then
                     strProcDocPath = CType(Me, MapPage).ParentMap.Path
                 ElseIf (Me.GetType() Is GetType(ProcessHierarchyPage)) Then
@@ -2045,13 +2045,13 @@ Public MustInherit Class PageBase
                 ElseIf (Me.GetType() Is GetType(PlanningChartPage)) Then
                     strProcDocPath = CType(Me, PlanningChartPage).ParentPlanningChart.Path
                 End If
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("6 Document Path: " & strProcDocPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("6 Document Path: " & strProcDocPath, ProcessNavigatorConstants.MessageStatus.trLow)
                 strProcAddressFullPath = FileSupport.GetFullPathFromRelative(strProcAddress, strProcDocPath)
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("7 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("7 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.trLow)
             Else
                 'proceed with absolute path
                 strProcAddressFullPath = strProcAddress
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("8 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("8 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.trLow)
             End If
 
             ' Only links to files that IsValidPNFile accepts are rebased; other targets keep their
@@ -2068,9 +2068,9 @@ Public MustInherit Class PageBase
                 If blnMultiMapRootIsUNC OrElse
                     (i = FileSupport.enumPathType.trPhysicalUNCPath OrElse i = FileSupport.enumPathType.trMappedUNCPath) Then
                     strMultiMapRoot = FileSupport.GetEquivalentUNCPath(strMultiMapRoot)
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("9 Multi Map Root: " & strMultiMapRoot, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("9 Multi Map Root: " & strMultiMapRoot, ProcessNavigatorConstants.MessageStatus.trLow)
                     strProcAddressFullPath = FileSupport.GetEquivalentUNCPath(strProcAddressFullPath)
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("10 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("10 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.trLow)
                 End If
 
 #End Region
@@ -2078,7 +2078,7 @@ Public MustInherit Class PageBase
 #Region "Rebase the path to MultiMapRoot"
 
                 Dim lngLength = Len(strMultiMapRoot)
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("11 MMR Length: " & lngLength.ToString, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("11 MMR Length: " & lngLength.ToString, ProcessNavigatorConstants.MessageStatus.trLow)
                 If (lngLength > 0) Then
                     ' Rebased only when the target path is longer than the root; an empty root
                     ' skips rebasing.
@@ -2086,7 +2086,7 @@ Public MustInherit Class PageBase
                         'update the address
                         strProcAddressFullPath = GetHTMLFileNameFromVSD(strMultiMapRoot,
                             strTargetRoot, strProcAddressFullPath, strProcSubAddress)
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("12 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("12 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.trLow)
                         ' At this point should have stripped off everything before root sub-folder
                         '
                         ' Now convert to relative path based on MapPage path and name
@@ -2098,24 +2098,24 @@ Public MustInherit Class PageBase
                         Dim filSource = strProcAddressFullPath
                         Dim strFilename As String = Nothing
 
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("13 Hyperlink Address Test Path: " & filSource, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("13 Hyperlink Address Test Path: " & filSource, ProcessNavigatorConstants.MessageStatus.trLow)
 
                         ' Is UNC needed here? No, as source and target both have both been converted to UNC paths by this point,
                         ' if MMR was in UNC format. If MMR was in local alphabetical format all the files are in same format as
                         ' if it were UNC.
                         If Not FileSupport.IsFolder(filSource) Then
                             strFilename = FileSupport.GetFileName(filSource)
-                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("14 Filename: " & strFilename, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("14 Filename: " & strFilename, ProcessNavigatorConstants.MessageStatus.trLow)
 
                             ' strip off filename
                             filSource = filSource.Remove(filSource.IndexOf(strFilename))
-                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("15 Hyperlink Address Test Path: " & filSource, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                            gProcessModel.EventProgress.RaiseDisplayProgressMessage("15 Hyperlink Address Test Path: " & filSource, ProcessNavigatorConstants.MessageStatus.trLow)
                         End If
 
                         ' The address becomes relative to strMapPageHTMLName, the HTML file of the
                         ' page being exported.
                         strProcAddressFullPath = FileSupport.GetRelativePath(filTarget, filSource, strFilename)
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("16 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("16 Hyperlink Address Test: " & strProcAddressFullPath, ProcessNavigatorConstants.MessageStatus.trLow)
 
                         ' These are becoming relative to the Map HTML file, they are not to be
                         ' relative to the smart map if the smart map is part of a multi-map
@@ -2140,7 +2140,7 @@ Public MustInherit Class PageBase
                 ' Only Visio 2002 and 2003 output gets the extra level. E.g. "./a.htm" becomes
                 ' "../a.htm", "../a.htm" becomes "../../a.htm" and "a/b.htm" becomes "../a/b.htm".
                 ' Addresses starting with "/" or "\" are kept.
-                If (lngVisioVersion = VisioSupport.enumVisioVersion.Visio2002 OrElse lngVisioVersion = VisioSupport.enumVisioVersion.Visio2003) Then
+                If (lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2002 OrElse lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2003) Then
                     Dim strTest = Mid(strProcAddress, 1, 1)
                     Select Case strTest
 
@@ -2182,7 +2182,7 @@ Public MustInherit Class PageBase
             strProcAddress = strProcAddress & "?" & strProcExtraInfo
             strProcExtraInfo = ""
         End If
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("to " & hlinkObj.Address & " with subaddress " & hlinkObj.SubAddress, ProcessNavigatorConstants.MessageStatus.dam_MSG_I)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("to " & hlinkObj.Address & " with subaddress " & hlinkObj.SubAddress, ProcessNavigatorConstants.MessageStatus.trLow)
         Return strProcAddress
 
     End Function

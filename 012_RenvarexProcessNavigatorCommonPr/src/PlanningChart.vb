@@ -27,7 +27,7 @@ Public Class PlanningChart
         Pages = New PlanningChartPages
         Dim i As Short
         For i = 1 To Document.Pages.Count
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages.Item(i).Name, ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages.Item(i).Name, ProcessNavigatorConstants.MessageStatus.trLow)
             AddPlanningChartPage(Document.Pages.Item(i), blnEnableUpgrade)
         Next i
 
@@ -43,7 +43,7 @@ Public Class PlanningChart
                    ByVal strSourceFile As String, _
                    ByRef visioFileInterface As VisioFileInterface)
 
-        MyBase.New(ProcessNavigatorConstants.enumXMLSourceType.Solution, visioFileInterface)
+        MyBase.New(ProcessNavigatorConstants.enumXMLSourceType.trVDX, visioFileInterface)
 
         Dim xmlnamespacemgr As XmlNamespaceManager
         xmlnamespacemgr = New XmlNamespaceManager(xmlnodePlanningChart.OwnerDocument.NameTable)
@@ -68,7 +68,7 @@ Public Class PlanningChart
         'LoadStatus is initially 8
         'it shows 8 (not loaded) because the NodeSet class needs to know load state 
         'when asked to initialise
-        LoadStatus = enumLoadStatus.NotLoaded
+        LoadStatus = enumLoadStatus.trUnknown
 
     End Sub
 
@@ -122,7 +122,7 @@ Public Class PlanningChart
         Get
             ' Read from the document only in Visio mode and only once; other modes return the
             ' stored value, which may be Nothing.
-            If MyBase.SourceType = ProcessNavigatorConstants.enumObjMode.Visio Then
+            If MyBase.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 If mstrVersion Is Nothing Then
                     Using objSolutionXMLFileInterface As SolutionXmlFileInterface = New VisioAPISolutionXmlFileInterface(Me.Document)
                         mstrVersion = objSolutionXMLFileInterface.Version
@@ -303,7 +303,7 @@ Public Class PlanningChart
     Protected Overrides Sub ProcessActions(ByVal loadTimeProcessingInterface As LoadTimeProcessingInterface)
         Try
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", ProcessNavigatorConstants.MessageStatus.trLow)
 
             If loadTimeProcessingInterface.HasItems Then
 
@@ -329,7 +329,7 @@ Public Class PlanningChart
 
                 ' Changes are written back to the document only when the calling application
                 ' is Visio.
-                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.Visio Then
+                If genumCallingApplication = ProcessNavigatorConstants.enumCallingApplication.trMappingEdition Then
                     'persist any changes
                     Using objVisioXmlFileInterface As New VisioAPISolutionXmlFileInterface(Me.Document)
                         objVisioXmlFileInterface.UpdateSolutionXML(Me)
@@ -338,7 +338,7 @@ Public Class PlanningChart
 
             End If
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", ProcessNavigatorConstants.MessageStatus.Information)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", ProcessNavigatorConstants.MessageStatus.trLow)
 
         Catch ex As Exception
             gProcessModel.EventProgress.RaiseUnanticipatedException("An error has occurred processing actions in the Map " & Me.FullPathAndFileName, ex)
@@ -376,7 +376,7 @@ Public Class PlanningChart
 
         ' Every top-level shape on every Visio page is updated, including pages not held in
         ' the chart collection.
-        If MyBase.SourceType = ProcessNavigatorConstants.enumObjMode.Visio Then
+        If MyBase.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
 
             Dim vsoPage As Page
             Dim vsoShape As Shape
@@ -418,7 +418,7 @@ Public Class PlanningChart
             pnvReadVdx = Global.Renvarex.DataAccess.VisioFileInterface.VisioFileInterface.GetVisioFileInterface(MyBase.FullPathAndFileName, IO.FileAccess.Read, False)
             Try
                 For Each objPlanningChartPage As PlanningChartPage In Me.PlanningChartPages
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPlanningChartPage.Name, ProcessNavigatorConstants.MessageStatus.Information)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(objPlanningChartPage.Name, ProcessNavigatorConstants.MessageStatus.trLow)
                     objPlanningChartPage.LoadPropertiesFromVDX(pnvReadVdx)
                 Next
             Finally
@@ -427,7 +427,7 @@ Public Class PlanningChart
                 End If
             End Try
             MyBase.PropertiesInitialised = True
-            LoadStatus = ProcessNavigatorConstants.enumLoadStatus.Processing
+            LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
             gProcessModel.PlanningCharts.FirePropertiesLoaded(FullPathAndFileName)
         End If
 

@@ -51,7 +51,7 @@ Public Class PlanningCharts : Inherits DocumentsBase
         Dim objPlanningChart As PlanningChart = Nothing
         ' An entry that is already loaded is not re-read. Only its LoadStatus changes.
         If IsLoaded(strFullPathAndFileName) Then
-            Me.Item(strFullPathAndFileName).LoadStatus = ProcessNavigatorConstants.enumLoadStatus.AlreadyLoaded
+            Me.Item(strFullPathAndFileName).LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
         Else
 
             Dim objXMLFile As SolutionXmlFileInterface = Nothing
@@ -61,7 +61,7 @@ Public Class PlanningCharts : Inherits DocumentsBase
                     ' then rethrown, so the caller still sees the failure and nothing is stored.
                     objXMLFile = VisioFileInterface.GetVisioFileInterface(strFullPathAndFileName, FileAccess.ReadWrite, False)
                 Catch ex As IOException
-                    gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, ProcessNavigatorConstants.enumLoadStatus.FileLocked)
+                    gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
                     Throw ex
                 End Try
 
@@ -71,7 +71,7 @@ Public Class PlanningCharts : Inherits DocumentsBase
                     Dim objXmlNamedNodeMap As XmlNode = objXMLFile.SolutionXmlElement.SelectSingleNode(UseVisioXMLNamespace("PlanningChart"), objXMLFile.SolutionXmlNamespaceManager)
 
                     If objXmlNamedNodeMap IsNot Nothing Then
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.Task)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                         objPlanningChart = New PlanningChart(objXmlNamedNodeMap, strFullPathAndFileName, objXMLFile)
                     End If
                 End If

@@ -48,7 +48,7 @@ Public Class ProcessHierarchies : Inherits DocumentsBase
 
         Dim objProcessHierarchy As ProcessHierarchy = Nothing
         If IsLoaded(strFullPathAndFileName) Then
-            Me.Item(strFullPathAndFileName).LoadStatus = ProcessNavigatorConstants.enumLoadStatus.AlreadyLoaded
+            Me.Item(strFullPathAndFileName).LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trFull
         Else
 
             Dim objXMLFile As SolutionXmlFileInterface = Nothing
@@ -58,7 +58,7 @@ Public Class ProcessHierarchies : Inherits DocumentsBase
                     ' then rethrown, so the caller still sees the failure and nothing is stored.
                     objXMLFile = VisioFileInterface.GetVisioFileInterface(strFullPathAndFileName, FileAccess.ReadWrite, False)
                 Catch ex As IOException
-                    gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, ProcessNavigatorConstants.enumLoadStatus.FileLocked)
+                    gProcessModel.FireVDXLoadStatusChanged(strFullPathAndFileName, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
                     Throw ex
                 End Try
 
@@ -67,7 +67,7 @@ Public Class ProcessHierarchies : Inherits DocumentsBase
                     Dim objXmlNamedNodeMap As XmlNode = objXMLFile.SolutionXmlElement.SelectSingleNode(UseVisioXMLNamespace("ProcessHierarchy"), objXMLFile.SolutionXmlNamespaceManager)
 
                     If objXmlNamedNodeMap IsNot Nothing Then
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.Task)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trLow)
                         objProcessHierarchy = New ProcessHierarchy(objXmlNamedNodeMap, strFullPathAndFileName, objXMLFile)
                     End If
                 End If

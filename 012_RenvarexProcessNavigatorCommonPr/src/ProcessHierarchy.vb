@@ -20,7 +20,7 @@ Public Class ProcessHierarchy
         Dim intCounter As Short
 
         For intCounter = 1 To Document.Pages.Count
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages(intCounter).Name, MessageStatus.statusPerformanceInformation)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading page " & Document.Pages(intCounter).Name, MessageStatus.trMedium)
             AddProcessHierarchyPage(Document.Pages(intCounter), blnEnableUpgrade)
         Next intCounter
 
@@ -34,7 +34,7 @@ Public Class ProcessHierarchy
     ''' XML-open.
     ''' </summary>
     Friend Sub New(ByRef xmlnodeProcessHierarcy As Xml.XmlNode, strSourceFile As String, ByRef visioFileInterface As VisioFileInterface)
-        MyBase.New(enumXMLSourceType.ESourceXMLSolution, visioFileInterface)
+        MyBase.New(enumXMLSourceType.trVDX, visioFileInterface)
         Dim xmlNamespaceManager As New Xml.XmlNamespaceManager(xmlnodeProcessHierarcy.OwnerDocument.NameTable)
         ' Binds the "visio" prefix to the node's own namespace, so the version query matches
         ' whichever namespace the saved XML uses.
@@ -54,7 +54,7 @@ Public Class ProcessHierarchy
             mstrVersion = CType(Me.VisioFileInterface, Global.Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface).XmlDecodeString(xmlnodeVersion.InnerText)
         End If
 
-        LoadStatus = enumLoadStatus.statusXMLOpen
+        LoadStatus = enumLoadStatus.trPartial
 
     End Sub
 
@@ -97,7 +97,7 @@ Public Class ProcessHierarchy
         Get
             ' In document mode the version is read from the document once and then cached. In XML
             ' mode it is whatever the constructor decoded, possibly Nothing.
-            If Me.SourceType = enumObjMode.objMode_Document Then
+            If Me.SourceType = enumObjMode.trVisio Then
                 If mstrVersion Is Nothing Then
                     Using svf As SolutionXmlFileInterface = New VisioInterface.VisioAPISolutionXmlFileInterface(Me.Document)
                         mstrVersion = svf.Version
@@ -220,7 +220,7 @@ Public Class ProcessHierarchy
                 If Not objPage.IsBackground Then
                     strPageNavigation = objPage.ExportToHTML(strMultiMapRoot, strTargetRoot, eVisioVersion, blnUseSubFolder, blnAddHeaderAndFooter, strHeaderFileName, strFooterFileName, lngMetaTagOptions, _
                                                              blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircleLinks)
-                    gProcessModel.EventProgress.RaiseProgressIncrement("Completed " & Document.Name, MessageStatus.statusPerformanceInformation, Nothing)
+                    gProcessModel.EventProgress.RaiseProgressIncrement("Completed " & Document.Name, MessageStatus.trMedium, Nothing)
                     ' Only the first exported page's navigation is kept and returned. Background
                     ' pages are never exported.
                     If Not blnFirstIteration Then strFirstPageNavigation = strPageNavigation
@@ -246,7 +246,7 @@ Public Class ProcessHierarchy
         Dim setIsVisioExportAction As DataAccess.VisioFileInterface.IsVisioExportLTPItem
         Dim updateToVSDMHyperlinkAction As DataAccess.VisioFileInterface.UpdateToVSDMHyperlinkLTPItem()
         Try
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", MessageStatus.statusPerformanceInformation)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Starting load-time actions", MessageStatus.trMedium)
             If loadTimeProcessingInterface.HasItems Then
 
                 ' Order matters: VSDM hyperlink updates run first, then hyperlink replacements,
@@ -276,7 +276,7 @@ Public Class ProcessHierarchy
                 End Try
 
                 'Update the NodeXML to account for anything like a new title
-                If genumCallingApplication = enumCallingApplication.Visio Then
+                If genumCallingApplication = enumCallingApplication.trMappingEdition Then
                     ' The stored solution XML is rewritten only when running inside Visio.
                     Using svf As VisioInterface.VisioAPISolutionXmlFileInterface = New VisioInterface.VisioAPISolutionXmlFileInterface(Me.Document)
                         svf.UpdateSolutionXML(Me)
@@ -285,7 +285,7 @@ Public Class ProcessHierarchy
 
             End If
 
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", MessageStatus.statusPerformanceInformation)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished load-time actions", MessageStatus.trMedium)
         Catch ex As Exception
             gProcessModel.EventProgress.RaiseUnanticipatedException("An error has occurred processing actions in the Map " & FullPathAndFileName, ex)
         End Try
@@ -321,7 +321,7 @@ Public Class ProcessHierarchy
 
         ' Only document-sourced hierarchies are changed. Every page in the document is walked,
         ' including pages not held in ProcessHierarchyPages.
-        If Me.SourceType = enumObjMode.objMode_Document Then
+        If Me.SourceType = enumObjMode.trVisio Then
             rowCounter = 1
             Do Until rowCounter > Document.Pages.Count
                 pagObj = Document.Pages(rowCounter)
@@ -359,11 +359,11 @@ Public Class ProcessHierarchy
         If Not PropertiesInitialised Then
             pclVisioFileInterface = VisioFileInterface.GetVisioFileInterface(FullPathAndFileName, IO.FileAccess.Read, False)
             For Each pclProcessHierarchyPage In ProcessHierarchyPages
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage(pclProcessHierarchyPage.Name, MessageStatus.statusPerformanceInformation)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage(pclProcessHierarchyPage.Name, MessageStatus.trMedium)
                 pclProcessHierarchyPage.LoadPropertiesFromVDX(pclVisioFileInterface)
             Next pclProcessHierarchyPage
             PropertiesInitialised = True
-            LoadStatus = enumLoadStatus.statusVisioOpen
+            LoadStatus = enumLoadStatus.trFull
             ' Listeners are notified only after every page has loaded its properties.
             gProcessModel.ProcessHierarchies.FirePropertiesLoaded(FullPathAndFileName)
         End If

@@ -262,7 +262,7 @@ Public Class ProcessHierarchyPage
     Friend Overrides Sub LoadPropertiesFromVDX(ByVal visioFileInterface As Renvarex.DataAccess.VisioFileInterface.VisioFileInterface)
         Dim objProcess As Process
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processes...", MessageStatus.trInformation)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Processes...", MessageStatus.trLow)
         For Each objProcess In Me.Processes
             objProcess.InitialisePropertiesFromSolutionXML(visioFileInterface)
         Next
@@ -274,13 +274,13 @@ Public Class ProcessHierarchyPage
             Dim objProcess As Process
             Dim objRegistry As New RegistryInterface
             Dim objStringBuilder As New System.Text.StringBuilder
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Me.Name & " to SolutionXML", MessageStatus.trInformation)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving page " & Me.Name & " to SolutionXML", MessageStatus.trLow)
             objStringBuilder.Append(GetXMLElementOpen(c_strProcessHierarchyPageTagName))
 
             objStringBuilder.Append(GetXMLElement(c_strHeightTagName, Me.Height))
             ' The HTML URL is only written for save types at or above trAllWithHTML. The intranet
             ' folder comes from the registry and falls back to My Documents.
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trAllWithHTML Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 objStringBuilder.Append(GetXMLElement(c_strHTMLURLTagName, GetHTMLFileNameFromVSD(ProcessNavigatorSupport.MultiMapRoot(True), _
                 CStr(Common.Helper.RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Intranet", FileSupport.GetMyDocumentsFolder)), _
                 Me.ParentProcessHierarchy.FullPathAndFileName, Me.Name)))

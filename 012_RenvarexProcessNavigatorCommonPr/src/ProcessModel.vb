@@ -96,7 +96,7 @@ Public Class ProcessModel : Implements System.IDisposable
         Next
 
         For Each objE2EDiagram As E2EDiagram In Me.E2EDiagrams
-            res.Add(New SnapshotItem() With {.FullPathAndFileName = objE2EDiagram.FullPathAndFileName, .DocumentType = ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram})
+            res.Add(New SnapshotItem() With {.FullPathAndFileName = objE2EDiagram.FullPathAndFileName, .DocumentType = ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram})
         Next
 
         Return res.ToArray()
@@ -144,7 +144,7 @@ Public Class ProcessModel : Implements System.IDisposable
         For i As Integer = Me.E2EDiagrams.Count To 1 Step -1
             Dim strFullPathAndFileName As String = Me.E2EDiagrams(i).FullPathAndFileName
             'Delete any E2EDiagrams that should not be there
-            If snapshot.Where(Function(si) si.DocumentType = ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram AndAlso String.Compare(si.FullPathAndFileName, strFullPathAndFileName, True) = 0).FirstOrDefault Is Nothing Then
+            If snapshot.Where(Function(si) si.DocumentType = ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram AndAlso String.Compare(si.FullPathAndFileName, strFullPathAndFileName, True) = 0).FirstOrDefault Is Nothing Then
                 Me.E2EDiagrams.Delete(strFullPathAndFileName)
             End If
         Next
@@ -166,7 +166,7 @@ Public Class ProcessModel : Implements System.IDisposable
                     If Not Me.ProcessHierarchies.IsLoaded(si.FullPathAndFileName) Then
                         Me.ProcessHierarchies.Add(si.FullPathAndFileName)
                     End If
-                Case ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram
+                Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                     If Not Me.E2EDiagrams.IsLoaded(si.FullPathAndFileName) Then
                         Me.E2EDiagrams.Add(si.FullPathAndFileName)
                     End If
@@ -279,7 +279,7 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Public Property DMSyncConflict() As ProcessNavigatorConstants.enumDMSyncConflict
         Get
-            Dim retVal As ProcessNavigatorConstants.enumDMSyncConflict = CInt(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Sync Conflict", ProcessNavigatorConstants.enumDMSyncConflict.trAlwaysAsk))
+            Dim retVal As ProcessNavigatorConstants.enumDMSyncConflict = CInt(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Sync Conflict", ProcessNavigatorConstants.enumDMSyncConflict.trNeitherWinsAndReport))
             Return retVal
         End Get
         Set(ByVal value As ProcessNavigatorConstants.enumDMSyncConflict)
@@ -296,9 +296,9 @@ Public Class ProcessModel : Implements System.IDisposable
         Get
             'Determine default based upon registry entry
             If Not RegistryInterface.KeyValueExists(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "OPC Link Type") Then
-                Return If(IsLinkByProperty, ProcessNavigatorConstants.enumOPCLinkType.trOPCLinkByCatTag, ProcessNavigatorConstants.enumOPCLinkType.trOPCLinkByPNIDENTITY)
+                Return If(IsLinkByProperty, ProcessNavigatorConstants.enumOPCLinkType.trPropertyOnly, ProcessNavigatorConstants.enumOPCLinkType.trNameOnly)
             Else
-                Dim retVal As ProcessNavigatorConstants.enumOPCLinkType = CInt(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "OPC Link Type", ProcessNavigatorConstants.enumOPCLinkType.trOPCLinkByPNIDENTITY))
+                Dim retVal As ProcessNavigatorConstants.enumOPCLinkType = CInt(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "OPC Link Type", ProcessNavigatorConstants.enumOPCLinkType.trNameOnly))
                 Return retVal
             End If
         End Get
@@ -416,18 +416,18 @@ Public Class ProcessModel : Implements System.IDisposable
                                     res.ShapeType = ProcessNavigatorConstants.ShapeType.trHyperlinkCircle
                                     res.UnderlyingObject = .HyperlinkCircles(uidShapeCurrent)
                                 Case "E2EP"
-                                    res.ShapeType = ProcessNavigatorConstants.ShapeType.trThreeProcessStage
+                                    res.ShapeType = ProcessNavigatorConstants.ShapeType.trE2EP
                                     res.UnderlyingObject = .E2EPs(uidShapeCurrent)
                                 Case Else
                                     'We currently do not need anything else.
-                                    res.ShapeType = ProcessNavigatorConstants.ShapeType.trNone
+                                    res.ShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType
                                     res.UnderlyingObject = Nothing
                             End Select
                         End With
                     End If
                 End If
             Else
-                res.ShapeType = ProcessNavigatorConstants.ShapeType.trNone
+                res.ShapeType = ProcessNavigatorConstants.ShapeType.trNoShapeType
                 res.UnderlyingObject = Nothing
             End If
 
@@ -611,7 +611,7 @@ Public Class ProcessModel : Implements System.IDisposable
         For Each act In Me.Maps.TopLevelActivities
 
             'Log what is being processed
-            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage(act.Name, ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage(act.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
             Dim blnDuff As Boolean = False
 
             'Keep a list of invalid maps, to prevent repeated attempts
@@ -697,7 +697,7 @@ Public Class ProcessModel : Implements System.IDisposable
         writer.Close()
 
         'Hide the current status.
-        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished", ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         'Dispose of the list
         'of Problem maps
@@ -878,7 +878,7 @@ Public Class ProcessModel : Implements System.IDisposable
             If Me.Maps.Count > 0 Then
                 Call mdlMain.gProcessModel.EventProgress.RaiseProgressBegin("Generating Renvarex Solution XML", _
                                                                       CInt(Me.Maps.Count), _
-                                                                      ProcessNavigatorConstants.MessageStatus.trStatusSignificant, _
+                                                                      ProcessNavigatorConstants.MessageStatus.trLow, _
                                                                       True)
 
                 For i As Integer = Me.Maps.Count To 1 Step -1
@@ -887,16 +887,16 @@ Public Class ProcessModel : Implements System.IDisposable
                     bolError = False
 
                     Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage(objMap.FullPathAndFileName, _
-                                                                                         ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+                                                                                         ProcessNavigatorConstants.MessageStatus.trMedium)
 
                     Try
                         Call mdlMain.gProcessModel.EventProgress.RaiseProgressIncrement("", _
-                                                                                  ProcessNavigatorConstants.MessageStatus.trStatusSignificant, _
+                                                                                  ProcessNavigatorConstants.MessageStatus.trLow, _
                                                                                   Nothing)
 
                         ' Uses the map's default indexed property. The result is later written
                         ' with WriteRaw, so it must already be a well-formed XML fragment.
-                        strXML = objMap(ProcessNavigatorConstants.enumSolutionXMLSaveType.trOutputToMapMemoryPanel)
+                        strXML = objMap(ProcessNavigatorConstants.enumSolutionXMLSaveType.trMultiFileCatalogue)
 
                     Catch ex As CircularityException
                         bolError = True
@@ -966,12 +966,12 @@ Public Class ProcessModel : Implements System.IDisposable
         Catch ex As Exception
             mdlMain.gProcessModel.EventProgress.RaiseUnanticipatedException("An error has occurred generating XML", ex)
             mdlMain.gProcessModel.EventProgress.RaiseProgressEnd("Completed Generating Solution XML but with errors, please regenerate the file.", _
-                                                              ProcessNavigatorConstants.MessageStatus.trStatusSignificant, _
+                                                              ProcessNavigatorConstants.MessageStatus.trLow, _
                                                               False)
         Finally
             'End ProgressBar
             mdlMain.gProcessModel.EventProgress.RaiseProgressEnd("Completed Generating Solution XML", _
-                                                              ProcessNavigatorConstants.MessageStatus.trStatusSignificant, _
+                                                              ProcessNavigatorConstants.MessageStatus.trLow, _
                                                               False)
         End Try
 
@@ -986,7 +986,7 @@ Public Class ProcessModel : Implements System.IDisposable
 
         'Set Status
         Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished", _
-                                                                          ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+                                                                          ProcessNavigatorConstants.MessageStatus.trMedium)
 
     End Sub
 
@@ -1085,9 +1085,9 @@ Public Class ProcessModel : Implements System.IDisposable
                 objProcess = System.Diagnostics.Process.GetProcessById(procId)
             Catch ex As Exception
             End Try
-            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Before CloseVisio g_appVisio.Quit", ProcessNavigatorConstants.MessageStatus.trStatusSignificant)
+            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Before CloseVisio g_appVisio.Quit", ProcessNavigatorConstants.MessageStatus.trLow)
             g_appVisio.Quit()
-            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Before CloseVisio NullAndReleaseVisioAppObjectOnly", ProcessNavigatorConstants.MessageStatus.trStatusSignificant)
+            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Before CloseVisio NullAndReleaseVisioAppObjectOnly", ProcessNavigatorConstants.MessageStatus.trLow)
             VisioSupport.NullAndReleaseVisioAppObjectOnly(g_appVisio)
             Dim intWait As Integer
             intWait = 0
@@ -1120,7 +1120,7 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Public Function GetPNDocumentType(ByVal strFilename As String) As ProcessNavigatorConstants.enumPNDocumentType
         Dim objSolutionXMLFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface = Nothing
-        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile
+        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknown
         Dim strDuplicatedFileName As String = ""
 
         'If the file does not exist, return immediately
@@ -1133,13 +1133,13 @@ Public Class ProcessModel : Implements System.IDisposable
         'Determine the document type from the file type
         objPNDocumentType = GetPNDocumentTypeFromFileName(strFilename)
 
-        If objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile Then
+        If objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknown Then
             Try
                 ' Filenames containing an apostrophe are reported and not read, so the method
                 ' returns trUnknownPNFile for them.
                 If strFilename.Contains("'") Then
                     'This would cause the GetVisioFileInterface Method to throw an exception every time
-                    Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trLoadStatusNotAvailable)
+                    Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trInvalidMap)
                     'Inform the user
                     Call mdlMain.gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString(strFilename & " cannot be loaded because the filename contains an apostrophe. Please rename the file and try again.", "")
                 Else
@@ -1157,18 +1157,18 @@ Public Class ProcessModel : Implements System.IDisposable
                 Catch exInner As System.IO.IOException
                     'File cannot be opened in Process Navigator
                     'Simply status message and pass exception to event handler for message display if necessary
-                    Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trLoadStatusLocked)
+                    Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
                     Throw ex
 
                 End Try
 
             Catch ex As System.Xml.XmlException
                 'Corrupted XML
-                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trLoadStatusNotAvailable)
+                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trInvalidMap)
                 Throw ex
             Catch ex As Exception
                 'General status if another error condition is discovered
-                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trLoadStatusNotLoaded)
+                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(strFilename, ProcessNavigatorConstants.enumLoadStatus.trUnknown)
                 Throw ex
             End Try
 
@@ -1207,7 +1207,7 @@ Public Class ProcessModel : Implements System.IDisposable
 
         If solXML Is Nothing Then
 
-            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Enabling " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+            Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Enabling " & FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium)
 
             Dim sln As New Aspose.Diagram.SolutionXML("Process Navigator", "<Map><Version>19</Version><NoVbaSupported>True</NoVbaSupported><LoadTimeProcessing><MakeDirty /></LoadTimeProcessing></Map>")
             doc.SolutionXMLs.Add(sln)
@@ -1228,7 +1228,7 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Public Sub EnableAllFiles()
 
-        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Enabling Renvarex in all Visio documents in the Multimap", ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Enabling Renvarex in all Visio documents in the Multimap", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         For Each FullPathAndFilename As String In FileSupport.GetFilesRecursive(ProcessNavigatorSupport.MultiMapRoot(True))
 
@@ -1242,7 +1242,7 @@ Public Class ProcessModel : Implements System.IDisposable
 
         Next
 
-        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished Enabling Renvarex", ProcessNavigatorConstants.MessageStatus.trStatusDetail)
+        Call mdlMain.gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finished Enabling Renvarex", ProcessNavigatorConstants.MessageStatus.trMedium)
 
     End Sub
 
@@ -1277,19 +1277,19 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Public Function GetPNDocumentType(ByRef docObj As Microsoft.Office.Interop.Visio.Document) As ProcessNavigatorConstants.enumPNDocumentType
         Dim objSolutionXMLFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface = Nothing
-        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile
+        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknown
 
         'Determine the type from the file
         objPNDocumentType = GetPNDocumentTypeFromFileName(docObj.FullName)
 
-        If objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile Then
+        If objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknown Then
             Try
                 objSolutionXMLFileInterface = New VisioInterface.VisioAPISolutionXmlFileInterface(docObj)
                 objPNDocumentType = objSolutionXMLFileInterface.PNDocumentType()
             Catch ex As System.IO.IOException
                 'File cannot be opened in Process Navigator
                 'Simply status message and pass exception to event handler for message display if necessary
-                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(docObj.FullName, ProcessNavigatorConstants.enumLoadStatus.trLoadStatusLocked)
+                Call mdlMain.gProcessModel.FireVDXLoadStatusChanged(docObj.FullName, ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess)
                 Throw ex
 
             Finally
@@ -1315,7 +1315,7 @@ Public Class ProcessModel : Implements System.IDisposable
             Select Case GetPNDocumentTypeFromFileName(strFilename)
                 Case ProcessNavigatorConstants.enumPNDocumentType.trMap
                     objDocument = Me.Maps.Item(strFilename)
-                Case ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram
+                Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                     objDocument = Me.E2EDiagrams(strFilename)
                 Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                     objDocument = Me.PlanningCharts(strFilename)
@@ -1335,7 +1335,7 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Private Function GetPNDocumentTypeFromFileName(ByVal strFilename As String) As ProcessNavigatorConstants.enumPNDocumentType
         'Look to see if document is in collections and return deduced document type
-        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile
+        Dim objPNDocumentType As ProcessNavigatorConstants.enumPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trUnknown
 
         If Me.Maps.IsLoaded(strFilename) Then
             objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trMap
@@ -1344,7 +1344,7 @@ Public Class ProcessModel : Implements System.IDisposable
         ElseIf Me.PlanningCharts.IsLoaded(strFilename) Then
             objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
         ElseIf Me.E2EDiagrams.IsLoaded(strFilename) Then
-            objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram
+            objPNDocumentType = ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
         End If
 
         Return objPNDocumentType
@@ -1422,9 +1422,9 @@ Public Class ProcessModel : Implements System.IDisposable
                     Me.ProcessHierarchies.Add(strFullPathAndFileName)
                 Case ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
                     Me.PlanningCharts.Add(strFullPathAndFileName)
-                Case ProcessNavigatorConstants.enumPNDocumentType.trThreeProcessDiagram
+                Case ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
                     Me.E2EDiagrams.Add(strFullPathAndFileName)
-                Case ProcessNavigatorConstants.enumPNDocumentType.trUnknownPNFile
+                Case ProcessNavigatorConstants.enumPNDocumentType.trUnknown
                     Call mdlMain.gProcessModel.EventProgress.RaiseUnanticipatedException(strFullPathAndFileName & " is invalid. Cannot Initialise Map. This map may be corrupt or not be a Process Navigator map.", _
                                                               New ApplicationException("Invalid Map"))
             End Select

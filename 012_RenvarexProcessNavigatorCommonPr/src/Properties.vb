@@ -26,7 +26,7 @@ Public Class Properties
   Friend Sub New(shpObj As Visio.Shape, objOwnerShapeBase As ShapeBase)
     mshpSource = shpObj
     mobjOwnerShapeBase = objOwnerShapeBase
-    mintSourceType = ProcessNavigatorConstants.enumObjMode.CurrentVisio
+    mintSourceType = ProcessNavigatorConstants.enumObjMode.trVisio
     Refresh()
     gProcessModel.Maps.FirePropertiesAdded(Me.Count)
   End Sub
@@ -35,20 +35,20 @@ Public Class Properties
   Friend Sub New(visioProperties As Renvarex.DataAccess.VisioFileInterface.Property(), objOwnerShapeBase As ShapeBase)
     mobjOwnerShapeBase = objOwnerShapeBase
 
-    mintSourceType = ProcessNavigatorConstants.enumObjMode.Collection
+    mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
     Refresh(visioProperties)
     gProcessModel.Maps.FirePropertiesAdded(Me.Count)
   End Sub
 
   Friend Sub New(objOwnerShapeBase As ShapeBase)
     mobjOwnerShapeBase = objOwnerShapeBase
-    mintSourceType = ProcessNavigatorConstants.enumObjMode.Collection
+    mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
     gProcessModel.Maps.FirePropertiesAdded(Me.Count)
   End Sub
 
   Friend Sub New(xmlNodeProperties As XmlNode, objOwnerShapeBase As ShapeBase)
     mobjOwnerShapeBase = objOwnerShapeBase
-    mintSourceType = ProcessNavigatorConstants.enumObjMode.Collection
+    mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
 
     Dim objProperty As [Property]
     If xmlNodeProperties.HasChildNodes Then
@@ -92,7 +92,7 @@ Public Class Properties
   Public Shadows Function GetEnumerator() As IEnumerator
     ' Rebuilding here replaces every Property object in the table, so references held from an
     ' earlier enumeration are no longer members.
-    If mintSourceType = ProcessNavigatorConstants.enumObjMode.CurrentVisio Then Refresh()
+    If mintSourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then Refresh()
     ' Yields Property values rather than DictionaryEntry pairs, in hashtable order rather than row
     ' order.
     Return MyBase.Values.GetEnumerator
@@ -104,7 +104,7 @@ Public Class Properties
 
   Overrides ReadOnly Property Count As Integer
     Get
-      If mintSourceType = ProcessNavigatorConstants.enumObjMode.CurrentVisio Then
+      If mintSourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
         ' Counts the shape's property rows, not the table. Rows that failed to read in Refresh are
         ' still counted.
         Return CInt(mshpSource.RowCount(CShort(Visio.VisSectionIndices.visSectionProp)))
@@ -144,7 +144,7 @@ Public Class Properties
         If Contains(strPropName) Then
           objProperty = CType(MyBase.Item(strPropName.ToUpper), Renvarex.ProcessNavigator.Common.ProcessObjects.Property)
           'Remove property if it was deleted on screen
-          If mintSourceType = ProcessNavigatorConstants.enumObjMode.CurrentVisio Then
+          If mintSourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
             ' An entry whose cell no longer exists on the shape is dropped, and re-created only
             ' when blnCreate is set.
             If mshpSource.CellExists("Prop." & strPropName, CShort(Visio.VisExistsFlags.visExistsAnywhere)) = 0 Then
@@ -160,7 +160,7 @@ Public Class Properties
         If blnCreateLocal Then
           'Not found but request to create it if it does not exist
           'Add to collection but don't write to the file at this point
-          If mintSourceType = ProcessNavigatorConstants.enumObjMode.Collection Then
+          If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
             objProperty = New Renvarex.ProcessNavigator.Common.ProcessObjects.Property(strPropName, Me)
             Me.Add(objProperty.Name, objProperty)
           Else

@@ -30,7 +30,7 @@ Public Class [Property]
 
 	Friend Sub New(ByVal rowObj As VInterface.Row, ByVal objProperties As Properties)
 		mobjProperties = objProperties
-		mintSourceType = ProcessNavigatorConstants.enumObjMode.Shape
+		mintSourceType = ProcessNavigatorConstants.enumObjMode.trVisio
 		' Only rows of the custom-properties section are accepted, since the cell indices used
 		' below address that section's columns.
 		If rowObj.ContainingSection.Index = VInterface.VisSectionIndices.visSectionProp Then
@@ -42,7 +42,7 @@ Public Class [Property]
 
 	Friend Sub New(ByVal visioProperty As Renvarex.DataAccess.VisioFileInterface.Property, ByVal objProperties As Properties)
 		mobjProperties = objProperties
-		mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil
+		mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
 		With visioProperty
 			mstrName = .Name
 			mstrDescription = .Description
@@ -56,11 +56,11 @@ Public Class [Property]
 
 	Friend Sub New(xmlNode As Xml.XmlNode, ByVal objProperties As Properties)
 		mobjProperties = objProperties
-		mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil
+		mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
 		' Properties reads mobjProperties, so it must be assigned before this line. An unmatched
 		' source type leaves the fields at their defaults.
 		Select Case Properties.OwnerShapeBase.ParentDocBase.XMLSourceType
-			Case ProcessNavigatorConstants.enumXMLSourceType.Mendix
+			Case ProcessNavigatorConstants.enumXMLSourceType.trVDX
 				With xmlNode
 					mstrName = HTMLDecodeString(.Attributes("NameU").Value)
 					mstrDescription = HTMLDecodeString(.Item("Label").InnerText)
@@ -80,7 +80,7 @@ Public Class [Property]
 					' Mendix files store an Invisible flag, so it is negated here.
 					mblnVisible = Not CBool(HTMLDecodeString(.Item("Invisible").InnerText))
 				End With
-			Case ProcessNavigatorConstants.enumXMLSourceType.Visio
+			Case ProcessNavigatorConstants.enumXMLSourceType.trCatalogue
 				With xmlNode
 					mstrName = .Item(c_strNameTagName).InnerText
 					mstrDescription = .Item(c_strDescriptionTagName).InnerText
@@ -90,7 +90,7 @@ Public Class [Property]
 					If .Item(c_strVisioDataTypeTagName) IsNot Nothing Then
 						mintVisioDataType = CType(.Item(c_strVisioDataTypeTagName).InnerText, ProcessNavigatorConstants.enumVisioDataTypes)
 					Else
-						mintVisioDataType = ProcessNavigatorConstants.enumVisioDataTypes.pr_NoType
+						mintVisioDataType = ProcessNavigatorConstants.enumVisioDataTypes.trString
 					End If
 				End With
 		End Select
@@ -101,7 +101,7 @@ Public Class [Property]
 	''' Creates a blank, visible property held in fields only.
 	''' </summary>
 	Friend Sub New(ByVal strName As String, ByVal objProperties As Properties)
-		mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil
+		mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML
 		mstrName = strName
 		mstrDescription = ""
 		mstrValue = ""
@@ -116,14 +116,14 @@ Public Class [Property]
 
 	Public Property Description() As String
 		Get
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mstrDescription
 			Else
 				Return mrowObj.Cell(VInterface.VisCellIndices.visCustPropsLabel).ResultStr("")
 			End If
 		End Get
 		Set(ByVal Value As String)
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				' The label can only be changed on a live row.
 				Throw New ApplicationException(GetResourceString(502))
 			End If
@@ -158,7 +158,7 @@ Public Class [Property]
 
 	Public ReadOnly Property Name() As String
 		Get
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mstrName
 			Else
 				Return mrowObj.Name
@@ -184,7 +184,7 @@ Public Class [Property]
 	Public Property Value() As String
 		Get
 			Dim rVal As String = "N/A"
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				rVal = mstrValue
 			Else
 				rVal = mrowObj.Cell(VInterface.VisCellIndices.visCustPropsValue).ResultStr("")
@@ -221,7 +221,7 @@ Public Class [Property]
 	Public Sub SetValue(ByVal strValue As String,
 						ByVal bolForce As Boolean,
 						Optional ByVal IsFormula As Boolean = False)
-		If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+		If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 			mstrValue = strValue
 			Exit Sub
 		End If
@@ -254,7 +254,7 @@ Public Class [Property]
 
 	Public Property Visible() As Boolean
 		Get
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mblnVisible
 			Else
 				Dim strFormulaResult As String
@@ -270,7 +270,7 @@ Public Class [Property]
 			End If
 		End Get
 		Set(ByVal Value As Boolean)
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				mblnVisible = Value
 			Else
 				Dim bolCacheWrite As Boolean = False
@@ -289,14 +289,14 @@ Public Class [Property]
 
 	Public Property VisioDataType() As ProcessNavigatorConstants.enumVisioDataTypes
 		Get
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				Return mintVisioDataType
 			Else
 				Return CType(mrowObj.Cell(VInterface.VisCellIndices.visCustPropsType).ResultInt(VInterface.VisUnitCodes.visNoCast, 0), ProcessNavigatorConstants.enumVisioDataTypes)
 			End If
 		End Get
 		Set(ByVal Value As ProcessNavigatorConstants.enumVisioDataTypes)
-			If mintSourceType = ProcessNavigatorConstants.enumObjMode.Stencil Then
+			If mintSourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 				mintVisioDataType = Value
 			Else
 				Dim bolCacheWrite As Boolean = False

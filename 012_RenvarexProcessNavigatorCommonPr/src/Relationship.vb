@@ -198,7 +198,7 @@ Public Class Relationship
 
     Public Overrides ReadOnly Property ElementType() As ProcessNavigatorConstants.ShapeType
         Get
-            Return ProcessNavigatorConstants.ShapeType.Relationship
+            Return ProcessNavigatorConstants.ShapeType.trRelationship
         End Get
     End Property
 
@@ -363,7 +363,7 @@ Public Class Relationship
 
             ' This relies on enum ordering: every save type at or above FullMetaDataSave
             ' includes properties.
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.FullMetaDataSave Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 ' add properties XML.
                 If MatchingReference IsNot Nothing Then
                     strbXML.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, MatchingReference))
@@ -448,7 +448,7 @@ Public Class Relationship
     Private Function UpgradeRelationshipTo2_3_1() As Boolean
         Dim blnUpdated As Boolean = False
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.3.0", ProcessNavigatorConstants.MessageStatus.Pending)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.3.0", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         ' Add text styles.
         If IsMaster = True Then
@@ -464,7 +464,7 @@ Public Class Relationship
     End Function
 
     Private Function UpgradeRelationshipTo2_4_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.3.1", ProcessNavigatorConstants.MessageStatus.Pending)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.3.1", ProcessNavigatorConstants.MessageStatus.trMedium)
 
         Dim blnUpdated As Boolean = False
 

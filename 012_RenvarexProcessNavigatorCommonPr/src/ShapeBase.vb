@@ -343,7 +343,7 @@ Public MustInherit Class ShapeBase
 				' In Visio mode the properties come from the live shape and stay Nothing
 				' without one. Otherwise the document load is relied on to fill
 				' mobjProperties, and whatever it holds afterwards is returned.
-				If ParentDocBase.SourceType = Common.Helper.ProcessNavigatorConstants.enumObjMode.moVisio Then
+				If ParentDocBase.SourceType = Common.Helper.ProcessNavigatorConstants.enumObjMode.trVisio Then
 					If Source IsNot Nothing Then
 						mobjProperties = New Properties(Source, Me)
                        End If

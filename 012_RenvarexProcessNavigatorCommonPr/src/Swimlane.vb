@@ -18,7 +18,7 @@ Public Class Swimlane
             Layout = Nothing
 
             ' In Map mode the value comes from the field loaded from XML, not from the shape.
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Map Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Layout = mintLayout
             Else
                 With Source.Cells("Prop.Layout")
@@ -43,7 +43,7 @@ Public Class Swimlane
             Dim lngValue As Integer
             Dim cellTemp As Cell
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Map Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 Lanes = mintLanes
             Else
 
@@ -141,7 +141,7 @@ Public Class Swimlane
         Get
             Dim sngHeight As Single
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Map Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 MaximumVerticalSwimlanes = mintMaximumVerticalSwimlanes
             Else
                 sngHeight = CSng(Source.Cells(c_strHeightTagName).Result(VisUnitCodes.visMillimeters))
@@ -163,7 +163,7 @@ Public Class Swimlane
         Get
             Dim sngHeight As Single
 
-            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.Map Then
+            If ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
                 MaximumHorizontalSwimlanes = mintMaximumHorizontalSwimlanes
             Else
                 ' This limit is also based on the shape's height, not its width.
@@ -335,7 +335,7 @@ Public Class Swimlane
 
     Public Overrides ReadOnly Property ElementType As ProcessNavigatorConstants.ShapeType
         Get
-            ElementType = ProcessNavigatorConstants.ShapeType.Swimlane
+            ElementType = ProcessNavigatorConstants.ShapeType.trSwimlane
         End Get
     End Property
 

@@ -63,7 +63,7 @@ Public Class UnknownShapePlaceholder
             ' A new link gets these source defaults: right side, pin 1 of 1. An existing link
             ' keeps its own source side and pins.
             With objRelationship.SourceConnectedElement
-                .Side = ShapeSides.trRight
+                .Side = ShapeSides.ssRight
                 .NumberOfPinPoints = 1
                 .PinPoint = 1
             End With
@@ -107,7 +107,7 @@ Public Class UnknownShapePlaceholder
             ' A new link enters objElement on its left side, pin 1 of 1. An existing link keeps
             ' its own target side and pins.
             With objRelationship.TargetConnectedElement
-                .Side = ShapeSides.trLeft
+                .Side = ShapeSides.ssLeft
                 .NumberOfPinPoints = 1
                 .PinPoint = 1
             End With
@@ -154,15 +154,15 @@ Public Class UnknownShapePlaceholder
         cinfoCurrent = Globalization.CultureInfo.CurrentCulture
         tinfoCurrent = cinfoCurrent.TextInfo
         strEqualSign = "="
-        lngRowNumTop = ConnectionPoints(ShapeSides.trTop)
-        lngRowNumBottom = ConnectionPoints(ShapeSides.trBottom)
-        lngRowNumLeft = ConnectionPoints(ShapeSides.trLeft)
-        lngRowNumRight = ConnectionPoints(ShapeSides.trRight)
+        lngRowNumTop = ConnectionPoints(ShapeSides.sstop)
+        lngRowNumBottom = ConnectionPoints(ShapeSides.ssBottom)
+        lngRowNumLeft = ConnectionPoints(ShapeSides.ssLeft)
+        lngRowNumRight = ConnectionPoints(ShapeSides.ssRight)
 
         'Top Connection Points
-        If lngSide = ShapeSides.trTop Or lngSide = ShapeSides.trAllSides Then
+        If lngSide = ShapeSides.sstop Or lngSide = ShapeSides.ssAll Then
             'auto fit the Connection Points on the top side
-            lngConnectionPointCount = ConnectionPointCount(ShapeSides.trTop)
+            lngConnectionPointCount = ConnectionPointCount(ShapeSides.sstop)
             ' Top points are spread along the top edge at x = Width*(1/(n+1))*k for the k-th row,
             ' where n is ConnectionPointCount for the side. With n = 3 the rows land at 1/4, 2/4
             ' and 3/4 of Width.
@@ -184,9 +184,9 @@ Public Class UnknownShapePlaceholder
         End If
 
         'Right connection points
-        If lngSide = ShapeSides.trRight Or lngSide = ShapeSides.trAllSides Then
+        If lngSide = ShapeSides.ssRight Or lngSide = ShapeSides.ssAll Then
             'auto fit the Connection Points on the right side
-            lngConnectionPointCount = ConnectionPointCount(ShapeSides.trRight)
+            lngConnectionPointCount = ConnectionPointCount(ShapeSides.ssRight)
             strPinPointX = "1"
             strGeometryX = "(1/" & CStr(lngConnectionPointCount + 1) & ")"
             strPinPointY = "(1/" & CStr(lngConnectionPointCount) & ")"
@@ -203,9 +203,9 @@ Public Class UnknownShapePlaceholder
         End If
 
         'Bottom Connection Points
-        If lngSide = ShapeSides.trBottom Or lngSide = ShapeSides.trAllSides Then
+        If lngSide = ShapeSides.ssBottom Or lngSide = ShapeSides.ssAll Then
             'auto fit the Connection Points on the bottom side
-            lngConnectionPointCount = ConnectionPointCount(ShapeSides.trBottom)
+            lngConnectionPointCount = ConnectionPointCount(ShapeSides.ssBottom)
             strPinPointX = "(1/" & CStr(lngConnectionPointCount + 1) & ")"
             ' On the bottom side strGeometryX is 0, so every bottom point gets y = Height*0. The x
             ' spacing is the same as on the top side.
@@ -223,9 +223,9 @@ Public Class UnknownShapePlaceholder
         End If
 
         'Left Connection Points
-        If lngSide = ShapeSides.trLeft Or lngSide = ShapeSides.trAllSides Then
+        If lngSide = ShapeSides.ssLeft Or lngSide = ShapeSides.ssAll Then
             'auto fit the Connection Points on the left side
-            lngConnectionPointCount = ConnectionPointCount(ShapeSides.trLeft)
+            lngConnectionPointCount = ConnectionPointCount(ShapeSides.ssLeft)
             strPinPointX = "0"
             strGeometryX = "(1/" & CStr(lngConnectionPointCount + 1) & ")"
             strPinPointY = "(1/" & CStr(lngConnectionPointCount) & ")"
@@ -244,7 +244,7 @@ Public Class UnknownShapePlaceholder
 
     Public Overrides ReadOnly Property ElementType() As ShapeType
         Get
-            ElementType = ShapeType.UnknownShapePlaceholder
+            ElementType = ShapeType.trUnknownShapePlaceHolder
         End Get
     End Property
 
@@ -260,7 +260,7 @@ Public Class UnknownShapePlaceholder
         Dim lngSide As ShapeSides
         Dim shp As Shape
 
-        lngSide = ShapeSides.trNone
+        lngSide = ShapeSides.ssUnknown
         shp = Source
 
         ' A row index that does not exist gives trNone rather than an error.
@@ -280,13 +280,13 @@ Public Class UnknownShapePlaceholder
                 ' Sides are tested in the order left, top, right, bottom, and the first match
                 ' wins. A corner point such as (0, Height) is reported as left. Each test is an
                 ' exact equality, so a point even slightly off an edge gets trNone.
-                If sngX = 0 Then lngSide = ShapeSides.trLeft
-                If lngSide = ShapeSides.trNone Then
-                    If sngY = sngParentHeight Then lngSide = ShapeSides.trTop
-                    If lngSide = ShapeSides.trNone Then
-                        If sngX = sngParentWidth Then lngSide = ShapeSides.trRight
-                        If lngSide = ShapeSides.trNone Then
-                            If sngY = 0 Then lngSide = ShapeSides.trBottom
+                If sngX = 0 Then lngSide = ShapeSides.ssLeft
+                If lngSide = ShapeSides.ssUnknown Then
+                    If sngY = sngParentHeight Then lngSide = ShapeSides.sstop
+                    If lngSide = ShapeSides.ssUnknown Then
+                        If sngX = sngParentWidth Then lngSide = ShapeSides.ssRight
+                        If lngSide = ShapeSides.ssUnknown Then
+                            If sngY = 0 Then lngSide = ShapeSides.ssBottom
                         End If
                     End If
                 End If
@@ -430,7 +430,7 @@ Public Class UnknownShapePlaceholder
                 Dim objConnection = Me.MapPage.Relationships.GetItemBySourceTarget(inputElement.TargetUniqueID, Me.UniqueID)
                 If objConnection Is Nothing Then
                     'If connection does not already exist create a placeholder for the connection
-                    objNewUnknownShapePlaceholder.ConnectElement("Dynamic Connector", String.Empty, objOutputElement, ShapeSides.trRight, objNewUnknownShapePlaceholder, inputElement.SourceSide)
+                    objNewUnknownShapePlaceholder.ConnectElement("Dynamic Connector", String.Empty, objOutputElement, ShapeSides.ssRight, objNewUnknownShapePlaceholder, inputElement.SourceSide)
                 Else
                     With objConnection
                         objNewUnknownShapePlaceholder.ConnectElement(.Style, .Name,
@@ -465,7 +465,7 @@ Public Class UnknownShapePlaceholder
                 Dim objConnection = Me.MapPage.Relationships.GetItemBySourceTarget(Me.UniqueID, outputElement.TargetUniqueID)
                 If objConnection Is Nothing Then
                     'If connection does not already exist create a placeholder for the connection
-                    objNewUnknownShapePlaceholder.ConnectElement("Dynamic Connector", String.Empty, objNewUnknownShapePlaceholder, outputElement.SourceSide, objOutputElement, ShapeSides.trLeft)
+                    objNewUnknownShapePlaceholder.ConnectElement("Dynamic Connector", String.Empty, objNewUnknownShapePlaceholder, outputElement.SourceSide, objOutputElement, ShapeSides.ssLeft)
                 Else
                     With objConnection
                         objNewUnknownShapePlaceholder.ConnectElement(.Style, .Name,
@@ -533,7 +533,7 @@ Public Class UnknownShapePlaceholder
 
             ' HyperlinkAddress, HyperlinkSubAddress and the Properties block are written only for
             ' save types at or above MatchingReference in enumSolutionXMLSaveType order.
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.MatchingReference Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If MatchingReference IsNot Nothing Then
                     strReturnString.Append(GetXMLElementWithAttributes(c_strHyperlinkAddressTagName, HyperlinkAddress, "MR", MatchingReference))
                 Else
@@ -544,7 +544,7 @@ Public Class UnknownShapePlaceholder
             ' Hyperlinks are written for every save type and receive the save type unchanged.
             strReturnString.Append(Hyperlinks.SolutionXML(intSolutionXMLSaveType))
 
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.MatchingReference Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 If MatchingReference IsNot Nothing Then
                     strReturnString.Append(GetXMLElementWithAttributes(c_strHyperlinkSubAddressTagName, HyperlinkSubAddress, "MR", MatchingReference))
                 Else
@@ -576,7 +576,7 @@ Public Class UnknownShapePlaceholder
                 strReturnString.Append(GetXMLElementWithAttributes(c_strPageYTagName, PageY, "MR", HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & UniqueID))
             End If
 
-            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.MatchingReference Then
+            If intSolutionXMLSaveType >= enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 'Properties GetSolutionXML string
                 If MatchingReference IsNot Nothing Then
                     strReturnString.Append(GetXMLElementOpenWithAttributes(c_strPropertiesTagName, c_strUniqueIDTagName, MatchingReference))

@@ -90,7 +90,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
 
     End Sub
 
-    Public Function ConnectionPointCount(Optional ByVal lngSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.Undefined) As Integer
+    Public Function ConnectionPointCount(Optional ByVal lngSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.ssAll) As Integer
         'Returns the # of connection points on the given
         'side of the shape, or all the connection points in
         'the shape.  Shape connection point cells are the
@@ -103,7 +103,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
         ' IsUserConnectionPoint, so only existing managed rows are counted.
         For lngIndex = 0 To Source.RowCount(Visio.VisSectionIndices.visSectionConnectionPts)
             If Not IsUserConnectionPoint(lngIndex) Then
-                If (lngSide = ProcessNavigatorConstants.ShapeSides.Undefined) Or (GetShapeSide(lngIndex) = lngSide) Then
+                If (lngSide = ProcessNavigatorConstants.ShapeSides.ssAll) Or (GetShapeSide(lngIndex) = lngSide) Then
                     intOutput += 1
                 End If
             End If
@@ -189,19 +189,19 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
                 ' separator comes from the current culture, e.g. "0,5" where the comma is the
                 ' separator.
                 Select Case lngSide
-                    Case ProcessNavigatorConstants.ShapeSides.Top
+                    Case ProcessNavigatorConstants.ShapeSides.sstop
                         strXFormula = "=Width*0" & objNumberFormat.NumberDecimalSeparator & "5"
                         strYFormula = "=Height*1"
 
-                    Case ProcessNavigatorConstants.ShapeSides.Right
+                    Case ProcessNavigatorConstants.ShapeSides.ssRight
                         strXFormula = "=Width*1"
                         strYFormula = "=Height*0" & objNumberFormat.NumberDecimalSeparator & "5"
 
-                    Case ProcessNavigatorConstants.ShapeSides.Bottom
+                    Case ProcessNavigatorConstants.ShapeSides.ssBottom
                         strXFormula = "=Width*0" & objNumberFormat.NumberDecimalSeparator & "5"
                         strYFormula = "=Height*0"
 
-                    Case ProcessNavigatorConstants.ShapeSides.Left
+                    Case ProcessNavigatorConstants.ShapeSides.ssLeft
                         strXFormula = "=Width*0"
                         strYFormula = "=Height*0" & objNumberFormat.NumberDecimalSeparator & "5"
 
@@ -221,7 +221,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
 
     End Function
 
-    Public Function UsedConnectionPointCount(Optional ByVal lngSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.Undefined) As Integer
+    Public Function UsedConnectionPointCount(Optional ByVal lngSide As ProcessNavigatorConstants.ShapeSides = ProcessNavigatorConstants.ShapeSides.ssAll) As Integer
         'Get # of used connection points by connectors
         Dim intOutput As Integer
         Dim lngConnectionPoints() As Integer
@@ -275,7 +275,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             If Source Is Nothing Then
                 Return mintTopConxPoints
             Else
-                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.Top)
+                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.sstop)
             End If
         End Get
         Set(ByVal value As Integer)
@@ -284,7 +284,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             Else
                 ' When more points are in use than value, UpdateConnectionPoints returns False
                 ' and leaves the shape unchanged. The setter does not report this.
-                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.Top, value)
+                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.sstop, value)
             End If
         End Set
     End Property
@@ -295,14 +295,14 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             If Source Is Nothing Then
                 Return mintBottomConxPoints
             Else
-                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.Bottom)
+                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssBottom)
             End If
         End Get
         Set(ByVal value As Integer)
             If Source Is Nothing Then
                 mintBottomConxPoints = value
             Else
-                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.Bottom, value)
+                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssBottom, value)
             End If
         End Set
     End Property
@@ -312,7 +312,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             If Source Is Nothing Then
                 Return mintLeftConxPoints
             Else
-                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.Left)
+                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssLeft)
             End If
         End Get
         Set(ByVal value As Integer)
@@ -320,7 +320,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             If Source Is Nothing Then
                 mintLeftConxPoints = value
             Else
-                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.Left, value)
+                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssLeft, value)
             End If
         End Set
     End Property
@@ -330,14 +330,14 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             If Source Is Nothing Then
                 Return mintRightConxPoints
             Else
-                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.Right)
+                Return ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssRight)
             End If
         End Get
         Set(ByVal value As Integer)
             If Source Is Nothing Then
                 mintRightConxPoints = value
             Else
-                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.Right, value)
+                UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssRight, value)
             End If
         End Set
     End Property
@@ -607,7 +607,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
         Dim objCell As Visio.Cell
 
 
-        lngConnectionCount = ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.Undefined)
+        lngConnectionCount = ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssAll)
         ' Inserts at the row index equal to the current managed count. AddRow returns the
         ' index actually used, and the cells below address that row.
         lngXRowIndex = Source.AddRow(Visio.VisSectionIndices.visSectionConnectionPts,
@@ -726,7 +726,7 @@ Partial Public Class ChartElement
 
             ' Address fields are written only for save types at or above
             ' AllExceptBorderElements, so this relies on the enum's numeric order.
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.AllExceptBorderElements Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 strNameArg = HyperlinkAddress
                 ' In VB a string compared with Nothing also matches "", so an empty address
                 ' gives the self-closing tag too.
@@ -740,7 +740,7 @@ Partial Public Class ChartElement
 
             strOutput = strOutput & vbCrLf & Hyperlinks.SolutionXML(intSolutionXMLSaveType)
 
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.AllExceptBorderElements Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 strNameArg = HyperlinkSubAddress
                 If strNameArg = Nothing Then
                     strOutput = strOutput & vbCrLf & "<HyperlinkSubAddress/>"
@@ -777,14 +777,14 @@ Partial Public Class ChartElement
             ' Emits the elements in the same order as SolutionXML.
             objStringBuilder.Append(GetXMLElementOpen(c_strChartElementTagName))
 
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.AllExceptBorderElements Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 objStringBuilder.Append(GetXMLElement(c_strHyperlinkAddressTagName,
                                                         HyperlinkAddress))
             End If
 
             objStringBuilder.Append(Me.Hyperlinks.SolutionXML(intSolutionXMLSaveType))
 
-            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.AllExceptBorderElements Then
+            If intSolutionXMLSaveType >= ProcessNavigatorConstants.enumSolutionXMLSaveType.trSingleFileCatalogue Then
                 objStringBuilder.Append(GetXMLElement(c_strHyperlinkSubAddressTagName,
                                                         HyperlinkSubAddress))
             End If

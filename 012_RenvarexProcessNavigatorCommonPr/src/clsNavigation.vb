@@ -471,7 +471,7 @@ Public Class MapPages
             For Each objNode As Xml.XmlNode In xmlnodeMapPages.ChildNodes
                 If objNode.Name = "MapPage" Then
                     mappage = New MapPage(objNode, mapArg)
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Loading Page " & mappage.Name, ProcessNavigatorConstants.MessageStatus.Information)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Loading Page " & mappage.Name, ProcessNavigatorConstants.MessageStatus.trLow)
                     Add(mappage, mappage.GlobalUniqueID)
                 End If
             Next

@@ -33,7 +33,7 @@ Friend Class clsRefreshVisioVSDFiles
 		' macro-enabled documents.
 		Dim strFileType As String = If(CInt(VisioSupport.GetRegisteredVisioVersion()) >= 15, "Visio Macro-Enabled Document (VSDM)", "Visio Xml Document (VDX)")
 
-		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Searching for VSD files in '" & strDirectoryName & "'", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+		gProcessModel.EventProgress.RaiseDisplayProgressMessage("Searching for VSD files in '" & strDirectoryName & "'", ProcessNavigatorConstants.MessageStatus.trLow)
 
 		objDirectoryInfo.Refresh()
 
@@ -49,7 +49,7 @@ Friend Class clsRefreshVisioVSDFiles
 			For Each strFullFileName As String In (From fi As IO.FileInfo In objDirectoryInfo.EnumerateFiles("*.vsd", IO.SearchOption.AllDirectories) Where String.Compare(fi.Extension, ".vsd", True) = 0 Select fi.FullName)
 
 				Dim strShortFileName As String = FileSupport.GetFileName(strFullFileName)
-				gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found '" & strShortFileName & "'", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+				gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found '" & strShortFileName & "'", ProcessNavigatorConstants.MessageStatus.trLow)
 
 				' The target sits beside the source, e.g. "C:\Maps\Order.vsd" becomes
 				' "C:\Maps\Order.vdx" when the registered extension is ".vdx".
@@ -60,7 +60,7 @@ Friend Class clsRefreshVisioVSDFiles
 				Dim blnVSDFileIsOlderThanVDXFile As Boolean = (blnMapFileExists AndAlso FileSupport.GetFileDateModified(strFullFileName) < FileSupport.GetFileDateModified(strMapFileName))
 
 				If blnMapFileExists AndAlso blnVSDFileIsOlderThanVDXFile Then
-					gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & strShortFileName & "' is older than " & strShortMapFileName & "'", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+					gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & strShortFileName & "' is older than " & strShortMapFileName & "'", ProcessNavigatorConstants.MessageStatus.trLow)
 				Else
 
 					' The map must be loaded to read its approval flag. A map loaded only for
@@ -76,7 +76,7 @@ Friend Class clsRefreshVisioVSDFiles
 						' A map that was already loaded and is pending approval stays loaded.
 						' Every other existing map is unloaded before its file is overwritten.
 						If Not blnMapAlreadyLoaded OrElse Not blnMapUndergoingApproval Then
-							gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unloading '" & strMapFileName & "'", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+							gProcessModel.EventProgress.RaiseDisplayProgressMessage("Unloading '" & strMapFileName & "'", ProcessNavigatorConstants.MessageStatus.trLow)
 							gProcessModel.Maps.Delete(strMapFileName)
 						End If
 
@@ -84,7 +84,7 @@ Friend Class clsRefreshVisioVSDFiles
 
 					If Not blnMapUndergoingApproval Then
 
-						gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & strShortFileName & "' is newer than " & strShortMapFileName & "'", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+						gProcessModel.EventProgress.RaiseDisplayProgressMessage("'" & strShortFileName & "' is newer than " & strShortMapFileName & "'", ProcessNavigatorConstants.MessageStatus.trLow)
 
 						Try
 
@@ -101,7 +101,7 @@ Friend Class clsRefreshVisioVSDFiles
 								' by this document can be closed afterwards.
 								Dim objActiveStencilWindows As Encyclopaedia = VisioSupport.BuildStencilWindowIDCollection(g_appVisio)
 
-								gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inspecting for Process Navigator status", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+								gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inspecting for Process Navigator status", ProcessNavigatorConstants.MessageStatus.trLow)
 								objVisioDocumentToConvert = VisioSupport.OpenDocument(g_appVisio, strFullFileName, False)
 
 								If objVisioDocumentToConvert IsNot Nothing Then
@@ -109,23 +109,23 @@ Friend Class clsRefreshVisioVSDFiles
 									If Not blnPNFilesOnly OrElse VisioSupport.IsProcessNavigatorMap(objVisioDocumentToConvert) Then
 
 										If blnPNFilesOnly Then
-											gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found a Process Navigator map", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+											gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found a Process Navigator map", ProcessNavigatorConstants.MessageStatus.trLow)
 										End If
 
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Retrieving page names", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Retrieving page names", ProcessNavigatorConstants.MessageStatus.trLow)
 										' Read before the save so the names can be reapplied
 										' to the converted file after it is reopened.
 										Dim astrPageNames() As String = VisioSupport.GetPageNames(objVisioDocumentToConvert)
 
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading VBA", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading VBA", ProcessNavigatorConstants.MessageStatus.trLow)
 										UpgradeVBA(objVisioDocumentToConvert)
 
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inserting SolutionXML shell", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Inserting SolutionXML shell", ProcessNavigatorConstants.MessageStatus.trLow)
 										' Set before saving so the marker element is written
 										' into the target file.
 										objVisioDocumentToConvert.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>19</Version></Map></SolutionXML>"
 
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage(String.Format("Saving to {0} format", strFileType), ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage(String.Format("Saving to {0} format", strFileType), ProcessNavigatorConstants.MessageStatus.trLow)
 										Dim blnSaveFailed As Boolean = False
 
 										Try
@@ -148,14 +148,14 @@ Friend Class clsRefreshVisioVSDFiles
 
 										End Try
 
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.trLow)
 										' Later steps work on the saved target file, not on
 										' the document opened from the .vsd.
 										VisioSupport.CloseDocument(objVisioDocumentToConvert, MsgBoxResult.No)
 
 										If Not blnSaveFailed Then
 
-											gProcessModel.EventProgress.RaiseDisplayProgressMessage("Opening to Upgrade Shapes", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+											gProcessModel.EventProgress.RaiseDisplayProgressMessage("Opening to Upgrade Shapes", ProcessNavigatorConstants.MessageStatus.trLow)
 
 											' The flag stays set while the converted file is
 											' open. The Finally block clears it even if opening
@@ -171,14 +171,14 @@ Friend Class clsRefreshVisioVSDFiles
 													' Lets queued messages run after the open before the
 													' pages are renamed.
 													ProcessNavigatorSupport.DoEvents()
-													gProcessModel.EventProgress.RaiseDisplayProgressMessage("Resetting page names", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+													gProcessModel.EventProgress.RaiseDisplayProgressMessage("Resetting page names", ProcessNavigatorConstants.MessageStatus.trLow)
 													VisioSupport.SetPageNames(objVisioDocumentToConvert, astrPageNames)
 
 													' Saves the restored page names into the target
 													' file.
 													objVisioDocumentToConvert.Save()
 
-													gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+													gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.trLow)
 													VisioSupport.CloseDocument(objVisioDocumentToConvert, MsgBoxResult.No)
 
 												End If
@@ -190,14 +190,14 @@ Friend Class clsRefreshVisioVSDFiles
 										End If
 
 									Else
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Not a Process Navigator map", ProcessNavigatorConstants.MessageStatus.StatusInformation)
-										gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("Not a Process Navigator map", ProcessNavigatorConstants.MessageStatus.trLow)
+										gProcessModel.EventProgress.RaiseDisplayProgressMessage("... closing", ProcessNavigatorConstants.MessageStatus.trLow)
 										VisioSupport.CloseDocument(objVisioDocumentToConvert, MsgBoxResult.No)
 									End If
 
 								End If
 
-								gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing any undocked stencils opened by previous document", ProcessNavigatorConstants.MessageStatus.StatusInformation)
+								gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing any undocked stencils opened by previous document", ProcessNavigatorConstants.MessageStatus.trLow)
 								VisioSupport.CloseRogueStencilWindows(g_appVisio, objActiveStencilWindows)
 
 								mobjVisioReportingHandler.Dispose()
@@ -240,7 +240,7 @@ Friend Class clsRefreshVisioVSDFiles
 	End Sub
 
 	Private Sub mobjVisioReportingHandler_Display(Text As String) Handles mobjVisioReportingHandler.Display
-		gProcessModel.EventProgress.RaiseDisplayProgressMessage(Text, ProcessNavigatorConstants.MessageStatus.StatusInformation)
+		gProcessModel.EventProgress.RaiseDisplayProgressMessage(Text, ProcessNavigatorConstants.MessageStatus.trLow)
 	End Sub
 
 	Private Sub mobjVisioReportingHandler_DisplayExceptionAsStrings(strInformation As String, strExceptionMessage As String, strExceptionToString As String, strInnerExceptionToString As String) Handles mobjVisioReportingHandler.DisplayExceptionAsStrings

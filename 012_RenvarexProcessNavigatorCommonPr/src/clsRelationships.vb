@@ -21,7 +21,7 @@ Partial Public Class RelationshipConnection
 	''' <summary>
 	''' None is kept when no Side is set or read.
 	''' </summary>
-	Private mintSide As ShapeSides = ShapeSides.None
+	Private mintSide As ShapeSides = ShapeSides.ssUnknown
 	Private mintPinPoint, mintNumberOfPinPoints As Integer
 
 	Private Const c_strElementIDTagName As String = "ElementID"

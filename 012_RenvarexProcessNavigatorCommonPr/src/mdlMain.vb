@@ -668,7 +668,7 @@ Friend Module mdlMain
         ' reported. An unlisted functionality leaves strMessage as Nothing.
         gProcessModel.Maps.Delete (objMap.FullPathAndFileName)
 
-        objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trLoadError
+        objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trInvalidMap
 
         Select Case intAEFunctionality
 
@@ -749,15 +749,15 @@ Friend Module mdlMain
 
         ' An unrecognised link type returns False.
         Select Case intOPCLinkType
-            Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByName
+            Case ProcessNavigatorConstants.enumOPCLinkType.trNameOnly
 
                 blnResult = NameMatch(objDeliverable1, objDeliverable2)
 
-            Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByProperty
+            Case ProcessNavigatorConstants.enumOPCLinkType.trPropertyOnly
 
                 blnResult = PropertyMatch(objDeliverable1, objDeliverable2)
 
-            Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByNameOrProperty
+            Case ProcessNavigatorConstants.enumOPCLinkType.trBothNameAndProperty
 
                 If NameMatch(objDeliverable1, objDeliverable2) OrElse _
                    PropertyMatch(objDeliverable1, objDeliverable2) Then
@@ -841,15 +841,15 @@ Friend Module mdlMain
 
                     Select Case intLinkType
 
-                        Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByName
+                        Case ProcessNavigatorConstants.enumOPCLinkType.trNameOnly
 
                             If blnNameNonBlank Then blnResult = True
 
-                        Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByProperty
+                        Case ProcessNavigatorConstants.enumOPCLinkType.trPropertyOnly
 
                             If blnPropertyNonBlank Then blnResult = True
 
-                        Case ProcessNavigatorConstants.enumOPCLinkType.trMatchByNameOrProperty
+                        Case ProcessNavigatorConstants.enumOPCLinkType.trBothNameAndProperty
 
                             If blnNameNonBlank OrElse blnPropertyNonBlank Then blnResult = True
 
@@ -891,14 +891,14 @@ Friend Module mdlMain
 
                             Dim blnResult As Boolean
 
-                            If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trDialogMode Then
+                            If ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trNormal Then
 
                                 Dim strMessage As String
 
                                 strMessage = "Visio doesn't appear to be responding." & vbNewLine & _
                                              "Check whether Visio is already open, and close any open Visio dialogs. Then click OK to continue."
 
-                                gProcessModel.EventProgress.ReportEvent(strMessage, ProcessNavigatorConstants.enumMessageType.trWarningMessage)
+                                gProcessModel.EventProgress.ReportEvent(strMessage, ProcessNavigatorConstants.enumMessageType.trException)
                                 blnCompleted = False
 
                             Else
@@ -962,7 +962,7 @@ Friend Module mdlMain
             Exit Sub
         End If
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading VBA", ProcessNavigatorConstants.MessageStatus.trInProgress )
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading VBA", ProcessNavigatorConstants.MessageStatus.trMedium )
 
         'Save current state
         blnDocumentSavedState = docObj.Saved

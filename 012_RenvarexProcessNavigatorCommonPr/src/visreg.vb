@@ -217,12 +217,12 @@ Errhand:
               Case visCreate
               Case Else
                 vaoGetWithMsgBox = visError
-                gProcessModel.EventProgress.ReportEvent(szCantCreateVisio, ProcessNavigatorConstants.enumMessageType.Error)
+                gProcessModel.EventProgress.ReportEvent(szCantCreateVisio, ProcessNavigatorConstants.enumMessageType.trException)
                 Exit Function
             End Select
           End If
         Else
-          gProcessModel.EventProgress.ReportEvent(szMessage, ProcessNavigatorConstants.enumMessageType.Error)
+          gProcessModel.EventProgress.ReportEvent(szMessage, ProcessNavigatorConstants.enumMessageType.trException)
           vaoGetWithMsgBox = visNoVisio
           Exit Function
         End If

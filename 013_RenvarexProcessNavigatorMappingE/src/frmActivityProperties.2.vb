@@ -78,7 +78,7 @@ Partial Friend Class frmActivityProperties
         ' With no property collection nothing is written, not even the name; only a warning is
         ' raised, and the bar is still filled and hidden below.
         If objProperties Is Nothing Then
-            gEventProgress.ReportEvent("An attempt to bind " & g_ActivityObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.WarningEvent)
+            gEventProgress.ReportEvent("An attempt to bind " & g_ActivityObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
         Else
             'Update name
             If bChange_Name = True Then g_ActivityObj.Name = txtName.Text
@@ -217,28 +217,28 @@ Partial Friend Class frmActivityProperties
         ' Only sides whose slider differs from the value loaded are rewritten, so unchanged sides
         ' keep their existing points.
         If lngTopCxPointDiff <> mlngConnectionPointsTop Then
-            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.TopSide, GetSliderValue(sldTop))
+            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.sstop, GetSliderValue(sldTop))
         End If
 
         Me.pbarActivity.Value = Me.pbarActivity.Value + 1
 
         lngRightCxPointDiff = GetSliderValue(sldRight)
         If lngRightCxPointDiff <> mlngConnectionPointsRight Then
-            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.RightSide, GetSliderValue(sldRight))
+            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.ssRight, GetSliderValue(sldRight))
         End If
 
         Me.pbarActivity.Value = Me.pbarActivity.Value + 1
 
         lngBottomCxPointDiff = GetSliderValue(sldBottom)
         If lngBottomCxPointDiff <> mlngConnectionPointsBottom Then
-            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.BottomSide, GetSliderValue(sldBottom))
+            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.ssBottom, GetSliderValue(sldBottom))
         End If
 
         Me.pbarActivity.Value = Me.pbarActivity.Value + 1
 
         lngLeftCxPointDiff = GetSliderValue(sldLeft)
         If lngLeftCxPointDiff <> mlngConnectionPointsLeft Then
-            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.LeftSide, GetSliderValue(sldLeft))
+            CType(g_ActivityObj, VariableConnectionPointsElementBase).UpdateConnectionPoints(ShapeSides.ssLeft, GetSliderValue(sldLeft))
         End If
 
         Me.pbarActivity.Value = Me.pbarActivity.Value + 1
@@ -414,11 +414,11 @@ Partial Friend Class frmActivityProperties
 
         If IIf(strPage = String.Empty, 0, strPage) Then
 
-            ProcessNavigatorSupport.OpenWebPage(enumWebPage.ActivityDecisionProperties, True)
+            ProcessNavigatorSupport.OpenWebPage(enumWebPage.trDecisionHelp, True)
 
         Else
 
-            ProcessNavigatorSupport.OpenWebPage(enumWebPage.ActivityGeneralAndIDEF0Properties, True)
+            ProcessNavigatorSupport.OpenWebPage(enumWebPage.trActivityHelp, True)
 
         End If
 
@@ -658,7 +658,7 @@ Partial Friend Class frmActivityProperties
         ' unchanged.
         If objCol.Count = 0 Then
 
-            gEventProgress.ReportEvent("The pages for the document '" & strFullPath & "' could not be read." & vbNewLine & "This may have been created in a newer version of Visio than the currently running Visio or the file may not be valid.", enumMessageType.WarningEvent)
+            gEventProgress.ReportEvent("The pages for the document '" & strFullPath & "' could not be read." & vbNewLine & "This may have been created in a newer version of Visio than the currently running Visio or the file may not be valid.", enumMessageType.trException)
 
         Else
 

@@ -519,7 +519,7 @@ Partial Friend Class frmActivityProperties
         ' The warning is reported once, however many connects failed.
         If FailedToConnectItemsToShape Then
             'Display a warning message if the activity has already been deleted from the shape
-            gEventProgress.ReportEvent("One or more deliverables that you selected to connect have been deleted since this dialog was loaded.", ProcessNavigatorConstants.enumMessageType.msgwarning)
+            gEventProgress.ReportEvent("One or more deliverables that you selected to connect have been deleted since this dialog was loaded.", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
     End Sub

@@ -311,7 +311,7 @@ Partial Friend Class frmActivityProperties
 
         'Go round the shape and check the density of the
         'connection points on each side
-        mlngConnectionPointsTop = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideTop)
+        mlngConnectionPointsTop = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.sstop)
         '
         'Catch the errors in case we have operations to deal with
         Try
@@ -328,7 +328,7 @@ Partial Friend Class frmActivityProperties
         If mlngConnectionPointsTop > 0 Then
             ' The used count is queried only when this side has points. On a side with none,
             ' mlngUsedConnectionPointsTop keeps whatever value it held before.
-            mlngUsedConnectionPointsTop = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideTop)
+            mlngUsedConnectionPointsTop = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.sstop)
         End If
         '
         Try
@@ -356,7 +356,7 @@ Partial Friend Class frmActivityProperties
         End Try
 
         mlngConnectionPointsRight = _
-            g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideRight)
+            g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssRight)
         Try
             pbarActivity.Value = pbarActivity.Value + 1
         Catch expArgumentOutOfRange As System.ArgumentOutOfRangeException
@@ -366,7 +366,7 @@ Partial Friend Class frmActivityProperties
         End Try
 
         If mlngConnectionPointsRight > 0 Then
-            mlngUsedConnectionPointsRight = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideRight)
+            mlngUsedConnectionPointsRight = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssRight)
         End If
         Try
             pbarActivity.Value = pbarActivity.Value + 1
@@ -388,7 +388,7 @@ Partial Friend Class frmActivityProperties
             pbarActivity.Value = pbarActivity.Maximum
         End Try
 
-        mlngConnectionPointsBottom = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideBottom)
+        mlngConnectionPointsBottom = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssBottom)
 
         Try
             pbarActivity.Value = pbarActivity.Value + 1
@@ -398,7 +398,7 @@ Partial Friend Class frmActivityProperties
             pbarActivity.Value = pbarActivity.Maximum
         End Try
         If mlngConnectionPointsBottom > 0 Then
-            mlngUsedConnectionPointsBottom = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideBottom)
+            mlngUsedConnectionPointsBottom = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssBottom)
         End If
         Try
             pbarActivity.Value = pbarActivity.Value + 1
@@ -420,7 +420,7 @@ Partial Friend Class frmActivityProperties
             pbarActivity.Value = pbarActivity.Maximum
         End Try
 
-        mlngConnectionPointsLeft = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideLeft)
+        mlngConnectionPointsLeft = g_ActivityObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssLeft)
         Try
             pbarActivity.Value = pbarActivity.Value + 1
         Catch expArgumentOutOfRange As System.ArgumentOutOfRangeException
@@ -430,7 +430,7 @@ Partial Friend Class frmActivityProperties
         End Try
 
         If mlngConnectionPointsLeft > 0 Then
-            mlngUsedConnectionPointsLeft = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.constSideLeft)
+            mlngUsedConnectionPointsLeft = g_ActivityObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssLeft)
         End If
         Try
             pbarActivity.Value = pbarActivity.Value + 1
@@ -635,7 +635,7 @@ Partial Friend Class frmActivityProperties
 
         ' This reads mcolProperties, so LoadGeneralAndIDEF0Tab must already have run. The shared
         ' progress bar is handed to the loader.
-        LoadXMLPropertiesTab(mcolProperties, vgridProperties, pbarActivity, ProcessNavigatorConstants.ShapeType.mdcTypeActivity)
+        LoadXMLPropertiesTab(mcolProperties, vgridProperties, pbarActivity, ProcessNavigatorConstants.ShapeType.trActivity)
 
         '
         'Make sure we do not show either the
@@ -699,7 +699,7 @@ Partial Friend Class frmActivityProperties
             gEventProgress.ReportEvent("An attempt to bind " & _
                              g_ActivityObj.Node.Name & _
                              "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", _
-                             ProcessNavigatorConstants.enumMessageType.mdcMessageError)
+                             ProcessNavigatorConstants.enumMessageType.trException)
         Else
             'Create a new properties collection
             mcolNodeDeletedProperties = New Microsoft.VisualBasic.Collection
@@ -707,7 +707,7 @@ Partial Friend Class frmActivityProperties
             ' Node properties are loaded with the service symbol shape type, while activity
             ' properties use the activity type. The same progress bar is shared with the other
             ' loaders.
-            LoadXMLPropertiesTab(mcolNodeProperties, vgridNodeProperties, pbarActivity, ProcessNavigatorConstants.ShapeType.mdcTypeSrvSymbol)
+            LoadXMLPropertiesTab(mcolNodeProperties, vgridNodeProperties, pbarActivity, ProcessNavigatorConstants.ShapeType.trNode)
 
             HideAddUser()
             mblnLoadedNodeProperties = True

@@ -145,10 +145,10 @@ Partial Friend Class frmActivityProperties
                             ' replaced by the list name, and every occurrence of
                             ' c_mstrDELSearchString by the deliverable name, both
                             ' case-insensitively.
-                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, c_strPromptLabel_Inputs, 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, c_strPromptLabel_Inputs, 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                         End If
                     Else
-                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Controls", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Controls", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                     End If
                 End If
 
@@ -183,10 +183,10 @@ Partial Friend Class frmActivityProperties
                         If Not CheckIfItemExistsInListbox(lstIDEFMechanisms, CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).UniqueID) Then
                             lstIDEFInputs.Items.Add(CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem))
                         Else
-                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Mechanisms", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Mechanisms", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                         End If
                     Else
-                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Controls", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Controls", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                     End If
                 End If
 
@@ -218,10 +218,10 @@ Partial Friend Class frmActivityProperties
                         If Not CheckIfItemExistsInListbox(lstIDEFMechanisms, CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).UniqueID) Then
                             lstIDEFControls.Items.Add(CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem))
                         Else
-                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Mechanisms", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                            gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, "Mechanisms", 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                         End If
                     Else
-                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, c_strPromptLabel_Inputs, 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.msgWarning)
+                        gEventProgress.ReportEvent(Replace(Replace(c_mstrIDEFManyInputsWarning, c_mstrCOLSearchString, c_strPromptLabel_Inputs, 1, -1, CompareMethod.Text), c_mstrDELSearchString, (CType(lstIDEFOtherDeliverables.Items(i), DeliverableListItem).Name), 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                     End If
                 End If
 
@@ -396,7 +396,7 @@ Partial Friend Class frmActivityProperties
 		If GetSliderValue(sldTop) < mlngUsedConnectionPointsTop Then
             SetSliderValue(sldTop, mlngUsedConnectionPointsTop)
 
-            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsTop)) & " connection points being used on the top side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.msgWarning)
+            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsTop)) & " connection points being used on the top side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.trException)
             Exit Sub
         End If
 
@@ -438,7 +438,7 @@ Partial Friend Class frmActivityProperties
 		If GetSliderValue(sldLeft) < mlngUsedConnectionPointsLeft Then
             SetSliderValue(sldLeft, mlngUsedConnectionPointsLeft)
 
-            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsLeft)) & " connection points being used on the left side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.msgWarning)
+            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsLeft)) & " connection points being used on the left side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.trException)
             Exit Sub
         End If
 
@@ -474,7 +474,7 @@ Partial Friend Class frmActivityProperties
 		If GetSliderValue(sldRight) < mlngUsedConnectionPointsRight Then
             SetSliderValue(sldRight, mlngUsedConnectionPointsRight)
 
-            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsRight)) & " connection points being used on the right side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.msgWarning)
+            gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsRight)) & " connection points being used on the right side." & vbCrLf & "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.trException)
             Exit Sub
         End If
 		

@@ -12,7 +12,7 @@ Partial Friend Class frmActivityProperties
             If GetSliderValue(sldBottom) < mlngUsedConnectionPointsBottom Then
                 SetSliderValue(sldBottom, mlngUsedConnectionPointsBottom)
                 gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsBottom)) & " connection points being used on the bottom side." _
-                                                       & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.RunTimeError)
+                                                       & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 Dim intImage As Integer = c_lngActTop
                 ' The ten images for this side sit at consecutive mImgConx indexes from
@@ -285,7 +285,7 @@ Partial Friend Class frmActivityProperties
                 lngCount = lngCount + 1
             End If
             If lngCount > 1 Then
-                gEventProgress.ReportEvent("A Deliverable cannot be classified as more than one type of input. Inputs, Controls and Mechanisms are all types of input. The Deliverable '" & encDeliverableNames.Item(intRow) & "' is classified as a '" & strType & "'.", enumMessageType.RunTimeError)
+                gEventProgress.ReportEvent("A Deliverable cannot be classified as more than one type of input. Inputs, Controls and Mechanisms are all types of input. The Deliverable '" & encDeliverableNames.Item(intRow) & "' is classified as a '" & strType & "'.", enumMessageType.trException)
             End If
         Next intRow
     End Sub
@@ -367,7 +367,7 @@ Partial Friend Class frmActivityProperties
         If Not blnSuccess Then
             'reset the tab back
             TabControlSelectedIndex = intPreviousTab
-            gEventProgress.ReportEvent(strMsg, enumMessageType.RunTimeError)
+            gEventProgress.ReportEvent(strMsg, enumMessageType.trException)
         End If
 
         CanLoadNodeProperties = blnSuccess

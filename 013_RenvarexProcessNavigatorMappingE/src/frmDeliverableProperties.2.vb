@@ -83,7 +83,7 @@ Partial Friend Class frmDeliverableProperties
         ' When the property set cannot be read, nothing on this tab is written, not even the
         ' name. Only a warning is raised.
         If objProperties Is Nothing Then
-            gEventProgress.ReportEvent("An attempt to bind " & g_DeliverableObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", ProcessNavigatorConstants.enumMessageType.Warning)
+            gEventProgress.ReportEvent("An attempt to bind " & g_DeliverableObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", ProcessNavigatorConstants.enumMessageType.trException)
         Else
             g_DeliverableObj.Name = txtName.Text
 
@@ -257,7 +257,7 @@ Partial Friend Class frmDeliverableProperties
         ed.SelectFile()
     End Sub
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.DeliverableProperties, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trDeliverableHelp, True)
     End Sub
     Private Sub cmdHelp_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdHelp.MouseMove
         SetPrompt(c_mstrPromptLabel_Help, "Click here for context sensitive help.")
@@ -331,28 +331,28 @@ Partial Friend Class frmDeliverableProperties
         'If the value of the trackbar has not changed then don't write the value.
         If GetSliderValue(sldTop) <> mlngConnectionPointsTop Then
             'Else update the trackbar
-            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.msTopSide, GetSliderValue(sldTop))
+            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.sstop, GetSliderValue(sldTop))
         End If
         pbarDeliverable.Value = pbarDeliverable.Value + 1
 
         'If the value of the trackbar has not changed then don't write the value.
         If GetSliderValue(sldRight) <> mlngConnectionPointsRight Then
             'Else update the trackbar
-            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.msRightSide, GetSliderValue(sldRight))
+            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssRight, GetSliderValue(sldRight))
         End If
         pbarDeliverable.Value = pbarDeliverable.Value + 1
 
         'If the value of the trackbar has not changed then don't write the value.
         If GetSliderValue(sldBottom) <> mlngConnectionPointsBottom Then
             'Else update the trackbar
-            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.msBottomSide, GetSliderValue(sldBottom))
+            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssBottom, GetSliderValue(sldBottom))
         End If
         pbarDeliverable.Value = pbarDeliverable.Value + 1
 
         'If the value of the trackbar has not changed then don't write the value.
         If GetSliderValue(sldLeft) <> mlngConnectionPointsLeft Then
             'Else update the trackbar
-            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.msLeftSide, GetSliderValue(sldLeft))
+            g_DeliverableObj.UpdateConnectionPoints(ProcessNavigatorConstants.ShapeSides.ssLeft, GetSliderValue(sldLeft))
         End If
 
         ' The bar is forced to its maximum before it is hidden.
@@ -680,7 +680,7 @@ Partial Friend Class frmDeliverableProperties
 
         ' A single warning covers every activity that failed to connect.
         If bError Then
-            gEventProgress.ReportEvent("One or more activities that you selected to connect have been deleted since this dialog was loaded.", ProcessNavigatorConstants.enumMessageType.Warning)
+            gEventProgress.ReportEvent("One or more activities that you selected to connect have been deleted since this dialog was loaded.", ProcessNavigatorConstants.enumMessageType.trException)
         End If
 
     End Sub

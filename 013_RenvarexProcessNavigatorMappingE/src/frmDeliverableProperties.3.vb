@@ -201,11 +201,11 @@ Partial Friend Class frmDeliverableProperties
         'Work out bottom values
         Call InitialiseBottomPos()
 
-        mlngConnectionPointsTop = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Top)
+        mlngConnectionPointsTop = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.sstop)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
         ' The used count is read only when the side has points. Otherwise
         ' mlngUsedConnectionPointsTop keeps whatever value it already had.
-        If mlngConnectionPointsTop > 0 Then mlngUsedConnectionPointsTop = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Top)
+        If mlngConnectionPointsTop > 0 Then mlngUsedConnectionPointsTop = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.sstop)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
         lngConnectionPoints = GetSliderValue(sldTop)
         ' When the slider already shows the stored count, SetSliderValue would leave its value
@@ -218,9 +218,9 @@ Partial Friend Class frmDeliverableProperties
         End If
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
 
-        mlngConnectionPointsRight = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Right)
+        mlngConnectionPointsRight = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssRight)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
-        If mlngConnectionPointsRight > 0 Then mlngUsedConnectionPointsRight = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Right)
+        If mlngConnectionPointsRight > 0 Then mlngUsedConnectionPointsRight = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssRight)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
         lngConnectionPoints = GetSliderValue(sldRight)
         If lngConnectionPoints = mlngConnectionPointsRight Then
@@ -230,9 +230,9 @@ Partial Friend Class frmDeliverableProperties
         End If
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
 
-        mlngConnectionPointsBottom = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Bottom)
+        mlngConnectionPointsBottom = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssBottom)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
-        If mlngConnectionPointsBottom > 0 Then mlngUsedConnectionPointsBottom = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Bottom)
+        If mlngConnectionPointsBottom > 0 Then mlngUsedConnectionPointsBottom = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssBottom)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
         lngConnectionPoints = GetSliderValue(sldBottom)
         If lngConnectionPoints = mlngConnectionPointsBottom Then
@@ -242,9 +242,9 @@ Partial Friend Class frmDeliverableProperties
         End If
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
 
-        mlngConnectionPointsLeft = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Left)
+        mlngConnectionPointsLeft = g_DeliverableObj.ConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssLeft)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
-        If mlngConnectionPointsLeft > 0 Then mlngUsedConnectionPointsLeft = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ShapeSide_Left)
+        If mlngConnectionPointsLeft > 0 Then mlngUsedConnectionPointsLeft = g_DeliverableObj.UsedConnectionPointCount(ProcessNavigatorConstants.ShapeSides.ssLeft)
         pbarDeliverable.Value = System.Math.Min(pbarDeliverable.Value + 1, pbarDeliverable.Maximum)
         lngConnectionPoints = GetSliderValue(sldLeft)
         If lngConnectionPoints = mlngConnectionPointsLeft Then
@@ -337,7 +337,7 @@ Partial Friend Class frmDeliverableProperties
 
         ' The shared loader drives pbarDeliverable itself, so this routine neither shows nor hides
         ' it.
-        LoadXMLPropertiesTab(g_DeliverableObj.Properties, vgridProperties, pbarDeliverable, ProcessNavigatorConstants.ShapeType.Deliverable)
+        LoadXMLPropertiesTab(g_DeliverableObj.Properties, vgridProperties, pbarDeliverable, ProcessNavigatorConstants.ShapeType.trDeliverable)
         Me.HideAddUser()
         Me.mblnLoadedProperties = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -861,7 +861,7 @@ Partial Friend Class frmDeliverableProperties
         If GetSliderValue(sldTop) < mlngUsedConnectionPointsTop Then
             SetSliderValue(sldTop, mlngUsedConnectionPointsTop)
             gEventProgress.ReportEvent("There are " & Trim(CStr(mlngUsedConnectionPointsTop)) & " connection points being used on the top side." & vbCrLf & _
-                            "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.Information)
+                            "Remove the connecting shapes before trying to set the connection points on this side.", ProcessNavigatorConstants.enumMessageType.trMessage)
             Exit Sub
         End If
 

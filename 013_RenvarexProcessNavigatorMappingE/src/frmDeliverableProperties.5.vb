@@ -5,8 +5,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Friend Class frmDeliverableProperties
     Inherits System.Windows.Forms.Form
 
-    Private Property IsInitialising As Boolean
-
     Private Enum DeliverableTabs
         tabGeneral
         tabConxPoints
@@ -28,7 +26,7 @@ Partial Friend Class frmDeliverableProperties
             ' count and a warning is shown, so attached shapes never lose their point.
             If GetSliderValue(sldLeft) < mlngUsedConnectionPointsLeft Then
                 SetSliderValue(sldLeft, mlngUsedConnectionPointsLeft)
-                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsLeft) & " connection points being used on the left side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.msgtypeWarning)
+                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsLeft) & " connection points being used on the left side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 31 to 40 belong to the left side
                 cnt = 31
@@ -68,7 +66,7 @@ Partial Friend Class frmDeliverableProperties
             ' used count, just as on the left side.
             If GetSliderValue(sldRight) < mlngUsedConnectionPointsRight Then
                 SetSliderValue(sldRight, mlngUsedConnectionPointsRight)
-                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsRight) & " connection points being used on the right side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.msgtypeWarning)
+                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsRight) & " connection points being used on the right side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 11 to 20 belong to the right side
                 cnt = 11
@@ -105,7 +103,7 @@ Partial Friend Class frmDeliverableProperties
             ' used count, just as on the other sides.
             If GetSliderValue(sldBottom) < mlngUsedConnectionPointsBottom Then
                 SetSliderValue(sldBottom, mlngUsedConnectionPointsBottom)
-                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsBottom) & " connection points being used on the bottom side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.msgtypeWarning)
+                gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsBottom) & " connection points being used on the bottom side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 21 to 30 belong to the bottom side
                 cnt = 21

@@ -188,6 +188,8 @@ Partial Friend Class frmDeliverableProperties
     Private mlngConnectionPointsLeft As Integer
 
     Private mblnInitialising As Boolean
+    ' Set by the first Activated event, which initialises the form once.
+    Private IsActivated As Boolean
 
     ''' <summary>
     ''' The edges of the deliverable rectangle. Width and Height are not computed from the edges:

@@ -251,7 +251,7 @@ Friend Class frmFlexilane
 	End Sub
 
 	Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-		ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.PrpFlexilane, True)
+		ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trFlexilaneHelp, True)
 	End Sub
 	
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click

@@ -369,7 +369,7 @@ Friend Class frmHyperlinkCircleProperties
     End Sub
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        Common.Helper.ProcessNavigatorSupport.OpenWebPage(Common.Helper.ProcessNavigatorConstants.enumWebPage.ManageClipArt, True)
+        Common.Helper.ProcessNavigatorSupport.OpenWebPage(Common.Helper.ProcessNavigatorConstants.enumWebPage.trHyperlinkCircleHelp, True)
     End Sub
 
     Private Sub cmdHelp_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdHelp.MouseMove

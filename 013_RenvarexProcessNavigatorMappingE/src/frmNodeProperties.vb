@@ -78,9 +78,9 @@ Friend Class frmNodeProperties
       ' A missing property collection is reported, and the grid is left empty rather than the
       ' dialog being closed.
       If mcolNodeProperties Is Nothing Then
-        gEventProgress.ReportEvent("An attempt to bind " & g_NodeObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.Err_)
+        gEventProgress.ReportEvent("An attempt to bind " & g_NodeObj.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
       Else
-        LoadXMLPropertiesTab(mcolNodeProperties, vgridProperties, pbarNode, ShapeType.Node)
+        LoadXMLPropertiesTab(mcolNodeProperties, vgridProperties, pbarNode, ShapeType.trNode)
       End If
 
       HideAddUser()
@@ -120,7 +120,7 @@ Friend Class frmNodeProperties
   End Sub
 
   Private Sub cmdHelp_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-    OpenWebPage(enumWebPage.DB_Support_Node_Properties, True)
+    OpenWebPage(enumWebPage.trNodeHelp, True)
   End Sub
   Private Sub cmdHelp_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdHelp.MouseMove
     SetPrompt(c_strPromptLabel_Help, strText:="Click here for context sensitive help.")
@@ -386,7 +386,7 @@ Friend Class frmNodeProperties
       ' On failure the selection returns to the last tab that loaded. This raises
       ' SelectedIndexChanged again, which records the node tab as previous.
       TabControl1.SelectedIndex = intPreviousTab
-      gEventProgress.ReportEvent(strMsg, enumMessageType.Err_)
+      gEventProgress.ReportEvent(strMsg, enumMessageType.trException)
     End If
     CanLoadActivityProperties = blnCanLoadActivityProperties
     currActivity = Nothing
@@ -394,12 +394,12 @@ Friend Class frmNodeProperties
   Private Sub LoadActivityPropertiesTab()
     mcolActivityProperties = g_NodeObj.Activity.Properties
     If mcolActivityProperties Is Nothing Then
-      gEventProgress.ReportEvent("An attempt to bind " & g_NodeObj.Activity.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.Err_)
+      gEventProgress.ReportEvent("An attempt to bind " & g_NodeObj.Activity.Name & "'s properties has failed. Please check that Process Navigator is correctly installed and try again.", enumMessageType.trException)
     Else
       ' The activity deleted list exists only after this load. Code that touches it must first
       ' check blnLoadedActivityPropertiesTab.
       mcolActivityDeletedProperties = New Microsoft.VisualBasic.Collection
-      LoadXMLPropertiesTab(mcolActivityProperties, vgridActivityProperties, pbarNode, ShapeType.Activity)
+      LoadXMLPropertiesTab(mcolActivityProperties, vgridActivityProperties, pbarNode, ShapeType.trActivity)
       HideAddUser()
       ' If the activity properties are Nothing, the flag stays False. The load is then tried again
       ' the next time the tab is selected.

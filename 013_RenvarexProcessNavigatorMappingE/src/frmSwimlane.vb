@@ -29,7 +29,7 @@ Partial Friend Class frmSwimlane
 
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click
-        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.SwimlaneProperties, True)
+        ProcessNavigatorSupport.OpenWebPage(ProcessNavigatorConstants.enumWebPage.trFlexilaneHelp, True)
     End Sub
 
 
@@ -41,13 +41,13 @@ Partial Friend Class frmSwimlane
 
         mProcessMap = gProcessObjects.Maps.Item(mstrMapName)
         If mProcessMap Is Nothing Then
-            gEventProgress.ReportEvent("The Swimlanes' containing Map has been closed, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.Warning)
+            gEventProgress.ReportEvent("The Swimlanes' containing Map has been closed, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.trException)
         Else
             Try
                 mPage = mProcessMap.MapPages.Item(mstrPageID)
             Catch ex As ArgumentException
                 mblnError = True
-                gEventProgress.ReportEvent("The Swimlanes' containing Page has been removed, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.Warning)
+                gEventProgress.ReportEvent("The Swimlanes' containing Page has been removed, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.trException)
             Catch exc As Exception
                 mblnError = True
                 Throw exc
@@ -56,7 +56,7 @@ Partial Friend Class frmSwimlane
             If mblnError = False Then
                 mSwimlane = mPage.Swimlane
                 If mSwimlane Is Nothing Then
-                    gEventProgress.ReportEvent("The Swimlanes shape has been deleted, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.Warning)
+                    gEventProgress.ReportEvent("The Swimlanes shape has been deleted, its swimlane count was not updated", ProcessNavigatorConstants.enumMessageType.trException)
                 Else
                     ' The control keeps Value within Minimum and Maximum, so the count stays in
                     ' that range.

@@ -36,7 +36,7 @@ Module mdlProperties
     ''' <summary>
     ''' Read once, when the module is first used, from the first process named Visio.
     ''' </summary>
-    Private visWin As IntPtr = Process.GetProcessesByName("Visio")(0).MainWindowHandle
+    Private visWin As IntPtr = System.Diagnostics.Process.GetProcessesByName("Visio")(0).MainWindowHandle
 
 
     '  Variables to correct usability issue when clicking RACI0 setting
@@ -421,7 +421,7 @@ Module mdlProperties
         End If
 
         Select Case shapeType
-            Case ProcessNavigatorConstants.ShapeType.Activity : entityList = xmlProperties.ActivityProperties
+            Case ProcessNavigatorConstants.ShapeType.trActivity : entityList = xmlProperties.ActivityProperties
                 ' With RACI0 checked, the four RACI properties are taken out of the activity
                 ' definitions, so no XML rows are built for them. Take caps the removal at one
                 ' match per name.
@@ -435,8 +435,8 @@ Module mdlProperties
                         Call DataAccessProperties.RemoveEntity(propertiesToDelete(i), entityList)
                     Next
                 End If
-            Case ProcessNavigatorConstants.ShapeType.Deliverable : entityList = xmlProperties.DeliverableProperties
-            Case ProcessNavigatorConstants.ShapeType.Node : entityList = xmlProperties.NodeProperties
+            Case ProcessNavigatorConstants.ShapeType.trDeliverable : entityList = xmlProperties.DeliverableProperties
+            Case ProcessNavigatorConstants.ShapeType.trNode : entityList = xmlProperties.NodeProperties
         End Select
 
         For Each mEntity In entityList
@@ -571,7 +571,7 @@ Module mdlProperties
         ' Trim turns a blank or whitespace-only name into an empty string, which is rejected with
         ' a warning and False.
         If Trim(txtUserPropName.Text) = Nothing Then
-            gEventProgress.ReportEvent("Please enter a name.", ProcessNavigatorConstants.enumMessageType.Warning)
+            gEventProgress.ReportEvent("Please enter a name.", ProcessNavigatorConstants.enumMessageType.trException)
             txtUserPropName.Focus()
             AddUserProperty = False
         Else

@@ -472,7 +472,7 @@ Public Class Connect
 
             'Instantiate the clsProcessModel class
             '
-            gProcessModel = New ProcessModel(enumCallingApplication.objMESheet)
+            gProcessModel = New ProcessModel(enumCallingApplication.trMappingEdition)
 
             'Instantiate the object for the Application event sink
             '

@@ -220,27 +220,27 @@ Partial Public Class clsAppEventSink
                     'which branch to spawn off from the Help page
 
                     'Set the base page as step 5 (Properties Pane)
-                    Dim webPage As ProcessNavigatorConstants.enumWebPage = ProcessNavigatorConstants.enumWebPage.TABBED_PROPERTIES_PANE
+                    Dim webPage As ProcessNavigatorConstants.enumWebPage = ProcessNavigatorConstants.enumWebPage.trWebHelp
 
                     Select Case intDocumentType
 
-                        Case enumPNDocumentType.E2E_DIAGRAM 'Process Steps and Linked Objects
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_E2E_PROCESS_STEPS_AND_LINKED_OBJECTS
+                        Case enumPNDocumentType.trE2EDiagram 'Process Steps and Linked Objects
+                            webPage = ProcessNavigatorConstants.enumWebPage.trE2EDiagramHelp
 
-                        Case enumPNDocumentType.PROCESS_CATALOGUE 'Copying To and From the Catalogue
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_COPYING_SHAPES_TO_AND_FROM_CATALOGUE
+                        Case enumPNDocumentType.trProcessCatalogue 'Copying To and From the Catalogue
+                            webPage = ProcessNavigatorConstants.enumWebPage.trITSMLibrary
 
-                        Case enumPNDocumentType.PLANNING_CHART 'Headings
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_HEADINGS
+                        Case enumPNDocumentType.trPlanningChart 'Headings
+                            webPage = ProcessNavigatorConstants.enumWebPage.trPlanningChartHelp
 
-                        Case enumPNDocumentType.PROCESS_MAP 'Task Settings
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_TASK_SETTINGS_OPERATION_AND_MEDIA_TABS
+                        Case enumPNDocumentType.trMap 'Task Settings
+                            webPage = ProcessNavigatorConstants.enumWebPage.trActivityHelp
 
-                        Case enumPNDocumentType.EMBEDDED_OBJECT 'Creating Links
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_IMPORTING_EMBEDDING_AND_LINKING_OBJECTS_INTO_DRAWING
+                        Case enumPNDocumentType.trEmbeddedObject 'Creating Links
+                            webPage = ProcessNavigatorConstants.enumWebPage.trHyperlinkCircleHelp
 
-                        Case enumPNDocumentType.PROCESS_HIERARCHY 'Swimlane Nodes
-                            webPage = ProcessNavigatorConstants.enumWebPage.MAPPING_SWIMLANE_NODES
+                        Case enumPNDocumentType.trProcessHierarchy 'Swimlane Nodes
+                            webPage = ProcessNavigatorConstants.enumWebPage.trProcessHierarchyHelp
                     End Select
 
                     'Call the help page
@@ -376,22 +376,22 @@ Partial Public Class clsAppEventSink
                     Dim typeDoc As enumPNDocumentType = gProcessModel.GetPNDocumentType(docObj)
 
                     Select Case typeDoc
-                        Case enumPNDocumentType.PROCESS_MAP
+                        Case enumPNDocumentType.trMap
                             'Add the document to the collection
                             gProcessModel.Maps.Add(docObj)
                             objEventSink = New clsMapEventSink
 
-                        Case enumPNDocumentType.PROCESS_HIERARCHY
+                        Case enumPNDocumentType.trProcessHierarchy
                             'Add the document to the collection
                             gProcessModel.ProcessHierarchies.Add(docObj)
                             objEventSink = New clsProcessHierarchyEventSink
 
-                        Case enumPNDocumentType.PLANNING_CHART
+                        Case enumPNDocumentType.trPlanningChart
                             'Add the document to the collection
                             gProcessModel.PlanningCharts.Add(docObj)
                             objEventSink = New clsPlanningChartEventSink
 
-                        Case enumPNDocumentType.E2E_DIAGRAM
+                        Case enumPNDocumentType.trE2EDiagram
                             'Add the document to the collection
                             gProcessModel.E2EDiagrams.Add(docObj)
 
@@ -504,25 +504,25 @@ Partial Public Class clsAppEventSink
             'First find out what type of doc it is
             Select Case gProcessModel.GetPNDocumentType(docObj)
 
-                Case enumPNDocumentType.PROCESS_MAP
+                Case enumPNDocumentType.trMap
                     'Remove the document from the collection
                     If gProcessModel.Maps.IsLoaded(strDocFullName) Then
                         gProcessModel.Maps.Delete(strDocFullName)
                     End If
 
-                Case enumPNDocumentType.PROCESS_HIERARCHY
+                Case enumPNDocumentType.trProcessHierarchy
                     'Remove the document from the collection
                     If gProcessModel.ProcessHierarchies.IsLoaded(strDocFullName) Then
                         gProcessModel.ProcessHierarchies.Delete(strDocFullName)
                     End If
 
-                Case enumPNDocumentType.PLANNING_CHART
+                Case enumPNDocumentType.trPlanningChart
                     'Remove the document from the collection
                     If gProcessModel.PlanningCharts.IsLoaded(strDocFullName) Then
                         gProcessModel.PlanningCharts.Delete(strDocFullName)
                     End If
 
-                Case enumPNDocumentType.E2E_DIAGRAM
+                Case enumPNDocumentType.trE2EDiagram
                     'Remove the document from the collection
                     If gProcessModel.E2EDiagrams.IsLoaded(strDocFullName) Then
                         gProcessModel.E2EDiagrams.Delete(strDocFullName)

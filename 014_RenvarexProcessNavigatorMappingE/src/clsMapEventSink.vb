@@ -44,7 +44,7 @@ Public Class clsMapEventSink
         ' The map is looked up by the upper-cased path. The page is registered before the
         ' audit entry and the PageChanged handling that follows.
         gProcessModel.Maps.Item(UCase(Page.Document.FullName)).AddMapPage(Page, True)
-        gobjEventProgress.RaiseAddAuditPacket(Page.Document.FullName, Page.Name, "", "Page", "User Added", ProcessNavigatorConstants.enumAuditEventType.AuditEventCreate)
+        gobjEventProgress.RaiseAddAuditPacket(Page.Document.FullName, Page.Name, "", "Page", "User Added", ProcessNavigatorConstants.enumAuditEventType.trCreate)
         docObj_PageChanged(Page)
     End Sub
 
@@ -69,7 +69,7 @@ Public Class clsMapEventSink
         End If
 
         gobjEventProgress.RaiseProgressDisplayMessage("The page '" & Page.Name & "' has been deleted")
-        gobjEventProgress.RaiseAddAuditPacket(strFile, Page.Name, "", "Page", "User Delete", ProcessNavigatorConstants.enumAuditEventType.AuditEventDelete)
+        gobjEventProgress.RaiseAddAuditPacket(strFile, Page.Name, "", "Page", "User Delete", ProcessNavigatorConstants.enumAuditEventType.trDelete)
         ' The model page is removed last, because the lookups above still need it.
         objMap.DeleteMapPage(Page)
     End Sub
@@ -109,7 +109,7 @@ Public Class clsMapEventSink
         Using objSolutionXMLInterface As Common.ProcessObjects.VisioInterface.VisioAPISolutionXmlFileInterface = New Common.ProcessObjects.VisioInterface.VisioAPISolutionXmlFileInterface(doc)
             objSolutionXMLInterface.UpdateSolutionXML(objMap)
         End Using
-        gobjEventProgress.RaiseAddAuditPacket(doc.FullName, "", "", "File", "User File Save", ProcessNavigatorConstants.enumAuditEventType.AuditEventUpdate)
+        gobjEventProgress.RaiseAddAuditPacket(doc.FullName, "", "", "File", "User File Save", ProcessNavigatorConstants.enumAuditEventType.trFileSave)
     End Sub
 
     Protected Overrides Sub docObj_BeforeDocumentSaveAs(ByVal doc As Visio.Document)
@@ -143,7 +143,7 @@ Public Class clsMapEventSink
             Using objSolutionXMLInterface As Common.ProcessObjects.VisioInterface.VisioAPISolutionXmlFileInterface = New Common.ProcessObjects.VisioInterface.VisioAPISolutionXmlFileInterface(doc)
                 objSolutionXMLInterface.UpdateSolutionXML(objMap)
             End Using
-            gobjEventProgress.RaiseAddAuditPacket(doc.FullName, "", "", "File", "User File Save As", ProcessNavigatorConstants.enumAuditEventType.AuditEventUpdate)
+            gobjEventProgress.RaiseAddAuditPacket(doc.FullName, "", "", "File", "User File Save As", ProcessNavigatorConstants.enumAuditEventType.trFileSave)
         Catch ex As Common.ProcessObjects.CircularityException
             Dim strPreviousFile As String = doc.FullName
             Dim strMessage As String = ex.Message
@@ -186,7 +186,7 @@ Public Class clsMapEventSink
                     strFullPathAndFileName = UCase(Shape.Document.FullName)
                     strBookmarkKey = strFullPathAndFileName & "!" & Shape.ContainingPage.PageSheet.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID)
                     strKey = Shape.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID)
-                    Dim objMapPage As Renvarex.ProcessNavigator.Common.ProcessObjects.MapPage = gProcessModel.Maps(strFullPathAndFileName).MapPages(strBookmarkKey)
+                    Dim objMapPage As Renvarex.ProcessNavigator.Common.ProcessObjects.MapPage = gProcessModel.Maps.Item(strFullPathAndFileName).MapPages(strBookmarkKey)
                     Dim blnDisabledWindows As Boolean = objMapPage.DisabledWindowsCount > 0
 
                     If blnDisabledWindows Or mintHidePopups > 0 Then
@@ -207,7 +207,7 @@ Public Class clsMapEventSink
                         ' The audit entry is written before the type switch. Shapes deleted
                         ' below as duplicates, such as a second swimlane, are still audited as
                         ' additions.
-                        gobjEventProgress.RaiseAddAuditPacket(strFullPathAndFileName, objMapPage.Name, Shape.Text, Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape), "User Addition", ProcessNavigatorConstants.enumAuditEventType.AuditEventCreate)
+                        gobjEventProgress.RaiseAddAuditPacket(strFullPathAndFileName, objMapPage.Name, Shape.Text, Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape), "User Addition", ProcessNavigatorConstants.enumAuditEventType.trCreate)
                         Select Case Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape)
                             Case "External Deliverable"
                                 objMapPage.Add(Shape)
@@ -220,7 +220,7 @@ Public Class clsMapEventSink
                                         "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on ExtDeliverable", CStr(True))) = True Then
                                     Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                     Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                    trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trExtDeliverable, objDeliverable)
+                                    trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etExternalDeliverable, objDeliverable)
                                     Call gobjEventProgress.TerminateMEFormsEvents()
                                     trInterface.Dispose()
                                     trInterface = Nothing
@@ -246,7 +246,7 @@ Public Class clsMapEventSink
                                                 "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on IntDeliverable", CStr(True))) = True Then
                                         Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                         Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trIntDeliverable, objDeliverable)
+                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etInternalDeliverable, objDeliverable)
                                         Call gobjEventProgress.TerminateMEFormsEvents()
                                         trInterface.Dispose()
                                         trInterface = Nothing
@@ -256,7 +256,7 @@ Public Class clsMapEventSink
                                         "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on ExtDeliverable", CStr(True))) = True Then
                                         Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                         Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trExtDeliverable, objDeliverable)
+                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etExternalDeliverable, objDeliverable)
                                         Call gobjEventProgress.TerminateMEFormsEvents()
                                         trInterface.Dispose()
                                         trInterface = Nothing
@@ -271,7 +271,7 @@ Public Class clsMapEventSink
                                         "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on Decision", CStr(True))) = True Then
                                     Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                     Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                    trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trDecision, objTempActivity)
+                                    trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etDecision, objTempActivity)
                                     Call gobjEventProgress.TerminateMEFormsEvents()
                                     trInterface.Dispose()
                                     trInterface = Nothing
@@ -290,7 +290,7 @@ Public Class clsMapEventSink
                                                 "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on Decision", CStr(True))) = True Then
                                         Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                         Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trDecision, objActivity)
+                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etDecision, objActivity)
                                         Call gobjEventProgress.TerminateMEFormsEvents()
                                         trInterface.Dispose()
                                         trInterface = Nothing
@@ -300,7 +300,7 @@ Public Class clsMapEventSink
                                                 "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on Activity", CStr(True))) = True Then
                                         Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                         Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trActivity, objActivity)
+                                        trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etActivity, objActivity)
                                         Call gobjEventProgress.TerminateMEFormsEvents()
                                         trInterface.Dispose()
                                         trInterface = Nothing
@@ -366,7 +366,7 @@ Public Class clsMapEventSink
                                                     "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on Node", CStr(True))) = True Then
                                                 Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                                 Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                                trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trNode, objNode)
+                                                trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etNode, objNode)
                                                 Call gobjEventProgress.TerminateMEFormsEvents()
                                                 trInterface.Dispose()
                                                 trInterface = Nothing
@@ -394,7 +394,7 @@ Public Class clsMapEventSink
 
                             Case "Process Background"
                                 'Check to see if a background page exists in this Map, and, if not, create it.
-                                Dim objMap As Renvarex.ProcessNavigator.Common.ProcessObjects.Map = gProcessModel.Maps(strFullPathAndFileName)
+                                Dim objMap As Renvarex.ProcessNavigator.Common.ProcessObjects.Map = gProcessModel.Maps.Item(strFullPathAndFileName)
                                 If objMap.MapPages(strBookmarkKey).IsBackground = False Then
                                     ' No prompt during undo or redo, and nothing happens once
                                     ' the page is already marked as a background.
@@ -449,7 +449,7 @@ Public Class clsMapEventSink
                                                 "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show on Connector", CStr(True))) = True Then
                                             Dim trInterface As Forms.trInterface = New Forms.trInterface(gProcessModel)
                                             Call gobjEventProgress.InitialiseMEFormsEvents(trInterface.EventProgress)
-                                            trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.trConnector, Nothing)
+                                            trInterface.ShowElementDrop(ProcessNavigatorConstants.StencilMaster.etConnector, Nothing)
                                             Call gobjEventProgress.TerminateMEFormsEvents()
                                             trInterface.Dispose()
                                             trInterface = Nothing
@@ -493,11 +493,11 @@ Public Class clsMapEventSink
                                                                         ' 102 gives row 2. The right side records nothing
                                                                         ' here.
                                                                         Select Case objActivity.GetShapeSide(objConnect1.ToPart - VisToParts.visConnectionPoint)
-                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft
+                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft
                                                                                 objActivity.AddIDEFInput(strOtherShapeID)
-                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop
+                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop
                                                                                 objActivity.AddIDEFControl(strOtherShapeID)
-                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom
+                                                                            Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom
                                                                                 objActivity.AddIDEFMechanism(strOtherShapeID)
                                                                         End Select
                                                                     Else
@@ -576,9 +576,9 @@ Public Class clsMapEventSink
 
         If strBookmarkKey <> "" Then
             'Process the shape delete in the MAP
-            objMapPage = gProcessModel.Maps(strFullPathAndFileName).MapPages.Item(strBookmarkKey)
+            objMapPage = gProcessModel.Maps.Item(strFullPathAndFileName).MapPages.Item(strBookmarkKey)
 
-            gobjEventProgress.RaiseAddAuditPacket(strFullPathAndFileName, objMapPage.Name, Shape.Text, Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape), "User Deletion", ProcessNavigatorConstants.enumAuditEventType.AuditEventDelete)
+            gobjEventProgress.RaiseAddAuditPacket(strFullPathAndFileName, objMapPage.Name, Shape.Text, Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape), "User Deletion", ProcessNavigatorConstants.enumAuditEventType.trDelete)
             ' Drill-down cleanup runs only for the page's own node and never during undo or
             ' redo. It must run before DeleteShape removes the node from the model.
             If pagObj.Application.IsUndoingOrRedoing = False Then
@@ -617,7 +617,7 @@ Public Class clsMapEventSink
 
                     Select Case Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(shpConnectedShape)
                         Case "Activity"
-                            objActivity = gProcessModel.Maps(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Activities.Item(varConnectedShapePageID)
+                            objActivity = gProcessModel.Maps.Item(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Activities.Item(varConnectedShapePageID)
                             For bytCount2 = 1 To Shape.Connects.Count
                                 If bytCount2 <> bytCount1 Then
                                     objConnect2 = Shape.Connects.Item(bytCount2)
@@ -626,16 +626,16 @@ Public Class clsMapEventSink
                                         strKey = objConnect2.ToSheet.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID)
                                         If objConnect1.FromPart = VisFromParts.visEnd Then
                                             Select Case objActivity.GetShapeSide(objConnect1.ToPart - VisToParts.visConnectionPoint)
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop
-                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop, False) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop
+                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop, False) = True Then
                                                         objActivity.RemoveIDEFControl(strKey)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft
-                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft, False) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft
+                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft, False) = True Then
                                                         objActivity.RemoveIDEFInput(strKey)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom
-                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom, False) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom
+                                                    If objActivity.CanRemoveInput(strKey, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom, False) = True Then
                                                         objActivity.RemoveIDEFMechanism(strKey)
                                                     End If
                                             End Select
@@ -647,7 +647,7 @@ Public Class clsMapEventSink
                             Next
 
                         Case "Deliverable"
-                            objDeliverable = gProcessModel.Maps(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Deliverables.Item(varConnectedShapePageID)
+                            objDeliverable = gProcessModel.Maps.Item(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Deliverables.Item(varConnectedShapePageID)
                             For bytCount2 = 1 To Shape.Connects.Count
                                 If bytCount2 <> bytCount1 Then
                                     objConnect2 = Shape.Connects.Item(bytCount2)
@@ -657,7 +657,7 @@ Public Class clsMapEventSink
                                         If objConnect1.FromPart = VisFromParts.visEnd Then
                                             objDeliverable.RemoveSupplier(strKey)
                                         Else
-                                            objActivity = gProcessModel.Maps(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Activities.Item(strKey)
+                                            objActivity = gProcessModel.Maps.Item(strFullPathAndFileName).MapPages.Item(strBookmarkKey).Activities.Item(strKey)
                                             ' The customer link is removed only while the
                                             ' activity still lists the deliverable in its input
                                             ' collections.
@@ -702,7 +702,7 @@ Public Class clsMapEventSink
         Dim objMapPage As Renvarex.ProcessNavigator.Common.ProcessObjects.MapPage
 
         Dim strCurrentFileName As String = UCase(Connects.Document.FullName)
-        objMap = gProcessModel.Maps(strCurrentFileName)
+        objMap = gProcessModel.Maps.Item(strCurrentFileName)
         objMapPage = objMap.MapPages(strCurrentFileName & "!" & pagObj.PageSheet.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID))
         objConnect1 = Connects.FromSheet
         Dim strOldSheetGuid As String = objConnect1.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID)
@@ -738,24 +738,24 @@ Public Class clsMapEventSink
                         Case "Activity"
                             'Activity InputOutputs
                             If VisioSupport.GetShapeType(conConnect.ToSheet) = "Deliverable" Then
-                                objActivity = gProcessModel.Maps(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).Activities.Item(strCurrentElementGUID)
-                                objDeliverable = gProcessModel.Maps(strOtherVisioFileName).MapPages(strOtherBookmarkKey).Deliverables.Item(strOtherElementGUID)
+                                objActivity = gProcessModel.Maps.Item(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).Activities.Item(strCurrentElementGUID)
+                                objDeliverable = gProcessModel.Maps.Item(strOtherVisioFileName).MapPages(strOtherBookmarkKey).Deliverables.Item(strOtherElementGUID)
                                 ' Comparing names skips a connector whose two ends sit on the
                                 ' same shape.
                                 If conConnector.ToSheet.Name <> conConnect.ToSheet.Name Then
                                     If VisioSupport.GetShapeType(conConnect.ToSheet) <> "Activity" Then
                                         If conConnector.FromPart = VisFromParts.visEnd Then
                                             Select Case objActivity.GetShapeSide(conConnector.ToPart - VisToParts.visConnectionPoint)
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop
-                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop
+                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop, True) = True Then
                                                         objActivity.RemoveIDEFControl(strOtherElementGUID)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft
-                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft
+                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft, True) = True Then
                                                         objActivity.RemoveIDEFInput(strOtherElementGUID)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom
-                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom
+                                                    If objActivity.CanRemoveInput(strOtherElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom, True) = True Then
                                                         objActivity.RemoveIDEFMechanism(strOtherElementGUID)
                                                     End If
                                             End Select
@@ -778,8 +778,8 @@ Public Class clsMapEventSink
                         Case "Deliverable"
                             'Activity InputOutputs
                             If VisioSupport.GetShapeType(conConnect.ToSheet) = "Activity" Then
-                                objDeliverable = gProcessModel.Maps(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).Deliverables.Item(strCurrentElementGUID)
-                                objActivity = gProcessModel.Maps(strOtherVisioFileName).MapPages(strOtherBookmarkKey).Activities.Item(strOtherElementGUID)
+                                objDeliverable = gProcessModel.Maps.Item(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).Deliverables.Item(strCurrentElementGUID)
+                                objActivity = gProcessModel.Maps.Item(strOtherVisioFileName).MapPages(strOtherBookmarkKey).Activities.Item(strOtherElementGUID)
 
                                 If conConnector.ToSheet.Name <> conConnect.ToSheet.Name Then
                                     If VisioSupport.GetShapeType(conConnect.ToSheet) <> "Deliverable" Then
@@ -788,16 +788,16 @@ Public Class clsMapEventSink
                                             objActivity.RemoveOutput(strCurrentElementGUID)
                                         Else
                                             Select Case objActivity.GetShapeSide(conConnect.ToPart - VisToParts.visConnectionPoint)
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop
-                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop
+                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop, True) = True Then
                                                         objActivity.RemoveIDEFControl(strCurrentElementGUID)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft
-                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft
+                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft, True) = True Then
                                                         objActivity.RemoveIDEFInput(strCurrentElementGUID)
                                                     End If
-                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom
-                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom, True) = True Then
+                                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom
+                                                    If objActivity.CanRemoveInput(strCurrentElementGUID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom, True) = True Then
                                                         objActivity.RemoveIDEFMechanism(strCurrentElementGUID)
                                                     End If
                                             End Select
@@ -812,7 +812,7 @@ Public Class clsMapEventSink
                     End Select
 
                 Else
-                    gProcessModel.Maps(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).ResetConnectionCache()
+                    gProcessModel.Maps.Item(strCurrentVisioFileName).MapPages(strCurrentBookmarkKey).ResetConnectionCache()
                 End If
             Next
         Catch ex As COMException
@@ -886,7 +886,7 @@ Public Class clsMapEventSink
         Dim colFromConnects As Visio.Connects = Nothing
 
         strCurrentFileName = UCase(Connects.Document.FullName)
-        objMap = gProcessModel.Maps(strCurrentFileName)
+        objMap = gProcessModel.Maps.Item(strCurrentFileName)
         objMapPage = objMap.MapPages(strCurrentFileName & "!" & pagObj.PageSheet.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID))
         Dim shpConnector As Visio.Shape = Connects.FromSheet
         Dim strConnectorGuid As String = shpConnector.UniqueID(VisUniqueIDArgs.visGetOrMakeGUID)
@@ -1071,20 +1071,20 @@ Public Class clsMapEventSink
 
                             'Add object ID to the Activity InputOutput's collection
                             Select Case objActivity.GetShapeSide(conRelevantConnection.ToPart - VisToParts.visConnectionPoint)
-                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft
-                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trLeft, blnLeft) = True Then
+                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft
+                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssLeft, blnLeft) = True Then
                                         objActivity.AddIDEFInput(objDeliverable.UniqueID)
                                     End If
-                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop
-                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trTop, blnLeft) = True Then
+                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop
+                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.sstop, blnLeft) = True Then
                                         objActivity.AddIDEFControl(objDeliverable.UniqueID)
                                     End If
 
-                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom
-                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trBottom, blnLeft) = True Then
+                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom
+                                    If ProcessMultipleConnection(objActivity, conRelevantConnection.FromSheet, objDeliverable.UniqueID, Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssBottom, blnLeft) = True Then
                                         objActivity.AddIDEFMechanism(objDeliverable.UniqueID)
                                     End If
-                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.trRight
+                                Case Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides.ssRight
                                     'An input on the right side of an activity shows a warning unless the activity is a decision
                                     If blnLeft = True Then
                                         ' With IDEF warnings on, an input on the right of a
@@ -1301,7 +1301,7 @@ Public Class clsMapEventSink
 
                 ' End X1 Y1
                 If conObj.FromPart = VisFromParts.visEnd Then
-                    If Common.Helper.VisioSupport.IsDynamicConnection(shpConnector, Common.Helper.VisioSupport.trEndOfConnector.trEnd1) Then
+                    If Common.Helper.VisioSupport.IsDynamicConnection(shpConnector, Common.Helper.VisioSupport.trEndOfConnector.trEnd) Then
                         ' End glued to a deliverable goes to point 1 and end glued to an
                         ' activity to point 2. If neither type matches, the reference stays
                         ' Nothing.
@@ -1321,7 +1321,7 @@ Public Class clsMapEventSink
                         Call Common.Helper.VisioSupport.SetFormula(shpConnector.Cells("EndY"), strConnectorRemoteSheetReference, False)
                     End If
                 Else
-                    If Common.Helper.VisioSupport.IsDynamicConnection(shpConnector, Common.Helper.VisioSupport.trEndOfConnector.trEnd0) Then
+                    If Common.Helper.VisioSupport.IsDynamicConnection(shpConnector, Common.Helper.VisioSupport.trEndOfConnector.trBegin) Then
                         ' Begin glued to a deliverable goes to point 2 and begin glued to an
                         ' activity to point 4.
                         Select Case lngConObjToSheetShapeType

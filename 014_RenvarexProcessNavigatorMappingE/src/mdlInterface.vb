@@ -45,7 +45,7 @@ Public Module mdlInterface
 
     Public Sub DrillDown(Optional ByVal objElement As Object = Nothing)
 
-        Dim objTr As New Common.DrillDown.trInterface(gProcessModel, Common.Helper.ProcessNavigatorConstants.enumCallingApplication.caMappingEdition)
+        Dim objTr As New Common.DrillDown.trInterface(gProcessModel, Common.Helper.ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
 
         ' Drill-down uses its own event family, so it pairs with TerminateMEDrillDownEvents, not
         ' the Forms pair.
@@ -83,7 +83,7 @@ Public Module mdlInterface
 
         ' No CheckRegistration here, so the activation status can be shown without passing the
         ' check.
-        Dim objA As New Common.Activation.Interface2(Renvarex.ProcessNavigator.Common.Activation.trInterface.enumProducts.ProcessNavigator)
+        Dim objA As New Common.Activation.ActivationManager(Renvarex.ProcessNavigator.Common.Activation.trInterface.enumProducts.trMappingEdition)
 
         objA.ShowActivationStatus()
 

@@ -172,7 +172,7 @@ Module mdlMain
         ' 
         ' Check if Visio is activated.
         ' 
-        Dim objActivation As New Common.Activation.Interface2(Renvarex.ProcessNavigator.Common.Activation.trInterface.enumProducts.ProcessNavigator)
+        Dim objActivation As New Common.Activation.ActivationManager(Renvarex.ProcessNavigator.Common.Activation.trInterface.enumProducts.trMappingEdition)
         Dim objInfo As New Common.Activation.ActivationInfo
 
         Dim blnTrial As Boolean = False
@@ -208,7 +208,7 @@ Module mdlMain
                 Dim strfilename As String
                 strfilename = .CurrentFileName
                 With .Item(strfilename)
-                    .CloseSaveResponse = Common.Helper.ProcessNavigatorConstants.enumCloseSaveResponse.Discard
+                    .CloseSaveResponse = Common.Helper.ProcessNavigatorConstants.enumCloseSaveResponse.trNo
                 End With
                 .Close(strfilename)
             End With

@@ -55,7 +55,9 @@ namespace Renvarex.DataAccess.Exceptions {
             Save,
             MakeReadOnly,
             MakeWritable,
-            UpdateOpenXmlDocumentProperty
+            UpdateOpenXmlDocumentProperty,
+            Read,
+            Write
         }
 
         /// <summary>

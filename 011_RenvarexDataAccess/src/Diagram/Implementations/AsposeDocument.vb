@@ -59,7 +59,7 @@ Namespace Diagram.Implementations
         ''' Each access builds a new wrapper over the live Aspose pages, so wrappers are not reused
         ''' between calls.
         ''' </summary>
-        Public ReadOnly Property Pages As Entities.Diagram.Pages
+        Public Overrides ReadOnly Property Pages As Entities.Diagram.Pages
             Get
                 Return New AsposePages(_document.Pages, Me)
             End Get

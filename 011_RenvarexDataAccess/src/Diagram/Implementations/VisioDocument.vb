@@ -31,7 +31,7 @@ Namespace Diagram.Implementations
 		End Property
 
 		''' <inheritdoc/>
-		Default Public Overrides Property SolutionXMLElement(ByVal elementName As String) As String
+		Public Overrides Property SolutionXMLElement(ByVal elementName As String) As String
 			Get
 				Try
 					' This error code makes a missing element read as Nothing instead of throwing.

@@ -15,6 +15,7 @@ Public MustInherit Class Document
     Public MustOverride Sub SaveAs(fileName As String)
     Default Public MustOverride ReadOnly Property SolutionXMLElementExists(elementName As String) As Boolean
     Public MustOverride Property SolutionXMLElement(elementName As String) As String
+    Public MustOverride ReadOnly Property Pages As Pages
 
     ''' <summary>
     ''' A COM object whose type name is one of the three listed wraps a running Visio document. A
@@ -23,7 +24,8 @@ Public MustInherit Class Document
     ''' </summary>
     Public Shared Function CreateInstance(value As Object) As Document
         Dim typeNamesToCheck = New String() {"Document", "DocumentClass", "IVDocument"}
-        If Runtime.InteropServices.Marshal.IsComObject(value) AndAlso typeNamesToCheck.Contains(TypeName(value)) Then
+        ' A Visio document held in this process (not through COM) is taken as well.
+        If (Runtime.InteropServices.Marshal.IsComObject(value) OrElse TypeOf value Is Microsoft.Office.Interop.Visio.Document) AndAlso typeNamesToCheck.Contains(TypeName(value)) Then
             Return New Renvarex.DataAccess.Diagram.Implementations.VisioDocument(CType(value, Microsoft.Office.Interop.Visio.Document))
         ElseIf value.[GetType]() Is GetType(String) Then
             Return New Renvarex.DataAccess.Diagram.Implementations.AsposeDocument(CType(value, String))

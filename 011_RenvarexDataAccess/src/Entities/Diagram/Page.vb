@@ -14,6 +14,9 @@ Public MustInherit Class Page
     ''' Writes the page to the given file name.
     ''' </summary>
     Public MustOverride Sub Export(fileName As String)
+    Public MustOverride ReadOnly Property Shapes As Shapes
+    Public MustOverride ReadOnly Property Connects As Connects
+    Public MustOverride ReadOnly Property UniqueID(uniqueIDArgs As UniqueIDArgs) As Guid?
 
 End Class
 End Namespace

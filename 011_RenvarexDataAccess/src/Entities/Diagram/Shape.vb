@@ -35,6 +35,10 @@ Public MustInherit Class Shape
     Public MustOverride Sub Delete()
     Public MustOverride ReadOnly Property RowCount(section As SectionIndices) As Short
     Public MustOverride Sub DeleteRow(section As SectionIndices, row As RowIndices)
+    Public MustOverride ReadOnly Property Shapes As Shapes
+    Public MustOverride ReadOnly Property Connects As Connects
+    Public MustOverride ReadOnly Property Hyperlinks As Hyperlinks
+    Public MustOverride ReadOnly Property UniqueID(uniqueIDArgs As UniqueIDArgs) As Guid?
 
 End Class
 End Namespace

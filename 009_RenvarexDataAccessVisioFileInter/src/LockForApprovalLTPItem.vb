@@ -1,0 +1,16 @@
+''' <summary>
+''' Marks the map as undergoing approval when it is next loaded. A marker with no data.
+''' </summary>
+Public NotInheritable Class LockForApprovalLTPItem
+    Inherits LoadTimeProcessingItem
+
+    Public Const XML_TAG_NAME As String = "LockForApproval"
+
+    Public Sub New()
+
+    End Sub
+
+    Public Overrides Function Serialize(ByVal solutionXmlInterface As SolutionXmlFileInterface) As String
+        Return String.Format("<{0} />", XML_TAG_NAME)
+    End Function
+End Class
