@@ -6,7 +6,7 @@ set -e
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 if [ -n "$TEST_PARTS" ]; then
-  dotnet build tests/Renvarex.Tests.vbproj -nologo -v:q -clp:ErrorsOnly "-p:TestParts=$TEST_PARTS"
+  dotnet build tests/Renvarex.Tests.vbproj -nologo -v:q -clp:ErrorsOnly "-p:TestParts=${TEST_PARTS//;/%3B}"
 else
   dotnet build build.proj -nologo -v:q -clp:ErrorsOnly
 fi

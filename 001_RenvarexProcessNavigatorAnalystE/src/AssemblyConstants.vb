@@ -792,10 +792,8 @@ Friend Class AssemblyConstants
         trIDMainMsgAProcessObjectsNotInstalled = 2605
         trIdO4HMapsDocumentsMissingMsg = 2606
         trIdO15HSelectMapsMsg = 2607
-        trIdExportNoMapsOpenMsg = 2611
-        trIdExportNoMapsLoadedMsg = 2671
-        trMapsNotAvailable = 2757
-        trNoMapsLoaded = 2758
+        trMapsNotAvailable = 1101
+        trNoMapsLoaded = 1102
 
     End Enum
 

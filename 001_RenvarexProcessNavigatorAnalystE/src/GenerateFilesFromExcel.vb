@@ -148,7 +148,7 @@ Public Class GenerateFilesFromExcel
                                 ' A map that isn't loaded is loaded temporarily, only so its
                                 ' approval state can be read.
                                 If Not blnNewMap Then gProcessObjects.Maps.Add(strMapName)
-                                blnMapIsUndergoingApproval = gProcessObjects.Maps(strMapName).UndergoingApproval
+                                blnMapIsUndergoingApproval = CType(gProcessObjects.Maps.Item(strMapName), Map).UndergoingApproval
                                 ' A temporarily loaded map is always unloaded again. A map
                                 ' that was already loaded is unloaded only when it isn't
                                 ' undergoing approval, so a map pending approval stays loaded
@@ -451,7 +451,7 @@ Public Class GenerateFilesFromExcel
                     ' loaded map is compared.
                     If mblnExcelFileNamesSpecified Then
                         ' Just compare this map with the equivalent one in the console
-                        Dim mapConsoleMap As Map = gProcessObjects.Maps(mapToImportFrom.FullPathAndFileName)
+                        Dim mapConsoleMap As Map = gProcessObjects.Maps.Item(mapToImportFrom.FullPathAndFileName)
                         If Not mapConsoleMap Is Nothing Then
                             colConsoleMapsToCheck.Add(mapConsoleMap)
                         End If

@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 
 Public Class RefreshLevels
 
-	Public Sub ch()
+	Public Sub RefreshLevels()
 
 		Dim pMapCount As Integer
 		Dim objRollback As New clsRollback

@@ -80,7 +80,7 @@ Partial Public Class SimulateAndAggregate
                     ' is found, the order is unchanged and the first simulation drives the
                     ' sections.
                     Dim objAsIs As SimulateAndAggregate = Nothing
-                    For Each simulate In colSimulates
+                    For Each simulate As SimulateAndAggregate In colSimulates
                         If simulate.AsIs Then
                             objAsIs = simulate
                             colSimulates.Remove(simulate)
@@ -119,7 +119,7 @@ Partial Public Class SimulateAndAggregate
                     ' sits above its own values.
                     mobjPCRBuilder.InsertCell()
 
-                    For Each simulate In colSimulates
+                    For Each simulate As SimulateAndAggregate In colSimulates
                         mobjPCRBuilder.InsertCell()
                         mobjPCRBuilder.Write(simulate.FolderNameWithoutMapsFor)
                     Next simulate
@@ -147,7 +147,7 @@ Partial Public Class SimulateAndAggregate
                     mobjPCRBuilder.StartTable()
                     mobjPCRBuilder.InsertCell()
 
-                    For Each simulate In colSimulates
+                    For Each simulate As SimulateAndAggregate In colSimulates
                         mobjPCRBuilder.InsertCell()
                         mobjPCRBuilder.Write(simulate.FolderNameWithoutMapsFor)
                     Next simulate
@@ -178,7 +178,7 @@ Partial Public Class SimulateAndAggregate
                     mobjPCRBuilder.StartTable()
                     mobjPCRBuilder.InsertCell()
 
-                    For Each simulate In colSimulates
+                    For Each simulate As SimulateAndAggregate In colSimulates
                         mobjPCRBuilder.InsertCell()
                         mobjPCRBuilder.Write(simulate.FolderNameWithoutMapsFor)
                     Next simulate

@@ -235,20 +235,20 @@ Partial Public Class SimulateAndAggregate
 
             mobjPSRBuilder.Writeln(mdirmmr.FullName)
             mobjPSRBuilder.Writeln("The corresponding library location is: ")
-            mobjPSRBuilder.Font.Color = Drawing.Color.Blue
+            mobjPSRBuilder.Font.Color = System.Drawing.Color.Blue
             mobjPSRBuilder.Underline = Aspose.Words.Underline.Single
             ' If the link cannot be inserted, the address is written as plain black text
             ' instead.
             Try
                 mobjPSRBuilder.InsertHyperlink(LibraryHomePage, LibraryHomePage, False)
             Catch ex As Exception
-                mobjPSRBuilder.Font.Color = Drawing.Color.Black
+                mobjPSRBuilder.Font.Color = System.Drawing.Color.Black
                 mobjPSRBuilder.Underline = Aspose.Words.Underline.None
                 mobjPSRBuilder.Write(LibraryHomePage)
             End Try
 
             ' Reset after the link so the following text is not blue and underlined.
-            mobjPSRBuilder.Font.Color = Drawing.Color.Black
+            mobjPSRBuilder.Font.Color = System.Drawing.Color.Black
             mobjPSRBuilder.Underline = Aspose.Words.Underline.None
 
             mobjPSRBuilder.Writeln()

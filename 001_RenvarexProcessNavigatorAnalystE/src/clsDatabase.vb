@@ -785,11 +785,11 @@ Friend Class clsDatabase
 			docMaps = mdlMain.gProcessObjects.Maps
 
 			If docMaps Is Nothing Then
-				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsOpenMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
+				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trMapsNotAvailable), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 				Exit Function
 			End If
 			If docMaps.Count < 1 Then
-				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdExportNoMapsLoadedMsg), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
+				mdlMain.gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trNoMapsLoaded), Common.Helper.ProcessNavigatorConstants.enumMessageType.trException)
 				Exit Function
 			End If
 			

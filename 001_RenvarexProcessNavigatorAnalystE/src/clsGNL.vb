@@ -234,7 +234,7 @@ Public Class clsGNL
 
                                     'and now set up the information which allows it to drilldown back to the original page
                                     If Not FileSupport.FilesMatch(objMapPage.ParentMap.FullPathAndFileName, objNewPage.ParentMap.FullPathAndFileName) Then
-                                        objNewActivity.Properties("DrillDownBehaviour").Value = enumDrillDownBehaviour.trDrillDownBehaviourHyperlinkAddress
+                                        objNewActivity.Properties("DrillDownBehaviour").Value = ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink
                                         strBackLink = FileSupport.GetRelativePath(objNewPage.ParentMap.FullPathAndFileName, objMapPage.ParentMap.FullPathAndFileName, Nothing)
                                         objNewActivity.HyperlinkAddress = strBackLink
                                     End If
@@ -384,7 +384,7 @@ Public Class clsGNL
                             End Try
                         End If
                     Catch exIO As IO.IOException
-                        ProcessLockedFileException(gProcessObjects.Maps(objGNLMap.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trGenerateNextLevel, exIO)
+                        ProcessLockedFileException(gProcessObjects.Maps.Item(objGNLMap.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trGenerateNextLevel, exIO)
                     Finally
                         ' Tops the progress bar up to this map's full share of pages times 7, so
                         ' the bar stays in step with the total set at 131 even when pages were

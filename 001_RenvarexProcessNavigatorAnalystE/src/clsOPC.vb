@@ -134,7 +134,7 @@ Public Class clsOpc
                                                     ' block does the reverse for the output
                                                     ' deliverable's map.
                                                     If objCurrentDeliverable.ParentMap.FullPathAndFileName = objOutMap.FullPathAndFileName Then
-                                                        Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trDeliverableOutputsToOther, intMatchedDeliverablePair.ToString(), objMatchedDeliverable.ParentMap.FullPathAndFileName, objMatchedDeliverable.MapPage.Name, objCurrentDeliverable.UniqueID)
+                                                        Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trOutput, intMatchedDeliverablePair.ToString(), objMatchedDeliverable.ParentMap.FullPathAndFileName, objMatchedDeliverable.MapPage.Name, objCurrentDeliverable.UniqueID)
                                                         gEventProgress.RaiseDisplayProgressMessage("Added input connector to " & objCurrentDeliverable.Name & " in " & objCurrentDeliverable.ParentMap.FullPathAndFileName _
                                                                    & " in page " & objCurrentDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMedium)
                                                     End If
@@ -144,7 +144,7 @@ Public Class clsOpc
 
                                                 Try
                                                     If objMatchedDeliverable.ParentMap.FullPathAndFileName = objOutMap.FullPathAndFileName Then
-                                                        Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trDeliverableInputsFromOther, intMatchedDeliverablePair.ToString(), objCurrentDeliverable.ParentMap.FullPathAndFileName, _
+                                                        Call AddOldOffPageConnector(objOutProcessor, objOutMap.FullPathAndFileName, Deliverable.trConnectedStatus.trInput, intMatchedDeliverablePair.ToString(), objCurrentDeliverable.ParentMap.FullPathAndFileName, _
                                                             objCurrentDeliverable.MapPage.Name, objMatchedDeliverable.UniqueID)
                                                         gEventProgress.RaiseDisplayProgressMessage("Added output connector to " & objMatchedDeliverable.Name & " in " & objMatchedDeliverable.ParentMap.FullPathAndFileName _
                                                                    & " in page " & objMatchedDeliverable.MapPage.Name, ProcessNavigatorConstants.MessageStatus.trMedium)

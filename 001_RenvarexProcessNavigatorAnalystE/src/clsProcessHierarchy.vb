@@ -143,7 +143,7 @@ Public Class clsProcessHierarchy
                                         End If
                                         If Not blnStopped Then
                                             objProcess = objCurrentPage.CreateProcess(objNode)
-                                            objRootProcess.ConnectChild(objProcess, Process.enumChildType.Text)
+                                            objRootProcess.ConnectChild(objProcess, Process.enumChildType.trNode)
                                             ' Keyed by UniqueID. Collection.Add throws
                                             ' ArgumentException on a duplicate key, and that
                                             ' exception reaches the outer handler.

@@ -1085,7 +1085,7 @@ Friend Class clsTaskManager
 
         gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineRefreshingExcelFiles))
         genFilesFromExcel = New GenerateFilesFromExcel
-        genFilesFromExcel.ProcessDataExportOfSourceWorkbook(strTargetPath)
+        genFilesFromExcel.GenerateFilesFromExcelInDirectory(strTargetPath)
     End Sub
 
     ''' <summary>
@@ -1109,7 +1109,7 @@ Friend Class clsTaskManager
 
             gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineImportExcelFiles))
             genFilesFromExcel = New GenerateFilesFromExcel
-            genFilesFromExcel.ProcessDataExportOfSourceWorkbook(strTargetPath)
+            genFilesFromExcel.GenerateFilesFromExcelInDirectory(strTargetPath)
         Else
             gEventProgress.ReportEvent("Refresh Excel Files did not proceed because the current license does not include this option pack.", ProcessNavigatorConstants.enumMessageType.trException)
 
@@ -1781,9 +1781,9 @@ Friend Class clsTaskManager
                         End If
                     End If
                     ' Both mouse-over options are read only when the registered version is
-                    ' VisioVersions.Visio2003 or later; otherwise they are False whatever the
+                    ' enumVisioVersion.trVisio2003 or later; otherwise they are False whatever the
                     ' attributes say.
-                    If GetRegisteredVisioVersion() >= VisioVersions.Visio2003 Then
+                    If GetRegisteredVisioVersion() >= enumVisioVersion.trVisio2003 Then
                         blnUseVisio2002MouseOver = CBool(.Item(UCase(c_mstrHTMLTaskArgumentUseVisio2002MouseOver)))
                         blnUseDescriptionMouseOver = CBool(.Item(UCase(c_mstrHTMLTaskArgumentUseDescriptionMouseOver)))
                     Else

@@ -365,11 +365,9 @@ Public Class frmDataManager
 
     Private Function DisplayNameForVisioDataType(ByVal visioDataType As Renvarex.DataAccess.Entities.Properties.VisioDataType) As String
         Select Case visioDataType
-            Case DataAccess.Entities.Properties.VisioDataType.boolean, DataAccess.Entities.Properties.VisioDataType.currencyType, DataAccess.Entities.Properties.VisioDataType.dateDate, DataAccess.Entities.Properties.VisioDataType.duration, DataAccess.Entities.Properties.VisioDataType.number
-                ' This is the enum member name, so "currencyType" and "dateDate" differ from the
-                ' "Currency" and "Date" used in the Loaded Properties keys. RecurseNodeAndCheck
-                ' ignores case, so "number" still matches "Number", but those two names never
-                ' match.
+            Case DataAccess.Entities.Properties.VisioDataType.Bool, DataAccess.Entities.Properties.VisioDataType.Currency, DataAccess.Entities.Properties.VisioDataType.Date, DataAccess.Entities.Properties.VisioDataType.Duration, DataAccess.Entities.Properties.VisioDataType.Number
+                ' This is the enum member name, such as "Currency" or "Date"; RecurseNodeAndCheck
+                ' compares it with the Loaded Properties keys ignoring case.
                 Return visioDataType.ToString
             Case Else
                 Return DATATYPE_DISPLAYNAME_UNKNOWN

@@ -252,7 +252,7 @@ Partial Friend Class frmMain
         Try
             gEventProgress.RaiseDisplayProgressMessage("Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.trLow)
             objImportFromXmlExcel = New GenerateFilesFromExcel
-            objImportFromXmlExcel.GenerateFromExcel(MultiMapRoot(True))
+            objImportFromXmlExcel.GenerateFilesFromExcelInDirectory(MultiMapRoot(True))
             gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.trLow)
 
         Catch ioex As IO.IOException
@@ -280,7 +280,7 @@ Partial Friend Class frmMain
             ' is still shown after that warning. Other exceptions skip it and reach the outer
             ' handler.
             Try
-                gProcessObjects.RefreshVisioVSDFiles(MultiMapRoot(True))
+                gProcessObjects.RefreshVisioVSDFiles(MultiMapRoot(True), True)
             Catch exDir As System.IO.DirectoryNotFoundException
 
                 gEventProgress.RaiseAnticipatedExceptionFromString("The Multi-Map directory cannot be accessed. Ensure it is set correctly before Importing from Visio", "Multi-Map Root Directory Not Found")
@@ -360,7 +360,7 @@ Partial Friend Class frmMain
         Dim intfActivation As ActivationManager
         Dim ActivationInfo As ActivationInfo
 
-        intfActivation = New ActivationManager(trInterface.enumProducts.trAnalystEdition)
+        intfActivation = New ActivationManager(Common.Activation.trInterface.enumProducts.trAnalystEdition)
         intfActivation.ShowActivationStatus()
 
         ' Activation is read after ShowActivationStatus returns. Menu options are restricted only

@@ -427,7 +427,7 @@ Partial Friend Class frmMain
                         ' Progress must begin before Fix runs so that Fix can advance it and
                         ' Cancelled can be read afterwards.
                         gEventProgress.RaiseProgressBegin("Re-attaching stencils to " & intDocuments & " files", intDocuments, MessageStatus.trLow, True)
-                        FixStencils.Fix(objDocumentsToFix, objForm.TemplateFileName)
+                        FixStencils.FixStencilsForProjectEdition(objDocumentsToFix, objForm.TemplateFileName)
 
                         If gEventProgress.Cancelled Then
                             gEventProgress.RaiseProgressCancel("Re-attaching stencils was cancelled")

@@ -435,7 +435,7 @@ Partial Friend Class frmMain
         Dim strStringWithoutLeadingSlashes As String
 
         'Get the MultiMap root
-        strRoot = ProcessNavigatorSupport.get_MultiMapRoot(True)
+        strRoot = ProcessNavigatorSupport.MultiMapRoot(True)
 
         s = itmMap.SubItems(0).Text
 

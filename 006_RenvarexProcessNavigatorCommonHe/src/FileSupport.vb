@@ -746,7 +746,12 @@ Public Class FileSupport
           strRemoteName = Space(NativeMethods.lBUFFER_SIZE)
           lngBufferSize = NativeMethods.lBUFFER_SIZE
 
-          lngStatus = NativeMethods.WNetGetConnection32(strDrive, strRemoteName, lngBufferSize)
+          Try
+            lngStatus = NativeMethods.WNetGetConnection32(strDrive, strRemoteName, lngBufferSize)
+          Catch ex As DllNotFoundException
+            ' No MPR.DLL (Mono): answered as for a drive that is not mapped.
+            lngStatus = -1
+          End Try
           objTraceSource.TraceEvent(TraceEventType.Verbose, 100, "lngStatus={0}", lngStatus)
           If lngStatus = NativeMethods.NO_ERROR Then
             ' The API ends the name with a null character; everything from it onward is buffer
@@ -1143,7 +1148,8 @@ Public Class FileSupport
 
     Else
       For c = LBound(strSourceFileArray) To UBound(strSourceFileArray) - lngNumLevels
-        If strTerminalFolder = "" Then
+        ' Keyed on the first element, so the empty one before a leading / is kept.
+        If c = LBound(strSourceFileArray) Then
           strTerminalFolder = strSourceFileArray(c)
         Else
           strTerminalFolder = strTerminalFolder & strFolderDesignator & strSourceFileArray(c)
@@ -2422,6 +2428,14 @@ Public Class FileSupport
 
 
   End Sub
+
+  ''' <summary>
+  ''' The workbook formats, numbered as the Excel save dialog's filter index (1 xlsx, 2 xls).
+  ''' </summary>
+  Public Enum enumOfficeFileFormat
+    trFFExcel2007 = 1
+    trFFExcel1997 = 2
+  End Enum
 
   ''' <summary> 
   '''  Put a serialised Aspose Cells Workbook stream into a named xls or xlsx file based on the file extension. 

@@ -26,11 +26,7 @@ Public Class HelperEventProgress
 
 #Region " Raise Event Helper Routines "
 
-    ''' <summary>
-    ''' Starting a run clears a cancel left over from an earlier one.
-    ''' </summary>
     Public Sub RaiseProgressBegin(ByVal strInformation As String, ByVal intTotal As Integer, Optional ByVal enumMessageStrength As ProcessNavigatorConstants.MessageStatus = ProcessNavigatorConstants.MessageStatus.trMedium, Optional ByVal blnEnableCancel As Boolean = False)
-        mblnCancelled = False
         RaiseEvent ProgressBegin(strInformation, intTotal, enumMessageStrength, blnEnableCancel)
     End Sub
 
@@ -73,7 +69,8 @@ Public Class HelperEventProgress
 
     ''' <summary>
     ''' Every report reaches the progress display and log at trLow strength. A dialog is shown as
-    ''' well only in a normal (interactive, unattended-free) run and not for trProgressWindowOnly;
+    ''' well only in a normal interactive run (never in task or service runs) and not for
+    ''' trProgressWindowOnly;
     ''' warnings and errors (trException) get the exclamation icon.
     ''' </summary>
     Public Sub ReportEvent(ByVal strMessage As String, Optional ByVal intMessageType As ProcessNavigatorConstants.enumMessageType = ProcessNavigatorConstants.enumMessageType.trMessage)

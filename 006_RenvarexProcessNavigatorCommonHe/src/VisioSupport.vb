@@ -662,7 +662,7 @@ Partial Public Class VisioSupport
     Public Shared Function GetMasterShape(ByVal strStencilName As String, ByVal strMasterName As String, ByVal appvisio As Visio.Application) As Visio.Master
 
         ShapeSourceObj = New ShapeSource(strStencilName, appvisio)
-        Return ShapeSourceObj.Item(strMasterName)
+        Return ShapeSourceObj.MasterShape(strMasterName)
 
     End Function
 

@@ -10,6 +10,38 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 
 Public Class Activity
     Inherits VariableConnectionPointsElementBase
+#Region "Constants"
+    ''' <summary>
+    ''' Names of the sub-shapes of the Activity master group. They are used both to look up
+    ''' sub-shapes and to name the shapes found by geometry.
+    ''' </summary>
+    Private Const c_mstrMainShapeName As String = "MainShape"
+    Private Const c_mstrIDShapeName As String = "IDShape"
+    Private Const c_mstrLevelShapeName As String = "LevelShape"
+    Private Const c_mstrResponsibilityShapeName As String = "ResponsibilityShape"
+    Private Const c_mstrIDAndLevelContainerShapeName As String = "IDAndLevelContainerShape"
+
+    Private Const c_mstrActivityVersion2_6_0 As String = "2.6.0"
+    Private Const c_mstrActivityVersion2_6_1 As String = "2.6.1"
+    Private Const c_mstrActivityVersion2_7_0 As String = "2.7.0"
+    Private Const c_mstrActivityVersion2_8_1 As String = "2.8.1"
+    Private Const c_mstrActivityVersion2_8_3 As String = "2.8.3"
+    Private Const c_mstrActivityVersion2_9_1 As String = "2.9.1"
+    Private Const c_mstrActivityVersion2_9_2 As String = "2.9.2"
+    Private Const c_mstrActivityVersion2_9_3 As String = "2.9.3"
+    Private Const c_mstrActivityVersion2_10_0 As String = "2.10.0"
+    Private Const c_mstrActivityVersion2_10_1 As String = "2.10.1"
+    Private Const c_mstrActivityVersion2_11_0 As String = "2.11.0"
+    Private Const c_mstrActivityVersion2_11_1 As String = "2.11.1"
+    Private Const c_mstrActivityVersion2_11_2 As String = "2.11.2"
+    Private Const c_mstrActivityVersion2_12_0 As String = "2.12.0"
+    Private Const c_mstrActivityVersion2_12_1 As String = "2.12.1"
+    Private Const c_mstrActivityVersion2_13_0 As String = "2.13.0"
+    Private Const c_mstrActivityVersion2_13_1 As String = "2.13.1"
+    Private Const c_mstrActivityVersion2_13_2 As String = "2.13.2"
+    Private Const c_mstrActivityVersion2_13_3 As String = "2.13.3"
+    Private Const c_mstrActivityVersion2_14_0 As String = "2.14.0"
+#End Region
 
 #Region "Private Member Variables"
 
@@ -1611,7 +1643,7 @@ ExitDrillDownSub:
     ''' there is no hyperlink, in this activity's own map. The first matching node wins. A target
     ''' map that is not loaded gives Nothing, because this property never loads it.
     ''' </summary>
-    Public Default ReadOnly Property Node(ByVal blnCheckLinkBack As Boolean) As Node
+    Public ReadOnly Property Node(ByVal blnCheckLinkBack As Boolean) As Node
         'Property Description:
         'The node to which the activity links. Nothing if there are no nodes yet.
         'If the Node object is being returned, then the programmer can assume

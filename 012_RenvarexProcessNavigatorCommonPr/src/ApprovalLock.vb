@@ -7,6 +7,8 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 ''' <remarks></remarks>
 Partial Public Class ApprovalLock
     Inherits ShapeBase
+    Private mobjContainingMapPage As MapPage
+    Private mobjParentMap As Map
 
     Friend Sub New(ByVal shpArg As Visio.Shape, ByVal objContainingMapPage As MapPage, ByVal blnEnableUpgrade As Boolean)
     MyBase.New(shpArg, objContainingMapPage)

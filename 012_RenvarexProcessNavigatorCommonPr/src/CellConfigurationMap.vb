@@ -26,14 +26,14 @@ Public Class DataManagerConflict
     ''' </summary>
     Private strPrecedence As String = "Excel"
     Private celConflictingCell As Aspose.Cells.Cell
-    Private objConflictingProperty As Visio.Property
+    Private objConflictingProperty As [Property]
 
 
-    Public Property ConflictingVisioProperty As Visio.Property
+    Public Property ConflictingVisioProperty As [Property]
         Get
             Return objConflictingProperty
         End Get
-        Set(value As Visio.Property)
+        Set(value As [Property])
             objConflictingProperty = value
         End Set
     End Property

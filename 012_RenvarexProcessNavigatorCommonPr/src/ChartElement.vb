@@ -20,6 +20,9 @@ Public Class PlanningChartPage
     ''' Maps listed here are skipped by CreateChartElement.
     ''' </summary>
     Private mencDuffMaps As Encyclopaedia
+    Private mstrUniqueID As String
+    Private Const c_strPlanningChartPageTagName As String = "PlanningChartPage"
+    Private Const c_strChartElementsTagName As String = "ChartElements"
     Public Overrides ReadOnly Iterator Property AllElements As IEnumerable(Of ElementBase)
         Get
             ' Only chart elements are yielded. Titles, navigation and other shapes on the page
@@ -359,6 +362,7 @@ Public Class Process
     Inherits ShapeBase
     Private mobjContainingProcessHierarchyPage As ProcessHierarchyPage
     Private mobjParentProcessHierarchy As ProcessHierarchy
+    Private Const c_strProcessTagName As String = "Process"
 
     Friend Sub New(ByVal shpArg As Visio.Shape, ByVal objContainingProcessHierarchyPage As ProcessHierarchyPage, ByVal blnEnableUpgrade As Boolean)
         MyBase.New(shpArg, objContainingProcessHierarchyPage)

@@ -181,7 +181,7 @@ Partial Public Class Deliverable
                 End If
             Else
                 'InputOffPageConnector exists
-                objStringBuilder.Append(InputOffPageConnector.SolutionXML(intSolutionXMLSaveType))
+                objStringBuilder.Append(InputOffPageConnector.SolutionXML2(intSolutionXMLSaveType))
             End If
             'Add the internal status property
             If MatchingReference Is Nothing Then
@@ -245,7 +245,7 @@ Partial Public Class Deliverable
                 End If
             Else
                 'OutputOffPageConnector exists
-                objStringBuilder.Append(OutputOffPageConnector.SolutionXML(intSolutionXMLSaveType))
+                objStringBuilder.Append(OutputOffPageConnector.SolutionXML2(intSolutionXMLSaveType))
             End If
             If MatchingReference Is Nothing Then
                 objStringBuilder.Append(GetXMLElementWithAttributes(c_strPageXTagName, PageX, "MR", HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))

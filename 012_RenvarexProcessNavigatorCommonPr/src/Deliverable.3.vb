@@ -49,7 +49,7 @@ Partial Public Class Deliverable
 
                 ' If the deliverable is unconnected then return the empty collection as there can be no matches on an unconnected
                 ' deliverable.
-                Case Deliverable.trConnectedStatus.trConnectedStatusDisconnected
+                Case Deliverable.trConnectedStatus.trUnConnected
 
                 Case Else
 
@@ -64,13 +64,13 @@ Partial Public Class Deliverable
                             ' their upper-cased, trimmed name, ascending.
                             SortCollection1(colDeliverables, 1, colDeliverables.Count, False)
 
-                            blnDeliverableMatchesThis = TristateTrue
+                            blnDeliverableMatchesThis = True
 
                             i = 0
 
                             colMatches = New Collection
 
-                            Do While blnDeliverableMatchesThis = TristateTrue
+                            Do While blnDeliverableMatchesThis = True
 
                                 i = i + 1
 
@@ -100,7 +100,7 @@ Partial Public Class Deliverable
 
                                                 ' Otherwise because the collection is sorted the search can be stopped
                                                 ' so break out of the loop.
-                                                blnDeliverableMatchesThis = TristateFalse
+                                                blnDeliverableMatchesThis = False
 
                                             End If
 
@@ -110,7 +110,7 @@ Partial Public Class Deliverable
 
                                 Else
 
-                                    blnDeliverableMatchesThis = TristateFalse
+                                    blnDeliverableMatchesThis = False
 
                                 End If
 
@@ -130,7 +130,7 @@ Partial Public Class Deliverable
 
 ErrorTrap:
 
-        HandleErrorInClass(Err.Number, Err.Description, TypeName(Me), strTHISROUTINE)
+        gProcessModel.EventProgress.RaiseUnanticipatedException(TypeName(Me) & "." & strTHISROUTINE, Err.GetException())
 
     End Function
 
@@ -419,9 +419,9 @@ ErrorTrap:
 
         Select Case DrillDownBehaviour
 
-            Case trDrillDownBehaviour.trDrillDownToParentPage
+            Case enumDrillDownBehaviour.trDrillDownDefault
 
-            Case trDrillDownBehaviour.trDrillDownToOtherFile
+            Case enumDrillDownBehaviour.trDrillDownExternal
 
                 blnDrillDownToMapFile = True
 
@@ -481,11 +481,11 @@ ErrorTrap:
             ' Next get the name of the map page to import into and the model object itself! 
             Select Case DrillDownBehaviour
 
-                Case trDrillDownBehaviour.trDrillDownToParentPage
+                Case enumDrillDownBehaviour.trDrillDownDefault
 
                     objMap = ParentMap
 
-                Case trDrillDownBehaviour.trDrillDownToOtherFile
+                Case enumDrillDownBehaviour.trDrillDownExternal
 
                     ' The lookup uses the full path resolved above, not the relative hyperlink
                     ' address.

@@ -10,6 +10,131 @@ Imports Renvarex.ProcessNavigator.Common.Helper.VisioSupport
 ''' </summary>
 Partial Public Class Deliverable
     Inherits VariableConnectionPointsElementBase
+#Region "Enumerations"
+    ''' <summary>
+    ''' Which side of the deliverable is connected: suppliers only make it an output, customers
+    ''' only an input, both make it trBoth.
+    ''' </summary>
+    Public Enum trConnectedStatus
+        trUnConnected = 0
+        trInput = 1
+        trOutput = 2
+        trBoth = 3
+    End Enum
+
+    Public Enum trInternalStatus
+        trExternal = 0
+        trInternal = 1
+    End Enum
+
+    ''' <summary>
+    ''' The sub-shapes of the Deliverable master group.
+    ''' </summary>
+    Private Enum enumInternalShapes
+        trMainShape
+        trTextShape
+        trFormatShape
+        trOrphanShape
+    End Enum
+
+    Public Enum enumLinkStrength
+        trNoLink = 0
+        trHasALink = 1
+        trParentHasLink = 2
+        trNotLinkable = 3
+    End Enum
+#End Region
+
+#Region "Constants"
+    Private Const c_mstrMainShapeName As String = "MainShape"
+    Private Const c_mstrTextShapeName As String = "TextShape"
+    Private Const c_mstrFormatShapeName As String = "FormatShape"
+    Private Const c_mstrOrphanShapeName As String = "OrphanShape"
+
+    Private Const c_mstrDeliverableVersion2_6_3 As String = "2.6.3"
+    Private Const c_mstrDeliverableVersion2_6_4 As String = "2.6.4"
+    Private Const c_mstrDeliverableVersion2_7_0 As String = "2.7.0"
+    Private Const c_mstrDeliverableVersion2_8_1 As String = "2.8.1"
+    Private Const c_mstrDeliverableVersion2_8_2 As String = "2.8.2"
+    Private Const c_mstrDeliverableVersion2_9_1 As String = "2.9.1"
+    Private Const c_mstrDeliverableVersion2_9_2 As String = "2.9.2"
+    Private Const c_mstrDeliverableVersion2_9_3 As String = "2.9.3"
+    Private Const c_mstrDeliverableVersion2_10_0 As String = "2.10.0"
+    Private Const c_mstrDeliverableVersion2_10_1 As String = "2.10.1"
+    Private Const c_mstrDeliverableVersion2_11_0 As String = "2.11.0"
+
+    ''' <summary>
+    ''' Placeholders in the connection point templates below, replaced by GetExpandedConXFormula
+    ''' and GetExpandedConXScratchFormula.
+    ''' </summary>
+    Private Const c_strListSeperatorSearchString As String = "<LIST-SEP>"
+    Private Const c_strScratchFirstRowIndexSearchString As String = "<SCRATCH-ROW-1-INDEX>"
+    Private Const c_strScratchSecondRowIndexSearchString As String = "<SCRATCH-ROW-2-INDEX>"
+    Private Const c_strMainShapeIDSearchString As String = "<MAIN-SHAPE-ID>"
+    Private Const c_strConnectionsIndexRefSearchString As String = "<CONNECTION-POINT-INDEX>"
+    Private Const c_strNumberOfPointsSearchString As String = "<NUMBER-OF-POINTS-ON-SIDE>"
+    Private Const c_strPointNumberSearchString As String = "<POINT-NUMBER>"
+
+    ''' <summary>
+    ''' The first scratch row holds the main shape's width and height, the second its left and
+    ''' bottom offsets in the group. The A cells mark the two rows; the first row's marker takes
+    ''' no row index, so it is found whatever row it is in.
+    ''' </summary>
+    Private Const c_strConXScratchFirstAFormula As String = "=""RenvarexConXPointsFirst"""
+    Private Const c_strConXScratchFirstXFormula As String = "=Sheet.<MAIN-SHAPE-ID>!Width"
+    Private Const c_strConXScratchFirstYFormula As String = "=Sheet.<MAIN-SHAPE-ID>!Height"
+    Private Const c_strConXScratchSecondAFormula As String = "=""RenvarexConXPointsSecond<SCRATCH-ROW-1-INDEX>"""
+    Private Const c_strConXScratchSecondXFormula As String = "=Sheet.<MAIN-SHAPE-ID>!PinX-Sheet.<MAIN-SHAPE-ID>!LocPinX"
+    Private Const c_strConXScratchSecondYFormula As String = "=Sheet.<MAIN-SHAPE-ID>!PinY-Sheet.<MAIN-SHAPE-ID>!LocPinY"
+
+    ''' <summary>
+    ''' Points are spread evenly along a side. The bottom edge is a wave: the lower half of its
+    ''' points follow one half of it, the upper half the other, and a middle point sits on the
+    ''' edge itself.
+    ''' </summary>
+    Private Const c_strConXTopBottomXFormula As String = "=Scratch.X<SCRATCH-ROW-2-INDEX>+Scratch.X<SCRATCH-ROW-1-INDEX>*<POINT-NUMBER>/(<NUMBER-OF-POINTS-ON-SIDE>+1)"
+    Private Const c_strConXRightLeftYFormula As String = "=Scratch.Y<SCRATCH-ROW-2-INDEX>+Scratch.Y<SCRATCH-ROW-1-INDEX>*<POINT-NUMBER>/(<NUMBER-OF-POINTS-ON-SIDE>+1)"
+    Private Const c_strConXTopYLowerFormula As String = "=Scratch.Y<SCRATCH-ROW-2-INDEX>-Scratch.Y<SCRATCH-ROW-1-INDEX>/20*SIN(2*PI()*<POINT-NUMBER>/(<NUMBER-OF-POINTS-ON-SIDE>+1))"
+    Private Const c_strConXTopYMidFormula As String = "=Height*0"
+    Private Const c_strConXTopYUpperFormula As String = "=Scratch.Y<SCRATCH-ROW-2-INDEX>+Scratch.Y<SCRATCH-ROW-1-INDEX>/20*SIN(2*PI()*(<NUMBER-OF-POINTS-ON-SIDE>+1-<POINT-NUMBER>)/(<NUMBER-OF-POINTS-ON-SIDE>+1))"
+    Private Const c_strConXBottomYLowerFormula As String = "=Scratch.Y<SCRATCH-ROW-2-INDEX>+Scratch.Y<SCRATCH-ROW-1-INDEX>"
+    Private Const c_strConXBottomYMidFormula As String = "=Height"
+    Private Const c_strConXBottomYUpperFormula As String = "=Scratch.Y<SCRATCH-ROW-2-INDEX>+Scratch.Y<SCRATCH-ROW-1-INDEX>"
+    Private Const c_strConXRightXLowerFormula As String = "=Scratch.X<SCRATCH-ROW-2-INDEX>"
+    Private Const c_strConXRightXMidFormula As String = "=Width*0"
+    Private Const c_strConXRightXUpperFormula As String = "=Scratch.X<SCRATCH-ROW-2-INDEX>"
+    Private Const c_strConXLeftXLowerFormula As String = "=Scratch.X<SCRATCH-ROW-2-INDEX>+Scratch.X<SCRATCH-ROW-1-INDEX>"
+    Private Const c_strConXLeftXMidFormula As String = "=Width"
+    Private Const c_strConXLeftXUpperFormula As String = "=Scratch.X<SCRATCH-ROW-2-INDEX>+Scratch.X<SCRATCH-ROW-1-INDEX>"
+#End Region
+
+#Region "Private Member Variables"
+    Private mstrFormat As String
+    Private mblnFormatShapeExists As Boolean
+    Private mintInternalStatus As trInternalStatus
+    Private mintInputOffPageConnectorsCount As Short
+    Private mintOutputOffPageConnectorsCount As Short
+    Private mobjInputOffPageConnector As OffPageConnector
+    Private mobjOutputOffPageConnector As OffPageConnector
+
+    ''' <summary>
+    ''' IDs of the connected deliverables and of the supplier and customer activities.
+    ''' </summary>
+    Private mencInputDeliverables As Encyclopaedia
+    Private mencOutputDeliverables As Encyclopaedia
+    Private colSuppliers As Collection
+    Private colCustomers As Collection
+    Private blnCalledSuppliers As Boolean
+    Private blnCalledCustomers As Boolean
+
+    Private mblnHasOldOffPageConnectors As Boolean
+    Private mblnHasOldOffPageConnectorsOverriden As Boolean
+
+    ''' <summary>
+    ''' The hyperlinks of the off-page connector, cached by OffPageHyperlinks.
+    ''' </summary>
+    Private ah As Hyperlinks
+#End Region
 
     '''<summary>Given this "MY details" and a details of a possible connection return a flag if there is possible connection</summary>
     Public Function MatchDeliverable(trMyStatus As trConnectedStatus, objTargetDeliverable As Deliverable) As Boolean

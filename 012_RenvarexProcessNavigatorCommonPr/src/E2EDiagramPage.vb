@@ -11,6 +11,14 @@ Imports Microsoft.Office.Interop
 
 Partial Public Class E2EDiagramPage
   Inherits PageBase
+  Private mobjE2EDiagram As E2EDiagram
+  Private mcolChartElements As Collection
+  Private mencDuplicateUniqueIDCheck As Encyclopaedia
+  ''' <summary>
+  ''' Maps that caused errors while being processed.
+  ''' </summary>
+  Private mencDuffMaps As Encyclopaedia
+  Private mstrUniqueID As String
   Friend Sub New(ByRef pagArg As Visio.Page, ByRef E2EDiagramArg As ProcessObjects.E2EDiagram)
     MyBase.New(pagArg, E2EDiagramArg)
     mobjE2EDiagram = E2EDiagramArg

@@ -237,7 +237,7 @@ Public Class E2EP
     ''' otherwise the HTML-encoded map file path, "#" and UniqueID. Properties are written only for
     ''' save types from XMLSaveTypeFilterable up.
     ''' </summary>
-    Friend Overrides ReadOnly Property SolutionXML(ByVal intSolutionXMLSaveType As ProcessNavigatorConstants.enumSolutionXMLSaveType) As String
+    Friend Overrides ReadOnly Property SolutionXML2(ByVal intSolutionXMLSaveType As ProcessNavigatorConstants.enumSolutionXMLSaveType) As String
         Get
             ' Liaise with parent Class
             Dim strbDataStorageXML As New System.Text.StringBuilder

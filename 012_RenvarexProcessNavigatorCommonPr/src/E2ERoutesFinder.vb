@@ -1,6 +1,8 @@
 Imports System.Collections.ObjectModel
 Imports Renvarex.ProcessNavigator.Common.Helper
 Partial Public Class E2ERoutesFinder
+    Private mobjStartDeliverable As Deliverable
+    Private mobjEndDeliverable As Deliverable
     Protected mcolE2ERoutes As New Collection
     Public Property StartDeliverable As Deliverable
     Get
@@ -90,8 +92,8 @@ Partial Public Class E2ERoutesFinder
         If Not objStart.E2ETraversed Then
             colToHere.Add(objStart)
             objStart.E2ETraversed = True
-            If objStart.Next(True).Count > 0 Then
-                For Each aObject As VariableConnectionPointsElementBase In objStart.Next(True)
+            If objStart.OutputsAll(True).Count > 0 Then
+                For Each aObject As VariableConnectionPointsElementBase In objStart.OutputsAll(True)
                     TraverseRoutes(aObject, colToHere)
                 Next
             Else

@@ -1737,7 +1737,7 @@ Partial Public MustInherit Class ElementBase
         End Get
     End Property
 
-    Friend Overridable ReadOnly Property SolutionXML2(ByVal intSolutionXMLSaveType As enumSolutionXMLSaveType) As String
+    Default Friend Overridable ReadOnly Property SolutionXML2(ByVal intSolutionXMLSaveType As enumSolutionXMLSaveType) As String
         Get
             Throw New NotSupportedException
         End Get

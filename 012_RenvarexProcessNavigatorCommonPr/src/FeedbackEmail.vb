@@ -13,6 +13,20 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 ''' -----------------------------------------------------------------------------
 Public Class FeedbackEmail
     Inherits ElementBase
+#Region " Constants "
+    Private Const c_mstrTextShapeName As String = "TextShape"
+    Private Const c_mstrAddressPropertyName As String = "Address"
+    Private Const c_mstrSubjectPropertyName As String = "Subject"
+
+    Private Const c_mstrFeedbackEmailVersion2_4_0 As String = "2.4.0"
+    Private Const c_mstrFeedbackEmailVersion2_4_1 As String = "2.4.1"
+    Private Const c_mstrFeedbackEmailVersion2_4_2 As String = "2.4.2"
+    Private Const c_mstrFeedbackEmailVersion2_4_3 As String = "2.4.3"
+    Private Const c_mstrFeedbackEmailVersion2_5_0 As String = "2.5.0"
+    Private Const c_mstrFeedbackEmailVersion2_5_1 As String = "2.5.1"
+    Private Const c_mstrFeedbackEmailVersion2_6_0 As String = "2.6.0"
+    Private Const c_mstrFeedbackEmailVersion2_7_0 As String = "2.7.0"
+#End Region
 
 #Region " Public Methods "
 
@@ -142,7 +156,7 @@ Public Class FeedbackEmail
 
 #Region " Internal Properties "
 
-    Friend Overrides ReadOnly Property SolutionXML(ByVal intSolutionXMLSaveType As ProcessNavigatorConstants.enumSolutionXMLSaveType) As String
+    Friend Overrides ReadOnly Property SolutionXML2(ByVal intSolutionXMLSaveType As ProcessNavigatorConstants.enumSolutionXMLSaveType) As String
         Get
 
             Dim mSB As New System.Text.StringBuilder()

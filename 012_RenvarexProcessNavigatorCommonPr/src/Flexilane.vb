@@ -16,6 +16,25 @@ Public Class Flexilane
     Inherits ElementBase
 
 #Region " Private Class Constants "
+    Private Const c_mstrFlexilaneVersion1_1_2 As String = "1.1.2"
+    Private Const c_mstrFlexilaneVersion1_1_3 As String = "1.1.3"
+    Private Const c_mstrFlexilaneVersion1_2_0 As String = "1.2.0"
+    Private Const c_mstrFlexilaneVersion1_2_1 As String = "1.2.1"
+    Private Const c_mstrFlexilaneVersion1_3_0 As String = "1.3.0"
+
+    ''' <summary>
+    ''' Formulas that size and centre the flexilane on its page. The placeholders are replaced by
+    ''' the page reference, the list separator and the decimal separator before use.
+    ''' </summary>
+    Private Const c_strSearchStringThePage As String = "<PAGE>"
+    Private Const c_strSearchStringGroup As String = "<GROUP>"
+    Private Const c_strSearchStringDecimal As String = "<DECIMAL>"
+    Private Const c_strThePage As String = "ThePage"
+    Private Const c_strSheetDotZero As String = "Sheet.0"
+    Private Const c_strCenteredWidth As String = "=MAX(1 in<GROUP><PAGE>!PageWidth-0<DECIMAL>5 in)"
+    Private Const c_strCenteredHeight As String = "=MAX(1 in<GROUP><PAGE>!PageHeight-0<DECIMAL>5 in)"
+    Private Const c_strCenteredPinX As String = "=<PAGE>!PageWidth/2"
+    Private Const c_strCenteredPinY As String = "=<PAGE>!PageHeight/2"
 #End Region
 
 #Region " Private Class Variables "

@@ -10,6 +10,16 @@ Imports System.Drawing
 ''' </summary>
 Public Class HyperlinkCircle
     Inherits ElementBase
+#Region " Constants "
+    Private Const c_mstrTextShapeName As String = "TextShape"
+
+    Private Const c_mstrHyperlinkCircleVersion2_4_1 As String = "2.4.1"
+    Private Const c_mstrHyperlinkCircleVersion2_5_0 As String = "2.5.0"
+    Private Const c_mstrHyperlinkCircleVersion2_5_1 As String = "2.5.1"
+    Private Const c_mstrHyperlinkCircleVersion2_5_2 As String = "2.5.2"
+    Private Const c_mstrHyperlinkCircleVersion2_6_0 As String = "2.6.0"
+    Private Const c_mstrHyperlinkCircleVersion2_7_0 As String = "2.7.0"
+#End Region
 
 #Region " Constructors "
 
@@ -391,6 +401,14 @@ End Class
 ''' </summary>
 Public Class Lane
     Inherits ElementBase
+    Private Const c_strLaneTagName As String = "Lane"
+    Private Const c_strLaneNumberTagName As String = "LaneNumber"
+    Private Const c_strLaneTextTagName As String = "LaneText"
+
+    Private mobjFlexilane As Flexilane
+    Private mintLaneNumber As Integer
+    Private mstrLaneText As String
+    Private mdblWidth As Double
 
 #Region " Public Properties "
 

@@ -2,6 +2,9 @@ Imports System.Text
 
 Public Class LinksPage
 	Inherits ElementBase
+	Private Const c_strLinksPageTagName As String = "LinksPage"
+	Private Const c_mstrLinksPageVersion2_2_1 As String = "2.2.1"
+	Private Const c_mstrLinksPageVersion2_3_0 As String = "2.3.0"
 
 #Region " Public Properties "
 

@@ -21,6 +21,7 @@ Partial Public Class Style
 
 	Private mstyleSource As Visio.Style
 	Private mobjStyles As Styles
+	Private mobjParentMap As Map
 
 #Region " Private Constants "
 	Private Const c_mstrLineColourCell As String = "LineColor"
@@ -237,6 +238,7 @@ Partial Public Class Styles
 
 	' The name of this module for error reporting purposes
 	Private Const c_mstrModuleName As String = "clsStyles"
+	Private mobjParentMap As Map
 
 	' The collection of Style objects
 	Private mencStyles As Helper.Encyclopaedia
@@ -517,7 +519,7 @@ Public Class Hyperlink : Implements IHyperlink
            End Set
        End Property
 
-       Public Property NewWindow() As Boolean Implements IHyperlink.NewWindow
+       Public Property NewWindow() As Boolean
 		Get
                If Source Is Nothing Then
 
@@ -542,7 +544,16 @@ Public Class Hyperlink : Implements IHyperlink
 		End Set
 	End Property
 
-       Public Property Name As System.String Implements IHyperlink.Name
+	''' <summary>
+	''' The publishing code reads NewWindow in Visio's Short form.
+	''' </summary>
+	Private ReadOnly Property IHyperlink_NewWindow As Short Implements IHyperlink.NewWindow
+		Get
+			Return CShort(NewWindow)
+		End Get
+	End Property
+
+       Public Property Name As System.String
            Get
                If Source Is Nothing Then
 
@@ -608,7 +619,7 @@ Public Class Hyperlink : Implements IHyperlink
 	End Property
 	Dim setterExtraInfoLocked As Boolean
 
-	Public Sub Delete() Implements IHyperlink.Delete
+	Public Sub Delete()
 		' Only a live Visio hyperlink is deleted and released; a hyperlink without a Source is
 		' left as it is.
 		If Source IsNot Nothing Then
@@ -704,7 +715,7 @@ Public Class Hyperlink : Implements IHyperlink
            End Get
        End Property
 
-	Public ReadOnly Property OwnerHyperlinks As Hyperlinks Implements IHyperlink.OwnerHyperlinks
+	Public ReadOnly Property OwnerHyperlinks As Hyperlinks
 		Get
 			Return Me._owner
 		End Get
@@ -721,6 +732,8 @@ End Class
 ''' </summary>
 Partial Public Class MatchedDeliverablePair
 	Private mintNumber As Integer
+	Private mobjInputDeliverable As Deliverable
+	Private mobjOutputDeliverable As Deliverable
 	Private Const c_strModuleName As String = "MatchedDeliverablePair"
 
 	Public ReadOnly Property InputDeliverable() As ProcessObjects.Deliverable

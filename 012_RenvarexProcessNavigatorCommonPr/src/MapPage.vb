@@ -18,6 +18,7 @@ Imports VisioPage = Microsoft.Office.Interop.Visio.Page
 
 Partial Public Class MapPage
     Inherits PageBase
+    Public Delegate Sub ProgressDoneEventHandler(ByRef bolCancelled As Boolean)
 
     Public Event ProgressDone As ProgressDoneEventHandler
 
@@ -182,7 +183,7 @@ Partial Public Class MapPage
     ''' </summary>
     ''' <param name="bolIncludeRelationships">Whether to include Relationship objects.</param>
     ''' <param name="includeOPCs">Whether to include the off-page connectors of the deliverables.</param>
-    Default Public Overloads ReadOnly Iterator Property AllElements(bolIncludeRelationships As Boolean, includeOPCs As Boolean) As IEnumerable(Of ElementBase)
+    Public Overloads ReadOnly Iterator Property AllElements(bolIncludeRelationships As Boolean, includeOPCs As Boolean) As IEnumerable(Of ElementBase)
         Get
             ' The result is built lazily by Yield, so each collection is read only when
             ' enumeration reaches it, and changing mdicE2EPs during enumeration throws

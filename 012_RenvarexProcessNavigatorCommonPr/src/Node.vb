@@ -184,7 +184,7 @@ Public Class Node
     ''' blnCheckLinkBack is True, the activity must also resolve its own Node to this very
     ''' instance.
     ''' </summary>
-    Default Public ReadOnly Property Activity(ByVal blnCheckLinkBack As Boolean) As Activity
+    Public ReadOnly Property Activity(ByVal blnCheckLinkBack As Boolean) As Activity
         Get
             Dim objActivity As Activity
             Dim strHyperlinkAddress As String

@@ -4,6 +4,7 @@ Imports Microsoft.Office.Interop
 
 Partial Public Class NonRenvarexShape
     Inherits ElementBase
+    Private Const c_strNonRenvarexShapeTagName As String = "NonRenvarexShape"
 
     ''' <summary>
     ''' Creates the shape under a given unique ID, with a new property set owned by this shape.

@@ -5,6 +5,13 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 
 Partial Public Class OffPageConnector
     Inherits ElementBase
+    Private Const c_strInputOffPageConnectorTagName As String = "InputOffPageConnector"
+    Private Const c_strOutputOffPageConnectorTagName As String = "OutputOffPageConnector"
+    Private Const c_strUnknownOffPageConnectorTagName As String = "UnknownOffPageConnector"
+    Private Const c_strLabelTagName As String = "Label"
+
+    Private mobjOwnerDeliverable As Deliverable
+    Private mintType As Deliverable.trConnectedStatus
 
     'Constructor for development
     Friend Sub New(ByVal shpArg As Microsoft.Office.Interop.Visio.Shape, ByVal objParentMap As Map, ByVal objContainingMapPage As MapPage, ByVal objOwnerDeliverable As Deliverable)

@@ -2,7 +2,6 @@
 
 Imports Microsoft.Office.Interop
 
-Imports Ms = Microsoft.Office.Interop.Visio
 
 Imports Renvarex.ProcessNavigator.Common.Helper
 
@@ -27,7 +26,7 @@ Public MustInherit Class PageBase
 
 #Region "Member variables"
 
-    Private mpagSource As Ms.Page
+    Private mpagSource As Visio.Page
     Private mobjParentDocBase As DocumentBase
     Private mstrMatchingReference As String
 
@@ -71,7 +70,7 @@ Public MustInherit Class PageBase
     ''' This overload needs a live page: with Nothing, ResetDisabledWindowsCount throws
     ''' InvalidOperationException.
     ''' </summary>
-    Protected Sub New(ByRef pagArg As Ms.Page, objParentDocBase As DocumentBase)
+    Protected Sub New(ByRef pagArg As Visio.Page, objParentDocBase As DocumentBase)
         MyBase.New()
 
         mpagSource = pagArg
@@ -162,7 +161,7 @@ Public MustInherit Class PageBase
     Public Property Height() As Single
         Get
             If (Me.Source Is Nothing) Then Return (msngHeight)
-            Return CSng(Me.Source.PageSheet.Cells("PageHeight").Result(Ms.VisUnitCodes.visNoCast))
+            Return CSng(Me.Source.PageSheet.Cells("PageHeight").Result(Visio.VisUnitCodes.visNoCast))
         End Get
         Set(value As Single)
             msngHeight = value
@@ -210,7 +209,7 @@ Public MustInherit Class PageBase
             Return (mblnCacheWrite)
         End Get
         Set(ByVal blnArg As Boolean)
-            Dim appVisio As Ms.Application
+            Dim appVisio As Visio.Application
             Dim blnDeferRecalcSetting As Boolean
 
             mblnCacheWrite = blnArg
@@ -235,7 +234,7 @@ Public MustInherit Class PageBase
         End Set
     End Property
 
-    Public ReadOnly Property Source() As Ms.Page
+    Public ReadOnly Property Source() As Visio.Page
         Get
             Return mpagSource
         End Get
@@ -244,7 +243,7 @@ Public MustInherit Class PageBase
     Public Property Width() As Single
         Get
             If (Me.Source Is Nothing) Then Return (msngWidth)
-            Return CSng(Me.Source.PageSheet.Cells("PageWidth").Result(Ms.VisUnitCodes.visNoCast))
+            Return CSng(Me.Source.PageSheet.Cells("PageWidth").Result(Visio.VisUnitCodes.visNoCast))
         End Get
         Set(value As Single)
             msngWidth = value
@@ -1248,7 +1247,7 @@ Public MustInherit Class PageBase
     ''' </summary>
     Public Sub Show(Optional blnActivate As Boolean = False)
 
-        Dim appVisio As Ms.Application
+        Dim appVisio As Visio.Application
         Dim strDocumentFileName As String
 
         If (Me.Source IsNot Nothing) Then
@@ -1261,7 +1260,7 @@ Public MustInherit Class PageBase
 
     End Sub
 
-    Private Function GetAppVisio() As Ms.Application
+    Private Function GetAppVisio() As Visio.Application
 
         Return Me.Source.Application
 
@@ -1273,7 +1272,7 @@ Public MustInherit Class PageBase
 
     End Function
 
-    Private Sub DoShow(appVisio As Ms.Application, strDocumentFullName As String, Optional blnActivate As Boolean = False)
+    Private Sub DoShow(appVisio As Visio.Application, strDocumentFullName As String, Optional blnActivate As Boolean = False)
 
         ' ActivateWindow sets the page on ActiveWindow, so it runs only after FindWindow has
         ' activated this document's window.
@@ -1286,7 +1285,7 @@ Public MustInherit Class PageBase
 
     End Sub
 
-    Private Sub ActivateWindow(appVisio As Ms.Application)
+    Private Sub ActivateWindow(appVisio As Visio.Application)
 
         appVisio.ActiveWindow.PageFromName = Me.Name
 
@@ -1619,10 +1618,10 @@ Public MustInherit Class PageBase
     ''' Sets the property's Invisible cell to TRUE on every call, so the property stays hidden.
     ''' Reading the count therefore also writes to the page.
     ''' </summary>
-    Private Function GetPageDisabledWindowsCountCell() As Ms.Cell
+    Private Function GetPageDisabledWindowsCountCell() As Visio.Cell
         ' Returns the DisabledWindowsCount.Formula cell of this HTML page
-        Dim cellPageProperty As Ms.Cell
-        Dim cellInvisible As Ms.Cell
+        Dim cellPageProperty As Visio.Cell
+        Dim cellInvisible As Visio.Cell
 
         cellPageProperty = Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetOrMakeCustomProperty(Me.Source.PageSheet, "DisabledWindowsCount", True, False)
 
@@ -1656,7 +1655,7 @@ Public MustInherit Class PageBase
 #Region "Set focus on Visio API code"
 
     ' Public Routines
-    Private Sub DoSetForegroundWindow(appVisio As Ms.Application)
+    Private Sub DoSetForegroundWindow(appVisio As Visio.Application)
 
         ' A minimized window is restored first, then brought to the foreground.
         With appVisio
@@ -1672,7 +1671,7 @@ Public MustInherit Class PageBase
     End Sub
 
     ' Private Routines
-    Private Function FindWindow(appVisio As Ms.Application, strDocumentFullName As String) As Boolean
+    Private Function FindWindow(appVisio As Visio.Application, strDocumentFullName As String) As Boolean
 
         Dim shtWindow As Short
 

@@ -10,6 +10,8 @@ Imports System.Text
 Imports Renvarex.ProcessNavigator.Common.Presentation
 Public Class Relationship
     Inherits ElementBase
+    Private Const c_mstrRelationshipVersion2_3_1 As String = "2.3.1"
+    Private Const c_mstrRelationshipVersion2_4_0 As String = "2.4.0"
 
     Private mobjSourceConnectedElement As RelationshipConnection
     Private mobjTargetConnectedElement As RelationshipConnection

@@ -3,6 +3,10 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 
 Public Class Swimlane
     Inherits ElementBase
+    Private mintLayout As trSwimlaneLayout
+    Private mintLanes As Integer
+    Private mintMaximumHorizontalSwimlanes As Integer
+    Private mintMaximumVerticalSwimlanes As Integer
 
     Public Enum trSwimlaneLayout
         trHorizontal = 0

@@ -10,6 +10,34 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
 
     'E2E-Properties 
     Private mbolE2ETraversed As Boolean = False
+    ''' <summary>
+    ''' Connection point counts of an element loaded from XML, which has no shape to count them
+    ''' on.
+    ''' </summary>
+    Private mintTopConxPoints As Integer
+    Private mintBottomConxPoints As Integer
+    Private mintLeftConxPoints As Integer
+    Private mintRightConxPoints As Integer
+
+    ''' <summary>
+    ''' Written to the D cell of every connection point row that Renvarex manages.
+    ''' </summary>
+    Private Const c_mstrRenvarexConXPointDFormula As String = "=""RenvarexConXPoint"""
+
+    ''' <summary>
+    ''' Spreads the connection points of one side, or of all sides, along the shape. An element
+    ''' with no layout of its own leaves its points where they are.
+    ''' </summary>
+    Protected Overridable Sub AutoFitConnections(ByVal lngSide As ProcessNavigatorConstants.ShapeSides)
+    End Sub
+
+    ''' <summary>
+    ''' The side of the shape that connection point row lngIndex lies on. An element with no
+    ''' geometry of its own cannot tell.
+    ''' </summary>
+    Public Overridable Function GetShapeSide(ByVal lngIndex As Integer) As ProcessNavigatorConstants.ShapeSides
+        Return ProcessNavigatorConstants.ShapeSides.ssUnknown
+    End Function
 
     'Constructors
     Friend Sub New(ByVal shpArg As Visio.Shape, ByVal objContainingMapPage As MapPage)
@@ -668,6 +696,9 @@ End Class
 
 Partial Public Class ChartElement
     Inherits ShapeBase
+    Private mobjContainingPlanningChartPage As PlanningChartPage
+    Private mobjParentPlanningChart As PlanningChart
+    Private Const c_strChartElementTagName As String = "ChartElement"
 
     Friend Sub New(ByVal shpArg As Visio.Shape, ByVal objContainingPlanningChartPage As PlanningChartPage, ByVal blnEnableUpgrade As Boolean)
         MyBase.New(shpArg, objContainingPlanningChartPage)

@@ -137,12 +137,12 @@ Partial Friend Class frmActivityProperties
             ' The old behaviour was captured above, before this call replaces it; reading it
             ' afterwards would always give DrillDownToNothing and the cleanup below would never
             ' run.
-            objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownToNothing)
+            objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
 
             'This will remove the page linked to the drilldown activty which have had the drilldown to page option
             'so if option is already set to drilldown to nothing then no need to call routine
 
-            If enumDrillDownSetting <> ElementBase.enumDrillDownBehaviour.DrillDownToNothing Then
+            If enumDrillDownSetting <> ElementBase.enumDrillDownBehaviour.trDrillDownDefault Then
                 ' Cleanup runs only when switching away from a real drill down, so an activity
                 ' already set to nothing is left untouched.
                 objActivity.CleanUpDrillDown()
@@ -153,7 +153,7 @@ Partial Friend Class frmActivityProperties
             If Me.optExternal.Checked Then
 
                 ' The external target is taken from the text box as typed, relative or absolute.
-                objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownToExternal, Me.txtExternal.Text)
+                objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, Me.txtExternal.Text)
                 'Set target address
 
             ElseIf Me.optDocument.Checked Then
@@ -176,12 +176,12 @@ Partial Friend Class frmActivityProperties
                     End If
 
                     'Ensure that the drill down points to the second hyperlink
-                    objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownToDocument)
+                    objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink)
 
                 Else
 
                     'no address
-                    objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownToExternal)
+                    objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal)
 
                 End If
 

@@ -513,7 +513,7 @@ Partial Friend Class frmActivityProperties
             ' InvalidCastException. A True value switches DrillDownBehaviour in mcolProperties to
             ' the sub-page behaviour.
             If CBool(IIf(dblValue_FollowHyperlink = String.Empty, 0, dblValue_FollowHyperlink)) Then
-                .Item("DrillDownBehaviour").Value = CType(ElementBase.enumDrillDownBehaviour.efcElementBehaviourSub, String)
+                .Item("DrillDownBehaviour").Value = CType(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink, String)
             End If
 
             'Step the progress bar
@@ -536,10 +536,10 @@ Partial Friend Class frmActivityProperties
 
         With g_ActivityObj
             Select Case .DrillDownBehaviour
-                Case ElementBase.enumDrillDownBehaviour.efcElementBehaviourDefault
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownDefault
                     optDefault.Checked = True
 
-                Case ElementBase.enumDrillDownBehaviour.efcElementBehaviourSub
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink
 
                     'Initialize the controls texts based on the hyperlink
                     'path and address
@@ -573,7 +573,7 @@ Partial Friend Class frmActivityProperties
                     End If
 
                 'External files are supported
-                Case ElementBase.enumDrillDownBehaviour.efcElementBehaviourExe
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownExternal
 
                     'Initialize the path
                     txtExternal.Text = .HyperlinkAddress

@@ -1,3 +1,4 @@
+Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports DevExpress.XtraVerticalGrid
@@ -340,7 +341,7 @@ Partial Friend Class frmActivityProperties
 
         Select Case g_ActivityObj.DrillDownBehaviour
             ' Only drill-down activities need the node's map file open before Node is read.
-            Case ElementBase.enumDrillDownBehaviour.DrillDown
+            Case ElementBase.enumDrillDownBehaviour.trDrillDownDefault
                 If g_ActivityObj.IsNodeFileOpen Then
                     objNode = g_ActivityObj.Node
                 Else

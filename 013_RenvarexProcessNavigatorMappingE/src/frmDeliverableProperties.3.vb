@@ -80,10 +80,10 @@ Partial Friend Class frmDeliverableProperties
 
         'Internal/External
         Select Case g_DeliverableObj.InternalStatus
-            Case Deliverable.trInternalStatus.trInternalStatus_Internal
+            Case Deliverable.trInternalStatus.trInternal
                 optInternal.Checked = True
                 optExternal.Checked = False
-            Case Deliverable.trInternalStatus.trInternalStatus_External
+            Case Deliverable.trInternalStatus.trExternal
                 optInternal.Checked = False
                 optExternal.Checked = True
         End Select
@@ -286,9 +286,9 @@ Partial Friend Class frmDeliverableProperties
         xyzDeliverable = g_DeliverableObj
         With xyzDeliverable
             Select Case .DrillDownBehaviour
-                Case ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_Standard
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownDefault
                     optDDDefault.Checked = True
-                Case ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_HyperlinkAdvanced
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink
                     txtAddress.Text = .HyperlinkAddress
                     txtSubaddress.Text = .HyperlinkSubAddress
                     ' Hyperlinks is checked for entries before the first is read.
@@ -305,7 +305,7 @@ Partial Friend Class frmDeliverableProperties
                             chkRelative.CheckState = System.Windows.Forms.CheckState.Unchecked
                         End If
                     End If
-                Case ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_HyperlinkExternal
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownExternal
                     txtExternal.Text = .HyperlinkAddress
                     optDDExternal.Checked = True
                     optDDAdvanced.Checked = True
@@ -607,12 +607,12 @@ Partial Friend Class frmDeliverableProperties
 
         If optDDAdvanced.Checked = False Then
             'Set Standard
-            xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_Standard)
+            xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
         Else
             ' When Advanced is checked but neither External nor Document is, no drill-down
             ' behaviour is written at all.
             If optDDExternal.Checked Then
-                xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_HyperlinkExternal, txtExternal.Text)
+                xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, txtExternal.Text)
             ElseIf optDDDocument.Checked Then
                 'Make a link to the document
                 If txtAddress.Text <> "" Or txtSubaddress.Text <> "" Then
@@ -623,10 +623,10 @@ Partial Friend Class frmDeliverableProperties
                     If RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Auto Add Shadow", True) Then
                         xyzDeliverable.Shadow = True
                     End If
-                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_HyperlinkAdvanced)
+                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink)
                 Else
                     'Assume blank so set property drilldown on
-                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.DrillDownBehaviour_HyperlinkExternal)
+                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal)
                 End If
             End If
         End If

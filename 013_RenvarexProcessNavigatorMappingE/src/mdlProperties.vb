@@ -141,21 +141,21 @@ Module mdlProperties
             Dim rowEdit As RepositoryItem
 
             Select Case property_.Type
-                Case EditType.ComboBox
+                Case EditType.PickEdit
                     rowEdit = New RepositoryItemComboBox()
-                Case EditType.CheckBox
+                Case EditType.CheckEdit
                     ' A null value shows as unchecked rather than indeterminate.
                     rowEdit = New RepositoryItemCheckEdit() With {.NullStyle = DevExpress.XtraEditors.Controls.StyleIndeterminate.Unchecked}
-                Case EditType.Date
+                Case EditType.DateEdit
                     rowEdit = New RepositoryItemDateEdit()
-                Case EditType.Int
+                Case EditType.SpinEdit
                     ' Accepts whole numbers only.
                     rowEdit = New RepositoryItemSpinEdit() With {.IsFloatValue = False}
-                Case EditType.Time
+                Case EditType.TimeEdit
                     rowEdit = New RepositoryItemTimeEdit()
-                Case EditType.HyperLink
+                Case EditType.HyperlinkEdit
                     rowEdit = New RepositoryItemHyperLinkEdit() With {.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.Standard}
-                Case EditType.Color
+                Case EditType.ColourEdit
                     rowEdit = New RepositoryItemColorEdit()
                 Case Else
                     rowEdit = New RepositoryItemTextEdit()
@@ -199,7 +199,7 @@ Module mdlProperties
                 ' Keeps the data type on the row as an Integer.
                 .Tag = Convert.ToInt32(property_.VisioDataType)
 
-                If property_.Type = EditType.Text Then
+                If property_.Type = EditType.TextEdit Then
                     ' A mask applies only to text rows, as a regular expression with placeholders
                     ' shown.
                     If Not String.IsNullOrEmpty(property_.Mask) Then
@@ -210,7 +210,7 @@ Module mdlProperties
                             .EditMask = property_.Mask
                         End With
                     End If
-                ElseIf property_.Type = EditType.ComboBox Then
+                ElseIf property_.Type = EditType.PickEdit Then
                     CType(vgridRow.Properties.RowEdit, RepositoryItemComboBox).Items.AddRange(property_.Values)
                 End If
 
@@ -511,8 +511,8 @@ Module mdlProperties
         With g_SwimlaneObj
             Select Case .Layout
                 ' The limit depends on the layout, and other layouts leave the form's default.
-                Case Swimlane.trSwimlaneLayout.trSwimlaneHorizontal : frmProperties.MaxSwimlanes = .MaximumHorizontalSwimlanes
-                Case Swimlane.trSwimlaneLayout.trSwimlaneVertical : frmProperties.MaxSwimlanes = .MaximumVerticalSwimlanes
+                Case Swimlane.trSwimlaneLayout.trHorizontal : frmProperties.MaxSwimlanes = .MaximumHorizontalSwimlanes
+                Case Swimlane.trSwimlaneLayout.trVertical : frmProperties.MaxSwimlanes = .MaximumVerticalSwimlanes
             End Select
         End With
         frmProperties.Swimlane = g_SwimlaneObj

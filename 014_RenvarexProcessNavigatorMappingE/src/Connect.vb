@@ -5,7 +5,6 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
 Imports visio = Microsoft.Office.Interop.Visio
-Imports extensibility = Extensibility
 
 ''' <summary>
 ''' Visio finds the add-in by this ProgId and Guid. Changing either breaks the existing COM

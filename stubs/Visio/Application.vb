@@ -79,6 +79,18 @@ Public Class IVApplication
     Public Property UndoEnabled As Boolean = True
     Public Property LiveDynamics As Boolean = True
 
+    ''' <summary>Folders searched for stencils, templates and add-ons, separated by ";".</summary>
+    Public Property StencilPaths As String = ""
+    Public Property TemplatePaths As String = ""
+    Public Property AddonPaths As String = ""
+
+    ''' <summary>Visio runs in the caller's process here.</summary>
+    Public ReadOnly Property ProcessID As Integer
+        Get
+            Return System.Diagnostics.Process.GetCurrentProcess().Id
+        End Get
+    End Property
+
     Public ReadOnly Property IsUndoingOrRedoing As Boolean
         Get
             Return False
@@ -173,19 +185,21 @@ Public Class IVApplication
     End Sub
 
     ''' <summary>Sends an event to the sinks advised on the document's list and on the application's list.</summary>
-    Friend Sub FireEvent(ByVal code As Integer, ByVal doc As Document, ByVal subject As Object, ByVal moreInfo As Object)
-        If EventsEnabled = 0 Then Return
+    Friend Function FireEvent(ByVal code As Integer, ByVal doc As Document, ByVal subject As Object, ByVal moreInfo As Object) As Boolean
+        If EventsEnabled = 0 Then Return False
+        Dim blnCancel As Boolean = False
         mDispatchDepth += 1
         mEventInfo.Push(If(TryCast(moreInfo, String), ""))
         Try
-            If doc IsNot Nothing Then doc.mEventList.Fire(code, doc, subject, moreInfo)
-            mEventList.Fire(code, CType(Me, Application), subject, moreInfo)
+            If doc IsNot Nothing AndAlso doc.mEventList.Fire(code, doc, subject, moreInfo) Then blnCancel = True
+            If mEventList.Fire(code, CType(Me, Application), subject, moreInfo) Then blnCancel = True
         Finally
             mEventInfo.Pop()
             mDispatchDepth -= 1
         End Try
         If mDispatchDepth = 0 Then DrainMarkers()
-    End Sub
+        Return blnCancel
+    End Function
 
     Private Sub DrainMarkers()
         While mMarkers.Count > 0
@@ -194,9 +208,6 @@ Public Class IVApplication
             mEventInfo.Push(strContext)
             Try
                 mEventList.Fire(VisEventCodes.visEvtApp + VisEventCodes.visEvtMarker, CType(Me, Application), Me, strContext)
-                For Each d As Document In mDocuments.mList.ToArray()
-                    d.mEventList.Fire(VisEventCodes.visEvtApp + VisEventCodes.visEvtMarker, d, Me, strContext)
-                Next
             Finally
                 mEventInfo.Pop()
                 mDispatchDepth -= 1
@@ -210,6 +221,11 @@ Public Class IVApplication
     End Function
 
     Friend Sub OpenWindow(ByVal doc As Document)
+        ' A stencil opened while a drawing window is active is docked in that window, as Visio does.
+        If doc.Type = VisDocumentTypes.visTypeStencil AndAlso mActiveWindow IsNot Nothing AndAlso mActiveWindow.mType = VisWinTypes.visDrawing Then
+            If Not mActiveWindow.mDocked.Contains(doc) Then mActiveWindow.mDocked.Add(doc)
+            Return
+        End If
         Dim win As New Window(CType(Me, Application), doc)
         mNextWindowID += 1
         win.mID = mNextWindowID
@@ -223,6 +239,9 @@ Public Class IVApplication
     End Sub
 
     Friend Sub CloseWindowsOf(ByVal doc As Document)
+        For Each win As Window In mWindows.mList
+            win.mDocked.Remove(doc)
+        Next
         For Each win As Window In mWindows.mList.ToArray()
             If win.mDocument Is doc Then win.Close()
         Next
@@ -253,6 +272,7 @@ Public Class IVWindow
     Friend mSubType As Short = 128
     Friend mSelected As New List(Of Shape)
     Friend mZoom As Double = 1
+    Friend mDocked As New List(Of Document)
 
     Friend Sub New(ByVal app As Application, ByVal doc As Document)
         mApp = app
@@ -387,6 +407,11 @@ Public Class IVWindow
             mApp.mActiveWindow = Nothing
             If mApp.mWindows.mList.Count > 0 Then mApp.mWindows.mList(mApp.mWindows.mList.Count - 1).Activate()
         End If
+    End Sub
+
+    ''' <summary>The full names of the stencils docked in the window.</summary>
+    Public Sub DockedStencils(ByRef NameArray As String())
+        NameArray = mDocked.ConvertAll(Function(d) d.FullName).ToArray()
     End Sub
 
     Public Sub ViewFit(Optional ByVal Flags As Object = Nothing)
@@ -645,14 +670,18 @@ Public Class IVEventList
         Return ev
     End Function
 
-    Friend Sub Fire(ByVal code As Integer, ByVal source As Object, ByVal subject As Object, ByVal moreInfo As Object)
+    ''' <summary>Calls the sinks advised for the code; True when one of them answered True (a query event cancelled).</summary>
+    Friend Function Fire(ByVal code As Integer, ByVal source As Object, ByVal subject As Object, ByVal moreInfo As Object) As Boolean
         Dim intCode As Integer = code And &HFFFF
+        Dim blnCancel As Boolean = False
         For Each ev As [Event] In mList.ToArray()
             If ev.mEnabled AndAlso ev.mSink IsNot Nothing AndAlso (ev.mEventCode And &HFFFF) = intCode AndAlso mList.Contains(ev) Then
-                ev.Deliver(source, subject, moreInfo)
+                Dim objResult As Object = ev.Deliver(source, subject, moreInfo)
+                If TypeOf objResult Is Boolean AndAlso CBool(objResult) Then blnCancel = True
             End If
         Next
-    End Sub
+        Return blnCancel
+    End Function
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         Return mList.ToArray().GetEnumerator()
@@ -757,7 +786,7 @@ Public Class IVEvent
     End Sub
 
     ''' <summary>Calls the sink's VisEventProc as Visio does, on the sink's class or one of its interfaces.</summary>
-    Friend Sub Deliver(ByVal source As Object, ByVal subject As Object, ByVal moreInfo As Object)
+    Friend Function Deliver(ByVal source As Object, ByVal subject As Object, ByVal moreInfo As Object) As Object
         Dim t As Type = mSink.GetType()
         Dim mi As System.Reflection.MethodInfo = t.GetMethod("VisEventProc")
         If mi Is Nothing Then
@@ -766,15 +795,16 @@ Public Class IVEvent
                 If mi IsNot Nothing Then Exit For
             Next
         End If
-        If mi Is Nothing Then Return
+        If mi Is Nothing Then Return Nothing
         Dim args() As Object = {CInt(mEventCode), source, mID, mList.mApp.NextSeq(), subject, moreInfo}
         Try
-            mi.Invoke(mSink, args)
+            Return mi.Invoke(mSink, args)
         Catch ex As System.Reflection.TargetInvocationException
             ' Visio does not pass a sink's failure back to the code that caused the event.
             Trace.WriteLine("VisEventProc failed: " & ex.InnerException.ToString())
+            Return Nothing
         End Try
-    End Sub
+    End Function
 
 End Class
 

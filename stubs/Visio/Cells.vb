@@ -687,16 +687,16 @@ Friend NotInheritable Class CellNames
         Return Nothing
     End Function
 
-    Public Shared Function SectionOfPrefix(ByVal prefix As String) As Integer
+    Public Shared Function SectionOfPrefix(ByVal strPrefix As String) As Integer
         For Each s As Integer In New Integer() {VisSectionIndices.visSectionProp, VisSectionIndices.visSectionUser, VisSectionIndices.visSectionHyperlink,
                                                  VisSectionIndices.visSectionAction, VisSectionIndices.visSectionLayer, VisSectionIndices.visSectionConnectionPts,
                                                  VisSectionIndices.visSectionScratch, VisSectionIndices.visSectionCharacter, VisSectionIndices.visSectionParagraph,
                                                  VisSectionIndices.visSectionTextField, VisSectionIndices.visSectionControls, VisSectionIndices.visSectionTab}
-            If String.Equals(Prefix(s), prefix, StringComparison.OrdinalIgnoreCase) Then Return s
+            If String.Equals(Prefix(s), strPrefix, StringComparison.OrdinalIgnoreCase) Then Return s
         Next
-        If prefix.StartsWith("Geometry", StringComparison.OrdinalIgnoreCase) Then
+        If strPrefix.StartsWith("Geometry", StringComparison.OrdinalIgnoreCase) Then
             Dim n As Integer
-            If Integer.TryParse(prefix.Substring(8), n) AndAlso n > 0 Then Return VisSectionIndices.visSectionFirstComponent + n - 1
+            If Integer.TryParse(strPrefix.Substring(8), n) AndAlso n > 0 Then Return VisSectionIndices.visSectionFirstComponent + n - 1
         End If
         Return -1
     End Function
@@ -787,6 +787,16 @@ Friend NotInheritable Class CellNames
         End If
         Dim parts() As String = name.Split("."c)
         If parts.Length < 2 Then Return False
+        ' Object-section cells this stand-in has no name for are written "Object.row.column".
+        If parts.Length = 3 AndAlso String.Equals(parts(0), "Object", StringComparison.OrdinalIgnoreCase) Then
+            Dim intR, intC As Integer
+            If Integer.TryParse(parts(1), intR) AndAlso Integer.TryParse(parts(2), intC) Then
+                section = VisSectionIndices.visSectionObject
+                row = intR
+                column = CShort(intC)
+                Return True
+            End If
+        End If
         section = SectionOfPrefix(parts(0))
         If section < 0 Then Return False
         If IsNamedSection(section) OrElse (section = VisSectionIndices.visSectionConnectionPts AndAlso parts.Length = 3) Then

@@ -23,6 +23,7 @@ Public Class IVDocument
     Friend mTimeSaved As Date
     Friend mProperties As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Friend mClosed As Boolean
+    Friend mTemplate As String = ""
 
     Friend Sub New(ByVal app As Application)
         mApp = app
@@ -149,6 +150,13 @@ Public Class IVDocument
     End Property
 
     Public Property AutoRecover As Boolean
+
+    ''' <summary>The template the document was made from ("" when none).</summary>
+    Public ReadOnly Property Template As String
+        Get
+            Return mTemplate
+        End Get
+    End Property
 
     ''' <summary>No VBA project here.</summary>
     Public ReadOnly Property VBProject As Object
@@ -420,6 +428,7 @@ Public Class IVDocuments
             End If
             doc = New Document(mApp)
             VisioFile.Load(doc, ResolvePath(FileName))
+            doc.mTemplate = ResolvePath(FileName)
             If doc.mPages.mList.Count = 0 Then doc.Pages.Add()
         End If
         mUntitled += 1
@@ -503,7 +512,8 @@ Public Class IVPage
         mShapes = New Shapes(CType(Me, Page), Nothing)
         mSheet = New Shape(CType(Me, Page), Nothing, doc)
         mSheet.mType = VisShapeTypes.visTypePage
-        mLayers = New Layers(CType(Me, Page))
+        mSheet.mShapes = mShapes
+        mLayers = New Layers(mSheet)
     End Sub
 
     Public ReadOnly Property Application As Application
@@ -611,6 +621,17 @@ Public Class IVPage
         End Set
     End Property
 
+    Public ReadOnly Property BackPageAsObj As Page
+        Get
+            Return mBackPage
+        End Get
+    End Property
+
+    ''' <summary>Writes the page as a picture (SVG, or PNG/JPEG/GIF/BMP by the extension): a box and the text of each shape.</summary>
+    Public Sub Export(ByVal FileName As String)
+        PageExport.Write(CType(Me, Page), FileName)
+    End Sub
+
     Public Function Drop(ByVal ObjectToDrop As Object, ByVal xPos As Double, ByVal yPos As Double) As Shape
         Return mShapes.DropInto(ObjectToDrop, xPos, yPos)
     End Function
@@ -669,6 +690,11 @@ Public Class IVPage
     End Function
 
     Public Sub Delete(ByVal fRenumberPages As Short)
+        ' A sink answering True to the query cancels the deletion, as in Visio.
+        If mDoc.mApp.FireEvent(VisEventCodes.visEvtCodeQueryCancelPageDel, mDoc, Me, Nothing) Then
+            mDoc.mApp.FireEvent(VisEventCodes.visEvtCodeCancelPageDel, mDoc, Me, Nothing)
+            Return
+        End If
         mDoc.mApp.FireEvent(VisEventCodes.visEvtDel + VisEventCodes.visEvtPage, mDoc, Me, Nothing)
         mDoc.mPages.mList.Remove(CType(Me, Page))
         For Each p As Page In mDoc.mPages.mList
@@ -815,6 +841,7 @@ Public Class IVMaster
         mShapes = New Shapes(Nothing, CType(Me, Master))
         mSheet = New Shape(Nothing, CType(Me, Master), doc)
         mSheet.mType = VisShapeTypes.visTypePage
+        mSheet.mShapes = mShapes
     End Sub
 
     Public ReadOnly Property Application As Application
@@ -846,8 +873,8 @@ Public Class IVMaster
             Return mName
         End Get
         Set(ByVal value As String)
+            If mNameU.Length = 0 OrElse mNameU = mName Then mNameU = If(value, "")
             mName = If(value, "")
-            If mNameU.Length = 0 Then mNameU = mName
             mDoc.mSaved = False
         End Set
     End Property
@@ -934,6 +961,12 @@ Public Class IVMaster
     Public ReadOnly Property Connects As Connects
         Get
             Return New Connects(New List(Of Connect)(mConnects))
+        End Get
+    End Property
+
+    Public ReadOnly Property Layers As Layers
+        Get
+            Return New Layers(mSheet)
         End Get
     End Property
 
@@ -1040,6 +1073,10 @@ Public Class IVMasters
         Return m
     End Function
 
+    Public Function AddEx(ByVal Type As Integer) As Master
+        Return Add()
+    End Function
+
     Friend Function NewMaster() As Master
         Dim m As New Master(mDoc)
         mDoc.mNextMasterID += 1
@@ -1102,14 +1139,14 @@ Public Class Masters
     End Sub
 End Class
 
-''' <summary>A layer of a page: a row of the page sheet's Layers section.</summary>
+''' <summary>A layer of a page or master: a row of its sheet's Layers section.</summary>
 Public Class IVLayer
 
-    Friend mPage As Page
+    Friend mSheet As Shape
     Friend mRow As Row
 
-    Friend Sub New(ByVal page As Page, ByVal row As Row)
-        mPage = page
+    Friend Sub New(ByVal sheet As Shape, ByVal row As Row)
+        mSheet = sheet
         mRow = row
     End Sub
 
@@ -1139,13 +1176,25 @@ Public Class IVLayer
 
     Public ReadOnly Property Page As Page
         Get
-            Return mPage
+            Return mSheet.mPage
+        End Get
+    End Property
+
+    Public ReadOnly Property Master As Master
+        Get
+            Return mSheet.mMaster
+        End Get
+    End Property
+
+    Public ReadOnly Property Document As Document
+        Get
+            Return mSheet.mDoc
         End Get
     End Property
 
     Public ReadOnly Property Application As Application
         Get
-            Return mPage.Application
+            Return mSheet.mApp
         End Get
     End Property
 
@@ -1169,32 +1218,32 @@ Public Class IVLayer
 
     Public Sub Delete(ByVal fDeleteShapes As Short)
         Dim strName As String = Name
-        For Each shp As Shape In mPage.PageSheet.AllShapes()
+        For Each shp As Shape In mSheet.AllShapesOfOwner()
             shp.mLayers.Remove(strName)
         Next
-        mPage.PageSheet.DeleteRow(VisSectionIndices.visSectionLayer, mRow.Index)
+        mSheet.DeleteRow(VisSectionIndices.visSectionLayer, mRow.Index)
     End Sub
 
 End Class
 
 Public Class Layer
     Inherits IVLayer
-    Friend Sub New(ByVal page As Page, ByVal row As Row)
-        MyBase.New(page, row)
+    Friend Sub New(ByVal sheet As Shape, ByVal row As Row)
+        MyBase.New(sheet, row)
     End Sub
 End Class
 
 Public Class IVLayers
     Implements IEnumerable
 
-    Friend mPage As Page
+    Friend mSheet As Shape
 
-    Friend Sub New(ByVal page As Page)
-        mPage = page
+    Friend Sub New(ByVal sheet As Shape)
+        mSheet = sheet
     End Sub
 
     Private Function Rows() As List(Of Row)
-        Dim s As Section = mPage.PageSheet.GetSection(VisSectionIndices.visSectionLayer, False)
+        Dim s As Section = mSheet.GetSection(VisSectionIndices.visSectionLayer, False)
         If s Is Nothing Then Return New List(Of Row)
         Return s.mRows
     End Function
@@ -1209,42 +1258,40 @@ Public Class IVLayers
         Get
             If TypeOf NameOrIndex Is String Then
                 For Each r As Row In Rows()
-                    Dim lyr As New Layer(mPage, r)
+                    Dim lyr As New Layer(mSheet, r)
                     If String.Equals(lyr.Name, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase) Then Return lyr
                 Next
                 Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
             End If
-            Return New Layer(mPage, Rows()(Convert.ToInt32(NameOrIndex) - 1))
+            Return New Layer(mSheet, Rows()(Convert.ToInt32(NameOrIndex) - 1))
         End Get
     End Property
 
     ''' <summary>Adds a layer (or gives the one of that name).</summary>
     Public Function Add(ByVal LayerName As String) As Layer
         For Each r As Row In Rows()
-            Dim lyr As New Layer(mPage, r)
+            Dim lyr As New Layer(mSheet, r)
             If String.Equals(lyr.Name, LayerName, StringComparison.OrdinalIgnoreCase) Then Return lyr
         Next
-        Dim sheet As Shape = mPage.PageSheet
-        Dim intRow As Short = sheet.InsertRow(VisSectionIndices.visSectionLayer, -1, "", 0)
-        Dim rNew As Row = sheet.GetSection(VisSectionIndices.visSectionLayer, False).mRows(intRow)
-        rNew.mName = LayerName
+        Dim intRow As Short = mSheet.InsertRow(VisSectionIndices.visSectionLayer, -1, "", 0)
+        Dim rNew As Row = mSheet.GetSection(VisSectionIndices.visSectionLayer, False).mRows(intRow)
         rNew.GetCell(VisCellIndices.visLayerName).mFormula = """" & LayerName.Replace("""", """""") & """"
         rNew.GetCell(VisCellIndices.visLayerVisible).mFormula = "1"
         rNew.GetCell(VisCellIndices.visLayerPrint).mFormula = "1"
         rNew.GetCell(VisCellIndices.visLayerLock).mFormula = "0"
-        Return New Layer(mPage, rNew)
+        Return New Layer(mSheet, rNew)
     End Function
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return Rows().ConvertAll(Function(r) New Layer(mPage, r)).GetEnumerator()
+        Return Rows().ConvertAll(Function(r) New Layer(mSheet, r)).GetEnumerator()
     End Function
 
 End Class
 
 Public Class Layers
     Inherits IVLayers
-    Friend Sub New(ByVal page As Page)
-        MyBase.New(page)
+    Friend Sub New(ByVal sheet As Shape)
+        MyBase.New(sheet)
     End Sub
 End Class
 

@@ -95,8 +95,8 @@ Public Class IVShape
             Return mName
         End Get
         Set(ByVal value As String)
+            If mNameU.Length = 0 OrElse mNameU = mName Then mNameU = If(value, "")
             mName = If(value, "")
-            If mNameU.Length = 0 Then mNameU = mName
             MarkDirty()
         End Set
     End Property
@@ -291,6 +291,16 @@ Public Class IVShape
             Dim s As Section = GetSection(Section, False)
             If s Is Nothing Then Return 0
             Return CShort(s.mRows.Count)
+        End Get
+    End Property
+
+    Public ReadOnly Property GeometryCount As Short
+        Get
+            Dim n As Short = 0
+            For Each k As Integer In mSections.Keys
+                If k >= VisSectionIndices.visSectionFirstComponent AndAlso k <= VisSectionIndices.visSectionLastComponent Then n += 1S
+            Next
+            Return n
         End Get
     End Property
 
@@ -507,9 +517,9 @@ Public Class IVShape
 
     Public ReadOnly Property Layer(ByVal Index As Short) As Layer
         Get
-            Dim lyrs As Layers = If(mPage IsNot Nothing, mPage.Layers, Nothing)
-            If lyrs Is Nothing Then Return Nothing
-            Return lyrs.Item(mLayers(Index - 1))
+            Dim sheet As Shape = If(mPage IsNot Nothing, mPage.PageSheet, mMaster?.PageSheet)
+            If sheet Is Nothing Then Return Nothing
+            Return New Layers(sheet).Item(mLayers(Index - 1))
         End Get
     End Property
 
@@ -578,6 +588,13 @@ Public Class IVShape
         End If
         MarkDirty()
     End Sub
+
+    ''' <summary>Puts the shape into a new group of its own and returns the group.</summary>
+    Public Function Group() As Shape
+        Dim sel As New Selection(mPage)
+        sel.mShapes.Add(CType(Me, Shape))
+        Return sel.Group()
+    End Function
 
     ''' <summary>Moves the group's shapes up to its container and deletes the group.</summary>
     Public Sub Ungroup()
@@ -662,6 +679,13 @@ Public Class IVShape
             Next
         Next
     End Sub
+
+    ''' <summary>Every shape of the page or master whose sheet this is.</summary>
+    Friend Function AllShapesOfOwner() As IEnumerable(Of Shape)
+        If mPage IsNot Nothing Then Return mPage.PageSheet.AllShapes()
+        If mMaster IsNot Nothing Then Return mMaster.PageSheet.AllShapes()
+        Return AllShapes()
+    End Function
 
     ''' <summary>This shape and every shape inside it, depth first.</summary>
     Friend Iterator Function AllShapes() As IEnumerable(Of Shape)
@@ -1004,7 +1028,7 @@ Public Class IVConnects
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal Index As Short) As Connect
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As Connect
         Get
             Return mList(Index - 1)
         End Get

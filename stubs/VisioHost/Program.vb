@@ -11,7 +11,8 @@
 '   stencil:<file>          open a stencil beside the drawing
 '   drop:<master>,<x>,<y>   drop a master of the drawing or an open stencil on the active page
 '   select:<shape>          select a shape of the active page (by name)
-'   connect:<from>,<to>     connect two shapes of the active page with a connector
+'   connect:<from>,<to>[,<connector master>]
+'                           glue a connector (default master "Dynamic connector") from one shape to another
 '   dblclick:<shape>        double-click a shape (runs its EventDblClick formula)
 '   save | saveas:<file>    save the drawing
 Option Explicit On
@@ -79,6 +80,8 @@ Module Program
         End If
 
         Application.EnableVisualStyles()
+        ' An installed Visio has its drawing type registered (Visio 2013 here).
+        If Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".vsd") Is Nothing Then Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
         mappVisio = New Visio.Application
 
         ' Visio connects its COM add-ins as it starts, then asks for their ribbon.
@@ -154,10 +157,11 @@ Module Program
                 Console.WriteLine("  selected " & strArgs(0))
 
             Case "connect"
-                With mappVisio.ActivePage.Shapes
-                    .Item(strArgs(0)).AutoConnect(.Item(strArgs(1)), Visio.VisAutoConnectDir.visAutoConnectDirNone)
-                End With
-                Console.WriteLine("  connected " & strArgs(0) & " to " & strArgs(1))
+                ' As with Visio's connector tool: a connector is dropped and its ends glued to the two shapes.
+                Dim shpConnector As Visio.Shape = mappVisio.ActivePage.Drop(FindMaster(If(strArgs.Length > 2, strArgs(2), "Dynamic connector")), 0, 0)
+                shpConnector.Cells("BeginX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(0)), 0.5, 0.5)
+                shpConnector.Cells("EndX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(1)), 0.5, 0.5)
+                Console.WriteLine("  connected " & strArgs(0) & " to " & strArgs(1) & " with " & shpConnector.Name)
 
             Case "dblclick"
                 DoubleClick(mappVisio.ActivePage.Shapes.Item(strArgs(0)))
@@ -167,7 +171,7 @@ Module Program
                 Console.WriteLine("  saved " & mappVisio.ActiveDocument.FullName)
 
             Case "saveas"
-                mappVisio.ActiveDocument.SaveAs(System.IO.Path.GetFullPath(strArgs(0)))
+                mappVisio.ActiveDocument.SaveAsEx(System.IO.Path.GetFullPath(strArgs(0)), 0)
                 Console.WriteLine("  saved as " & mappVisio.ActiveDocument.FullName)
 
             Case Else

@@ -9,7 +9,7 @@ Namespace VisioInterface
       MyBase.New(Nothing, FileAccess.Read)
     End Sub
 
-    Public Overrides Function GetMasterProperties() As Dictionary(Of Integer, [Property]())
+    Public Overrides Function GetMasterProperties() As Dictionary(Of Integer, Renvarex.DataAccess.VisioFileInterface.Property())
       Throw New NotSupportedException
     End Function
 

@@ -25,7 +25,12 @@ Public Class Cell
             row = _worksheet.Sheet.CreateRow(_row)
         End If
         Dim cell As ICell = row.GetCell(_column)
-        If cell Is Nothing AndAlso create Then cell = row.CreateCell(_column)
+        If cell Is Nothing AndAlso create Then
+            cell = row.CreateCell(_column)
+            ' A new cell takes its column's style, as one typed into the sheet does.
+            Dim columnStyle As ICellStyle = _worksheet.Sheet.GetColumnStyle(_column)
+            If columnStyle IsNot Nothing Then cell.CellStyle = columnStyle
+        End If
         Return cell
     End Function
 

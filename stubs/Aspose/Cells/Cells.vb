@@ -98,6 +98,38 @@ Public Class Cells
         If rowIndex < lastRow Then sheet.ShiftRows(rowIndex + 1, lastRow, -1)
     End Sub
 
+    ''' <summary>Deletes the column at that index; the columns to its right move left one.</summary>
+    Public Sub DeleteColumn(columnIndex As Integer)
+        Dim sheet As ISheet = _worksheet.Sheet
+        Dim lastColumn As Integer = Worksheet.MaxColumnOf(sheet)
+        For Each row As IRow In Worksheet.RowsOf(sheet).ToList()
+            Dim removed As ICell = row.GetCell(columnIndex)
+            If removed IsNot Nothing Then row.RemoveCell(removed)
+            For column As Integer = columnIndex + 1 To row.LastCellNum - 1
+                Dim source As ICell = row.GetCell(column)
+                If source Is Nothing Then Continue For
+                Dim target As ICell = row.CreateCell(column - 1)
+                target.CellStyle = source.CellStyle
+                Select Case source.CellType
+                    Case CellType.String : target.SetCellValue(source.StringCellValue)
+                    Case CellType.Numeric : target.SetCellValue(source.NumericCellValue)
+                    Case CellType.Boolean : target.SetCellValue(source.BooleanCellValue)
+                    Case CellType.Formula : target.SetCellFormula(source.CellFormula)
+                End Select
+                If source.Hyperlink IsNot Nothing Then
+                    Dim link As IHyperlink = _worksheet.Workbook.Book.GetCreationHelper().CreateHyperlink(source.Hyperlink.Type)
+                    link.Address = source.Hyperlink.Address
+                    target.Hyperlink = link
+                End If
+                row.RemoveCell(source)
+            Next
+        Next
+        For column As Integer = columnIndex To lastColumn - 1
+            sheet.SetColumnWidth(column, sheet.GetColumnWidth(column + 1))
+            sheet.SetColumnHidden(column, sheet.IsColumnHidden(column + 1))
+        Next
+    End Sub
+
     ''' <summary>Empties the cells of the area and keeps their formatting.</summary>
     Public Sub ClearContents(startRow As Integer, startColumn As Integer, endRow As Integer, endColumn As Integer)
         For rowIndex As Integer = startRow To endRow

@@ -11,7 +11,6 @@ Public Class Diagram
 
     Private ReadOnly _application As V.Application
     Friend ReadOnly Document As V.Document
-    Private ReadOnly _folder As String
     Private ReadOnly _pages As New PageCollection
     Private ReadOnly _solutionXMLs As New SolutionXMLCollection
     Private ReadOnly _documentProps As New DocumentProps
@@ -22,13 +21,16 @@ Public Class Diagram
     Public Sub New(stream As Stream)
         Dim buffer As New MemoryStream()
         stream.CopyTo(buffer)
-        _folder = Path.Combine(Path.GetTempPath(), "Aspose.Diagram." & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(_folder)
-        Dim fileName As String = Path.Combine(_folder, "Drawing" & ExtensionOf(buffer.ToArray()))
+        Dim folder As String = TemporaryFolder()
+        Dim fileName As String = Path.Combine(folder, "Drawing" & ExtensionOf(buffer.ToArray()))
         File.WriteAllBytes(fileName, buffer.ToArray())
         _application = New V.Application()
         _application.Visible = False
-        Document = _application.Documents.OpenEx(fileName, CShort(V.VisOpenSaveArgs.visOpenHidden Or V.VisOpenSaveArgs.visOpenNoWorkspace))
+        Try
+            Document = _application.Documents.OpenEx(fileName, CShort(V.VisOpenSaveArgs.visOpenHidden Or V.VisOpenSaveArgs.visOpenNoWorkspace))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
         _documentProps.TimeSaved = Document.TimeSaved
         For Each page As V.Page In Document.Pages
             _pages.Items.Add(New Page(Me, page))
@@ -37,6 +39,13 @@ Public Class Diagram
             _solutionXMLs.Items.Add(SolutionXML.FromElement(Document.SolutionXMLElement(Document.SolutionXMLElementName(index))))
         Next
     End Sub
+
+    ' The Visio stand-in opens and saves files by name, so the drawing passes through a folder of its own.
+    Private Shared Function TemporaryFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "Aspose.Diagram." & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
 
     ' The drawing's file type, from the package's main content type or, for XML, .vdx.
     Private Shared Function ExtensionOf(bytes As Byte()) As String
@@ -83,9 +92,15 @@ Public Class Diagram
 
     Public Sub Save(stream As Stream, format As SaveFileFormat)
         WriteBack()
-        Dim target As String = Path.Combine(_folder, "Saved" & Extension(format))
-        Document.SaveAs(target)
-        Dim bytes As Byte() = File.ReadAllBytes(target)
+        Dim folder As String = TemporaryFolder()
+        Dim bytes As Byte()
+        Try
+            Dim target As String = Path.Combine(folder, "Drawing" & Extension(format))
+            Document.SaveAs(target)
+            bytes = File.ReadAllBytes(target)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
         stream.Write(bytes, 0, bytes.Length)
         _documentProps.TimeSaved = Document.TimeSaved
     End Sub

@@ -1,13 +1,13 @@
 Namespace Diagram.Interfaces
 ''' <summary>
-''' A shape hyperlink: the address and sub-address it leads to, its description and extra
-''' information, and whether it opens in a new window (-1 or 0).
+''' A hyperlink as the publishing code rewrites it: the address and sub-address it leads to, its
+''' description and extra information. Shape hyperlinks of either engine and the process model's
+''' own hyperlinks implement it.
 ''' </summary>
 Public Interface IHyperlink
     Property Address As String
     Property Description As String
     Property SubAddress As String
     Property ExtraInfo As String
-    ReadOnly Property NewWindow As Short
 End Interface
 End Namespace

@@ -13,7 +13,7 @@ Public MustInherit Class Hyperlink
     ''' <summary>
     ''' The Aspose implementation returns -1 or 0 here.
     ''' </summary>
-    Public MustOverride ReadOnly Property NewWindow As Short Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.NewWindow
+    Public MustOverride ReadOnly Property NewWindow As Short
 
 End Class
 End Namespace

@@ -1,0 +1,106 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports System.Xml
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Xunit
+
+' Part 001: start-up and its licence gate, the map list, the logging switches, and the jobs of
+' issue 12 through the classes as frmMain and clsTaskManager call them (behind the licence check).
+<Collection("AnalystEdition")>
+Public Class AnalystEditionTests
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx001_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mFolder)
+    End Sub
+
+    <Fact>
+    Public Sub MainWithNoLicenceShowsTheWindowThenTheActivationDialogAndEnds()
+        Dim blnDialogSeen As Boolean = False
+        Dim blnMainShown As Boolean = False
+        Dim tmrCloser As New Timer With {.Interval = 200}
+        AddHandler tmrCloser.Tick, Sub()
+                                       For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If frm.GetType().Name = "frmActivation" Then
+                                               blnMainShown = mdlMain.gfrmMainMDI IsNot Nothing AndAlso mdlMain.gfrmMainMDI.Visible
+                                               blnDialogSeen = True
+                                               frm.Close()
+                                           End If
+                                       Next
+                                   End Sub
+        tmrCloser.Start()
+        Try
+            mdlMain.Main()
+        Finally
+            tmrCloser.Stop()
+            If mdlMain.gfrmMainMDI IsNot Nothing Then mdlMain.gfrmMainMDI.Dispose()
+            mdlMain.gfrmMainMDI = Nothing
+        End Try
+        Assert.True(blnDialogSeen)
+        Assert.True(blnMainShown)
+    End Sub
+
+    <Fact>
+    Public Sub InitialiseFormListsBothMapsOfTheMultiMapRoot()
+        File.WriteAllText(Path.Combine(mFolder, "Order to Cash.vsdx"), "")
+        Directory.CreateDirectory(Path.Combine(mFolder, "Finance"))
+        File.WriteAllText(Path.Combine(mFolder, "Finance", "Close the Books.vsdx"), "")
+        ProcessNavigatorSupport.MultiMapRoot(True) = mFolder
+        mdlMain.gfrmMainMDI = New frmMain
+        Try
+            mdlMain.gfrmMainMDI.InitialiseForm()
+            Dim colNames As List(Of String) = mdlMain.gfrmMainMDI.lvwMaps.Items.Cast(Of ListViewItem).Select(Function(lvi) lvi.SubItems(1).Text).ToList()
+            Assert.Equal(2, colNames.Count)
+            Assert.Contains(colNames, Function(n) n.StartsWith("Order to Cash"))
+            Assert.Contains(colNames, Function(n) n.StartsWith("Close the Books"))
+        Finally
+            mdlMain.gfrmMainMDI.Dispose()
+            mdlMain.gfrmMainMDI = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheProgressLogSwitchWritesTheProgressLog()
+        ' A run without a display is the non-interactive run: /TaskSet: runs there as the scheduled
+        ' runs do, and /P: sends the progress window to the file.
+        Dim strLog As String = Path.Combine(mFolder, "progress.log")
+        Dim strTasks As String = Path.Combine(mFolder, "Tasks.xml")
+        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Nightly""><Task Type=""LOADALLMAPS""/></TaskSet></TaskSets></ProcessNavigator>")
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" /P:""{1}"" /TaskSet:Nightly /TaskFile:""{2}""", GetType(frmMain).Assembly.Location, strLog, strTasks))
+        psi.UseShellExecute = False
+        psi.EnvironmentVariables.Remove("DISPLAY")
+        psi.EnvironmentVariables("HOME") = mFolder
+        Using prc As Process = Process.Start(psi)
+            Assert.True(prc.WaitForExit(120000))
+        End Using
+        Assert.True(File.Exists(strLog))
+        Assert.Contains("Nightly", File.ReadAllText(strLog))
+    End Sub
+
+    <Fact>
+    Public Sub ExportToProjectWritesATaskPerActivityLinkedToItsPredecessor()
+        Dim strSource As String = Path.Combine(mFolder, "hierarchy.xml")
+        Dim strTarget As String = Path.Combine(mFolder, "project.xml")
+        File.WriteAllText(strSource,
+            "<ProcessNavigatorXml><TopLevelActivities>" &
+            "<Activity><ID>1</ID><Name>Sell</Name><Children>" &
+            "<Activity><ID>2</ID><Name>Take Order</Name><Children/><Predecessors/><UniqueID>A2</UniqueID></Activity>" &
+            "<Activity><ID>3</ID><Name>Ship Goods</Name><Children/><Predecessors><UniqueID>A2</UniqueID></Predecessors><UniqueID>A3</UniqueID></Activity>" &
+            "</Children><Predecessors/><UniqueID>A1</UniqueID></Activity>" &
+            "</TopLevelActivities></ProcessNavigatorXml>")
+
+        clsExportToProject.ExportToProject(strSource, strTarget)
+
+        Dim xmlProject As New XmlDocument
+        xmlProject.Load(strTarget)
+        Dim nsm As New XmlNamespaceManager(xmlProject.NameTable)
+        nsm.AddNamespace("p", "http://schemas.microsoft.com/project")
+        Dim colTasks As XmlNodeList = xmlProject.SelectNodes("/p:Project/p:Tasks/p:Task", nsm)
+        Assert.Equal({"Sell", "Take Order", "Ship Goods"}, colTasks.Cast(Of XmlNode).Select(Function(t) t.SelectSingleNode("p:Name", nsm).InnerText).ToArray())
+        Assert.Equal("2", colTasks(2).SelectSingleNode("p:OutlineLevel", nsm).InnerText)
+        Assert.Equal("2", colTasks(2).SelectSingleNode("p:PredecessorLink/p:PredecessorUID", nsm).InnerText)
+    End Sub
+
+End Class
