@@ -544,15 +544,6 @@ Public Class Hyperlink : Implements IHyperlink
 		End Set
 	End Property
 
-	''' <summary>
-	''' The publishing code reads NewWindow in Visio's Short form.
-	''' </summary>
-	Private ReadOnly Property IHyperlink_NewWindow As Short Implements IHyperlink.NewWindow
-		Get
-			Return CShort(NewWindow)
-		End Get
-	End Property
-
        Public Property Name As System.String
            Get
                If Source Is Nothing Then

@@ -724,6 +724,8 @@ Friend NotInheritable Class CellNames
                 Return New String() {"IndFirst", "IndLeft", "IndRight", "SpLine", "SpBefore", "SpAfter", "HorzAlign", "Bullet", "BulletStr", "BulletFont", "", "BulletFontSize", "TextPosAfterBullet", "Flags"}
             Case VisSectionIndices.visSectionTextField
                 Return New String() {"Value", "", "Format", "Type", "UICat", "UICod", "UIFmt", "Calendar"}
+            Case VisSectionIndices.visSectionControls
+                Return New String() {"X", "Y", "XDyn", "YDyn", "XCon", "YCon", "CanGlue", "", "Tip"}
         End Select
         If section >= VisSectionIndices.visSectionFirstComponent AndAlso section <= VisSectionIndices.visSectionLastComponent Then
             If row = 0 Then Return New String() {"NoFill", "NoLine", "NoShow", "NoSnap", "Path", "NoQuickDrag"}
@@ -799,6 +801,15 @@ Friend NotInheritable Class CellNames
         End If
         section = SectionOfPrefix(parts(0))
         If section < 0 Then Return False
+        ' The legacy names of Action cells: "Actions.C3" is row 3's Checked cell (A Action, B Menu, C Checked, D Disabled).
+        If section = VisSectionIndices.visSectionAction AndAlso parts.Length = 2 Then
+            Dim mLegacy As Match = Regex.Match(parts(1), "^([A-D])(\d+)$")
+            If mLegacy.Success Then
+                row = Integer.Parse(mLegacy.Groups(2).Value) - 1
+                column = CShort(Array.IndexOf(New String() {"B", "", "", "A", "C", "D"}, mLegacy.Groups(1).Value))
+                Return True
+            End If
+        End If
         If IsNamedSection(section) OrElse (section = VisSectionIndices.visSectionConnectionPts AndAlso parts.Length = 3) Then
             rowName = parts(1)
             row = -1
