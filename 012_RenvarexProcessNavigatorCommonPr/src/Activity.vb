@@ -214,7 +214,7 @@ Public Class Activity
 
         If Not mencIDEFControls.Contains(strGUID) Then
             'Add the shape to the local collection
-            mencIDEFControls.Add(Key:=strGUID, Value:=strGUID)
+            mencIDEFControls.Add(strGUID, strGUID)
         End If
 
     End Sub
@@ -226,7 +226,7 @@ Public Class Activity
 
         If Not mencIDEFMechanisms.Contains(strGUID) Then
             'Add the shape to the local collection
-            mencIDEFMechanisms.Add(Key:=strGUID, Value:=strGUID)
+            mencIDEFMechanisms.Add(strGUID, strGUID)
 
         End If
 
@@ -238,7 +238,7 @@ Public Class Activity
         'object as Value
         If Not mencIDEFInputs.Contains(strGUID) Then
             'Add the shape to the local collection
-            mencIDEFInputs.Add(Key:=strGUID, Value:=strGUID)
+            mencIDEFInputs.Add(strGUID, strGUID)
         End If
 
     End Sub
@@ -250,7 +250,7 @@ Public Class Activity
 
         If Not mencInputActivities.Contains(strGUID) Then
             'Add the shape to the local collection
-            mencInputActivities.Add(Key:=strGUID, Value:=strGUID)
+            mencInputActivities.Add(strGUID, strGUID)
 
         End If
 
@@ -263,7 +263,7 @@ Public Class Activity
 
         If Not mencOutputActivities.Contains(strGUID) Then
             'Add the shape to the local collection
-            mencOutputActivities.Add(Key:=strGUID, Value:=strGUID)
+            mencOutputActivities.Add(strGUID, strGUID)
 
         End If
 
@@ -276,7 +276,7 @@ Public Class Activity
         Try
             ' A repeated GUID raises ArgumentException and is ignored; any other exception is
             ' rethrown.
-            mencOutputs.Add(Key:=strGUID, Value:=strGUID)
+            mencOutputs.Add(strGUID, strGUID)
         Catch ex As ArgumentException
             'Already on the list of Outputs
         Catch x As Exception
@@ -461,8 +461,8 @@ Public Class Activity
             objConnect = objFromConnects.Item(intLoop)
             ' When direction is Nothing, both nullable comparisons yield Nothing and the If treats
             ' that as False. No connector is then removed, and only the deselect below runs.
-            If (direction = ConnectionDirection.Output AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom9)) _
-                        OrElse (direction = ConnectionDirection.Input AndAlso objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom12)) Then
+            If (direction = ConnectionDirection.Output AndAlso objConnect.FromPart = CInt(Visio.VisFromParts.visBegin)) _
+                        OrElse (direction = ConnectionDirection.Input AndAlso objConnect.FromPart = CInt(Visio.VisFromParts.visEnd)) Then
                 ' For a glue to a connection point, ToPart is 100 plus the row index, so
                 ' subtracting 100 gives the row GetShapeSide expects; for example, ToPart 103 is
                 ' row 3. ShapeNone skips the side test and accepts any side.
@@ -1200,9 +1200,9 @@ ExitDrillDownSub:
             'If we are looking for inputs, ensure that this is an input connection
             'If we are looking for outputs, ensure that this is an output connection
             If (direction = ConnectionDirection.Input AndAlso _
-                objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom12)) _
+                objConnect.FromPart = CInt(Visio.VisFromParts.visEnd)) _
                     OrElse (direction = ConnectionDirection.Output AndAlso _
-            objConnect.FromPart = CInt(VisConnectShapeElementCodes.visFrom9)) Then
+            objConnect.FromPart = CInt(Visio.VisFromParts.visBegin)) Then
                 If shapeSide = ShapeSides.ssAll OrElse Me.GetShapeSide(objConnect.ToPart - 100) = shapeSide Then
 
                     'Get the parent shape of the Connect object
@@ -1225,7 +1225,7 @@ ExitDrillDownSub:
                             If String.Compare(strDeliverableGUID, Me.UniqueID) <> 0 Then
                                 If Not enc.Contains(strDeliverableGUID) Then
                                     'Add the GUID to the collection
-                                    enc.Add(Key:=strDeliverableGUID, Value:=strDeliverableGUID)
+                                    enc.Add(strDeliverableGUID, strDeliverableGUID)
                                 End If
                             End If
                         End If
@@ -2524,7 +2524,7 @@ ExitDrillDownSub:
         Get
             Dim objDeliverable As Deliverable
             Dim objConnect As Activity
-            Dim proStringBuilder As New Text.StringBuilder
+            Dim proStringBuilder As New System.Text.StringBuilder
             Dim strMatchingReference As String = Me.MatchingReference
             ' The fallback MR value is the HTML-encoded map path, "#" and the UniqueID, e.g.
             ' "C:\Maps\Top.vdx#{GUID}".
@@ -2798,7 +2798,7 @@ ExitDrillDownSub:
 
     Friend Overrides ReadOnly Property SolutionXMLReferenceID2() As String
         Get
-            Dim proStringBuilder As New Text.StringBuilder
+            Dim proStringBuilder As New System.Text.StringBuilder
 
             proStringBuilder.Append(GetXMLElementWithAttributes(c_strActivityIDTagName, Me.UniqueID(), "MR", Me.UniqueID()))
 
@@ -2973,7 +2973,7 @@ ExitDrillDownSub:
                     ' decoded before being used as keys.
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencIDEFControls.Add(Key:=strGUID, Value:=strGUID)
+                    mencIDEFControls.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -2998,7 +2998,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencIDEFInputs.Add(Key:=strGUID, Value:=strGUID)
+                    mencIDEFInputs.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -3023,7 +3023,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencIDEFMechanisms.Add(Key:=strGUID, Value:=strGUID)
+                    mencIDEFMechanisms.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -3048,7 +3048,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencInputActivities.Add(Key:=strGUID, Value:=strGUID)
+                    mencInputActivities.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -3073,7 +3073,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencOutputActivities.Add(Key:=strGUID, Value:=strGUID)
+                    mencOutputActivities.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -3098,7 +3098,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencOutputs.Add(Key:=strGUID, Value:=strGUID)
+                    mencOutputs.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -3123,7 +3123,7 @@ ExitDrillDownSub:
 
                     strGUID = HTMLDecodeString(xmlnodeChild.InnerText)
 
-                    mencRSI.Add(Key:=strGUID, Value:=strGUID)
+                    mencRSI.Add(strGUID, strGUID)
 
                 End If
             Next
@@ -4189,7 +4189,7 @@ ExitDrillDownSub:
         colFromConnects = shpActivateObject.FromConnects
         For intCount = 1 To colFromConnects.Count
             ' Only input connectors (visFrom12) count, as in InitialiseConnectionCollection.
-            If colFromConnects.Item(intCount).FromPart = VisConnectShapeElementCodes.visFrom12 Then
+            If colFromConnects.Item(intCount).FromPart = Visio.VisFromParts.visEnd Then
                 If Me.GetShapeSide(colFromConnects.Item(intCount).ToPart - 100) = lngSide Then
                     For enumCount = 1 To colFromConnects.Item(intCount).FromSheet.Connects.Count
                         'Make sure that the shape is a Deliverable
@@ -4363,7 +4363,7 @@ ExitDrillDownSub:
             ' generated activity loses its style but is still created.
             objNewActivity = objGeneratedMapPage.CreateActivity(Me.Name, Me.Style, dictPosition.X, dictPosition.Y)
         Catch ex As ActivityMasterNotFoundException
-            objNewActivity = objGeneratedMapPage.CreateActivity(Me.Name, dictPosition.X, dictPosition.Y)
+            objNewActivity = objGeneratedMapPage.CreateActivity(Me.Name, CDbl(dictPosition.X), CDbl(dictPosition.Y))
         End Try
 
         'Output the base object's data to the objNewActivity object

@@ -241,7 +241,7 @@ Public Class DataManager
                 ' An empty value clears the cell's contents rather than writing an empty
                 ' string. The cell's formatting is kept.
                 If objValue.Length > 0 Then
-                    Dim objStyle As Style = objCell.GetStyle
+                    Dim objStyle As Aspose.Cells.Style = objCell.GetStyle
                     Try
                         'Do the conditions below as otherwise the default horizontal alignment coming from Visio text sets numbers to left alignment.
                         Select Case objManagedProperty.PropertyVisioType
@@ -436,7 +436,7 @@ Public Class DataManager
                         End If
                     End If
                     If bolOK Then
-                        gProcessModel.EventProgress.RaiseProgressBegin("Synchronise", gProcessModel.Shapes.Count, MessageStatus.trLow, True)
+                        gProcessModel.EventProgress.RaiseProgressBegin("Synchronise", gProcessModel.AllElements.Count, MessageStatus.trLow, True)
                         SynchroniseRows()
                         gProcessModel.EventProgress.RaiseProgressEnd("Completed Synchronise", MessageStatus.trLow)
                         ' The last-sync sheets are rebuilt only after all rows are
@@ -670,9 +670,9 @@ Public Class DataManager
                     ' A row is removed when its shape is no longer in the model or no longer
                     ' passes the include filters. Only the current sheet is pruned; the
                     ' last-sync sheet is rebuilt from it afterwards.
-                    If Not gProcessModel.Shapes(False, False).Contains(strGlobalID) Then bolDeleteRow = True
+                    If Not gProcessModel.AllElements(False, False).Contains(strGlobalID) Then bolDeleteRow = True
                     If Not bolDeleteRow Then
-                        If Not ShapeMeetsIncludeConditions(gProcessModel.Shapes(False, False).Item(strGlobalID), colE2EDeliverablesCache) Then bolDeleteRow = True
+                        If Not ShapeMeetsIncludeConditions(gProcessModel.AllElements(False, False).Item(strGlobalID), colE2EDeliverablesCache) Then bolDeleteRow = True
                     End If
                     If bolDeleteRow Then
                         objDMManagedObject.CurrentWorksheet.Cells.DeleteRow(iCounter)
@@ -692,7 +692,7 @@ Public Class DataManager
 
             Case 1
                 'Seabed Only
-                If Not objElement.OnSeabed Then
+                If Not objElement.OnSeabed(False) Then
                     ShapeMeetsIncludeConditions = False
                 End If
             Case 2
@@ -904,7 +904,7 @@ Public Class DataManager
         ' back without reopening the file, because the workbook is already set.
         SettingsWrite()
         If Synchronise() And bolWithOpen Then
-            Process.Start(FullPathAndFileName)
+            System.Diagnostics.Process.Start(FullPathAndFileName)
         End If
 
     End Sub
@@ -1208,7 +1208,7 @@ Public Class DataManager
             ' its header is written.
             If objVisioType = enumVisioDataTypes.trDate Then
                 Dim iNewStyle As Integer = mobjDataManagerWorkbook.Styles.Add
-                Dim objNewStyle As Style = mobjDataManagerWorkbook.Styles(iNewStyle)
+                Dim objNewStyle As Aspose.Cells.Style = mobjDataManagerWorkbook.Styles(iNewStyle)
                 objNewStyle.Number = 15
                 Dim objStyleFlag As New StyleFlag
                 objStyleFlag.HorizontalAlignment = True

@@ -269,9 +269,9 @@ Partial Public Class Deliverable
                     If MatchingReference Is Nothing Then
                         ' Each property is given the same MR value as the deliverable's own
                         ' elements.
-                        objStringBuilder.Append(objProperty.SolutionXML(HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
+                        objStringBuilder.Append(objProperty.SolutionXML2(HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                     Else
-                        objStringBuilder.Append(objProperty.SolutionXML(MatchingReference))
+                        objStringBuilder.Append(objProperty.SolutionXML2(MatchingReference))
                     End If
                 Next
                 objStringBuilder.Append(GetXMLElementClose(c_strPropertiesTagName))

@@ -1,4 +1,6 @@
 Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorSupport
+Imports Renvarex.ProcessNavigator.Common.Helper.VisioSupport
 Imports Microsoft.Office.Interop
 
 Partial Public Class Deliverable

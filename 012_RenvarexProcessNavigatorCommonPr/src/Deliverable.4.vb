@@ -16,11 +16,11 @@ Partial Public Class Deliverable
                                       ByVal strHyperlinkAddress As String, _
                                       ByVal strHyperlinkSubAddress As String)
         ' Save culture info
-        Dim objCI As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
+        Dim objCI As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
         ' Get the list separator
-        Dim objTI As Globalization.TextInfo = objCI.TextInfo
+        Dim objTI As System.Globalization.TextInfo = objCI.TextInfo
         ' NumberFormatInfo object
-        Dim objNFI As Globalization.NumberFormatInfo = objCI.NumberFormat
+        Dim objNFI As System.Globalization.NumberFormatInfo = objCI.NumberFormat
         ' TEMP off-page connector shape
         Dim objOffPageShape As Visio.Shape
         ' Off-page connector custom property name

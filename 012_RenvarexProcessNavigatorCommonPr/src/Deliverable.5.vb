@@ -193,7 +193,7 @@ Partial Public Class Deliverable
                 .Properties.Item("CrossLibraryLink", True).Value = CStr(False)
                 ' The property is created as False and typed Boolean before the fill formula below
                 ' reads Prop.CrossLibraryLink.
-                .Properties.Item("CrossLibraryLink").VisioDataType = c_visPropTypeBoolean
+                .Properties.Item("CrossLibraryLink").VisioDataType = ProcessNavigatorConstants.enumVisioDataTypes.trBool
             End With
 
             Dim lngMainFillColour As Integer = 0

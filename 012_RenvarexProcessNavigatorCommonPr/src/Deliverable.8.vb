@@ -166,7 +166,7 @@ Partial Public Class Deliverable
     ''' and a failure on that second attempt is not caught. Format is copied before the overload
     ''' that takes the copy runs.
     ''' </summary>
-    Friend Sub OutputTo(ByVal objGeneratedMapPage As MapPage)
+    Friend Overloads Sub OutputTo(ByVal objGeneratedMapPage As MapPage)
         Dim dropPosition As System.Drawing.Point = objGeneratedMapPage.NextDropPosition
         Dim objDeliverableCopy As Deliverable
 

@@ -773,7 +773,7 @@ Partial Public Class Deliverable
                 ' With no Source shape on an embedded map, the getter returns the enum's zero
                 ' value.
                 If Source IsNot Nothing Then
-                    With GetOrMakeCustomProperty(Source, c_mstrInternalCellName, True, False)
+                    With GetOrMakeCustomProperty(Source, ProcessNavigatorConstants.c_strInternalPropertyCell, True, False)
                         If .ResultInt(VisUnitCodes.visNoCast, 0) Then
                             InternalStatus = trInternalStatus.trInternal
                         Else
@@ -797,7 +797,7 @@ Partial Public Class Deliverable
                 ' Values other than trInternal and trExternal leave strValue empty, so nothing is
                 ' written.
                 If strValue <> "" Then
-                    celInternal = GetOrMakeCustomProperty(Source, c_mstrInternalCellName, True, False)
+                    celInternal = GetOrMakeCustomProperty(Source, ProcessNavigatorConstants.c_strInternalPropertyCell, True, False)
                     SetFormula(celInternal, strValue, False)
                 End If
             End If

@@ -8,6 +8,7 @@ Imports Diag = Microsoft.Office.Interop.Visio
 Imports Visio = Microsoft.Office.Interop.Visio
 
 Public Class E2EDiagram : Inherits DocumentBase
+    Private Const c_strE2EDiagramTagName As String = SolutionXmlFileInterface.PN_DOCUMENT_TYPE_E2EDIAGRAM
 
 
     Friend Sub New(ByRef docObj As Diag.Document, ByVal blnEnableUpgrade As Boolean)

@@ -141,7 +141,7 @@ Public Class E2EP
     Public Function StartPoints() As ObjectModel.Collection(Of ElementBase)
         StartPoints = New ObjectModel.Collection(Of ElementBase)
 
-        For Each objPossibleStart As ElementBase In gProcessModel(False, False)
+        For Each objPossibleStart As ElementBase In gProcessModel.AllElements(False, False)
 
             ' Must have E2EPID property
             If objPossibleStart.Properties.Contains("E2EPID") = True Then
@@ -164,7 +164,7 @@ Public Class E2EP
     Public Function EndPoints() As ObjectModel.Collection(Of ElementBase)
         EndPoints = New ObjectModel.Collection(Of ElementBase)
 
-        For Each objPossibleEnd As ElementBase In gProcessModel(False, False)
+        For Each objPossibleEnd As ElementBase In gProcessModel.AllElements(False, False)
 
             ' Must have E2EPID property
             If objPossibleEnd.Properties.Contains("E2EPID") = True Then
@@ -296,9 +296,9 @@ Public Class E2EP
                 '   Form control cells before others
                 For Each prpThis As [Property] In Me.Properties
                     If Me.MatchingReference(Nothing, Nothing) IsNot Nothing Then
-                        strbDataStorageXML.Append(prpThis.Attributes(Me.MatchingReference(Nothing, Nothing)))
+                        strbDataStorageXML.Append(prpThis.SolutionXML2(Me.MatchingReference(Nothing, Nothing)))
                     Else
-                        strbDataStorageXML.Append(prpThis.Attributes(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & UniqueID))
+                        strbDataStorageXML.Append(prpThis.SolutionXML2(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & UniqueID))
                     End If
                 Next
                 '  </Properties>

@@ -120,6 +120,8 @@ Partial Public MustInherit Class ElementBase
     ''' Nothing means the default matching reference is rebuilt on the next read.
     ''' </summary>
     Protected mstrMatchingReference As String
+    Private mObjParentMap As Map
+    Private mobjContainingMapPage As MapPage
 
 #End Region
 

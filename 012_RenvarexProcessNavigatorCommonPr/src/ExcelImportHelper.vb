@@ -1085,7 +1085,7 @@ Public Class ExcelImportHelper
     enumRtnValue = GetShapeTypeFromTypeString(strMasterString)
 
     ' Check if we have one of our known types
-    For Each objElement As ElementBase In gProcessModel(False, False)
+    For Each objElement As ElementBase In gProcessModel.AllElements(False, False)
 
       If objElement.Style = strMasterString Then
         ' A model element whose Style equals the master exactly overrides the name-based guess.

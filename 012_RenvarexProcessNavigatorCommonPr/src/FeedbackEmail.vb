@@ -209,9 +209,9 @@ Public Class FeedbackEmail
                 End If
                 For Each objProperty As ProcessObjects.Property In Me.Properties
                     If Me.MatchingReference IsNot Nothing Then
-                        mSB.Append(objProperty.SolutionXML(Me.MatchingReference))
+                        mSB.Append(objProperty.SolutionXML2(Me.MatchingReference))
                     Else
-                        mSB.Append(objProperty.SolutionXML(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
+                        mSB.Append(objProperty.SolutionXML2(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                     End If
                 Next
                 mSB.Append(GetXMLElementClose(c_strPropertiesTagName))
@@ -256,7 +256,7 @@ Public Class FeedbackEmail
         Catch ex As ProcessObjects.FeedbackEmailMasterNotFoundException
             ' When the master for this style cannot be found, the copy is created without a style
             ' rather than failing.
-            objNewFeedbackEmail = objGeneratedMapPage.CreateFeedbackEmail(Me.Name, pntDropPosition.X, pntDropPosition.Y)
+            objNewFeedbackEmail = objGeneratedMapPage.CreateFeedbackEmail(Me.Name, CDbl(pntDropPosition.X), CDbl(pntDropPosition.Y))
         End Try
         ' The base class copies the remaining element data onto the new shape.
         MyBase.OutputTo(objNewFeedbackEmail)

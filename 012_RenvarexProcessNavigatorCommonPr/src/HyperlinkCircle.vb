@@ -239,7 +239,7 @@ Public Class HyperlinkCircle
             ' default master instead, without the style.
             objNewHyperlinkCircle = objGeneratedMapPage.CreateHyperlinkCircle(Name, Style, ptNextDropPosition.X, ptNextDropPosition.Y)
         Catch oExcept As HyperlinkCircleMasterNotFoundException
-            objNewHyperlinkCircle = objGeneratedMapPage.CreateHyperlinkCircle(Name, ptNextDropPosition.X, ptNextDropPosition.Y)
+            objNewHyperlinkCircle = objGeneratedMapPage.CreateHyperlinkCircle(Name, CDbl(ptNextDropPosition.X), CDbl(ptNextDropPosition.Y))
         End Try
 
         MyBase.OutputTo(objNewHyperlinkCircle)

@@ -34,6 +34,22 @@ Public Class Map
     ''' "Off" unless the map XML or a display-properties action sets it.
     ''' </summary>
     Private mDisplayProperties As String = "Off"
+    ''' <summary>
+    ''' Tag names of the map's solution XML. Version, NoVbaSupported and UndergoingApproval are
+    ''' also read back by the file interface of part 009.
+    ''' </summary>
+    Private Const c_strMapTagName As String = SolutionXmlFileInterface.PN_DOCUMENT_TYPE_MAP
+    Private Const c_strMapPagesTagName As String = "MapPages"
+    Private Const c_strDisplayPropertiesTagName As String = "DisplayProperties"
+    Private Const c_strMatchingReferenceTagName As String = "MatchingReference"
+    Private Const c_strTimeSavedTagName As String = "TimeSaved"
+    Private Const c_strNoVbaSupportTagName As String = "NoVbaSupported"
+    Private Const c_strUndergoingApprovalTagName As String = "UndergoingApproval"
+
+    ''' <summary>
+    ''' The catalogue an E2E map is written for; empty writes the diagram on its own.
+    ''' </summary>
+    Private m_strCatalogueFullPathAndFileName As String = ""
 
 #Region "Public Properties"
 
@@ -237,7 +253,7 @@ Public Class Map
 
             For Each elmElement As ElementBase In AllElements
                 For Each prpProperty As [Property] In elmElement.Properties
-                    strXML.Append(prpProperty.XML(elmElement.MatchingReference))
+                    strXML.Append(prpProperty.SolutionXML2(elmElement.MatchingReference))
                 Next prpProperty
             Next elmElement
 
@@ -396,7 +412,7 @@ Public Class Map
                                                    ByVal includeOPCs As Boolean) As IEnumerable(Of ElementBase)
         Get
             Return MapPages.AsEnumerable(Of MapPage).SelectMany(Function(mp)
-                                                                    Return mp(bolIncludeRelationships, includeOPCs)
+                                                                    Return mp.AllElements(bolIncludeRelationships, includeOPCs)
                                                                 End Function)
         End Get
     End Property
@@ -2369,7 +2385,7 @@ Public Class Map
     Private Sub ProcessMEClearOffPageConnectorsLoadTimeAction(ByVal clearOffPageConnectors As ClearOffPageConnectorsLTPItem)
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Clearing old Off-Page Connectors", MessageStatus.trMedium)
-        ClearOffPageConnectors()
+        Me.ClearOffPageConnectors()
 
     End Sub
 

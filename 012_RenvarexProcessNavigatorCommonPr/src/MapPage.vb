@@ -19,6 +19,58 @@ Imports VisioPage = Microsoft.Office.Interop.Visio.Page
 Partial Public Class MapPage
     Inherits PageBase
     Public Delegate Sub ProgressDoneEventHandler(ByRef bolCancelled As Boolean)
+#Region "Member variables"
+    Private Const APPROVAL_LOCK_MASTER As String = VisioSupport.c_strApprovalLock
+    Private Const c_mstrMetaTagEnd As String = """>"
+
+    ''' <summary>
+    ''' Tag names of the page's solution XML; MapPage(XmlNode) reads back each child by these.
+    ''' </summary>
+    Private Const c_strMapPageTagName As String = "MapPage"
+    Private Const c_strActivitiesTagName As String = "Activities"
+    Private Const c_strDeliverablesTagName As String = "Deliverables"
+    Private Const c_strE2EPsTagName As String = "E2EPs"
+    Private Const c_strFeedbackEmailsTagName As String = "FeedbackEmails"
+    Private Const c_strFlexilanesTagName As String = "Flexilanes"
+    Private Const c_strHyperlinkCirclesTagName As String = "HyperlinkCircles"
+    Private Const c_strNonRenvarexShapesTagName As String = "NonRenvarexShapes"
+    Private Const c_strRelationshipsTagName As String = "Relationships"
+    Private Const c_strUnknownShapePlaceholdersTagName As String = "UnknownShapePlaceholders"
+    Private Const c_strIDTagName As String = "ID"
+    Private Const c_strMatchingReferenceName As String = "MatchingReference"
+    Private Const c_strHTMLFileTagName As String = "HTMLFile"
+
+    Private mobjParentMap As Map
+    Private mpagSource As Visio.Page
+    Private mstrUniqueID As String
+
+    Private mcolActivities As Collection
+    Private mcolDeliverables As Collection
+    Private mdicE2EPs As Dictionary(Of String, E2EP)
+    Private mcolFlexilanes As Collection
+    Private mcolHyperlinkCircles As Collection
+    Private mcolFeedbackEmails As Collection
+    Private mcolRelationships As Relationships
+    Private mcolUnknownShapePlaceholders As Collection
+    Private mcolNonRenvarexShapes As Collection
+    Private mcolComponentErrors As Collection
+
+    Private mobjNode As Node
+    Private mobjSwimlane As Swimlane
+    Private mobjLinksPage As LinksPage
+    Private mobjApprovalLock As ApprovalLock
+
+    ''' <summary>
+    ''' The number of Renvarex elements added to the page.
+    ''' </summary>
+    Private mlngElementCount As Integer
+    ''' <summary>
+    ''' Shape IDs by unique ID, to find shapes that share one unique ID (pasted copies).
+    ''' </summary>
+    Private mencDuplicateUniqueIDCheck As Encyclopaedia
+    Private mbolExcludeTreeFromSolutionXML As Boolean
+    Private m_Random As Random
+#End Region
 
     Public Event ProgressDone As ProgressDoneEventHandler
 
@@ -1063,7 +1115,7 @@ Partial Public Class MapPage
         ' The registry value defaults to True when missing. By default, then, a page holds one
         ' feedback email, and a second request throws FeedbackEmailAlreadyExistsException.
         ' OutputTo reports that exception as progress rather than as a failure.
-        If CBool(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", c_gstrOneFeedbackEmail, True)) Then
+        If CBool(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", ProcessNavigatorConstants.c_gstrOneFeedbackEmail, True)) Then
             If FeedbackEmails.Count > 0 Then
                 bolOK = False
                 Throw New FeedbackEmailAlreadyExistsException

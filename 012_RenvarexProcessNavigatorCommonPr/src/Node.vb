@@ -1633,7 +1633,7 @@ Public Class Node
     Public Property BackButtonHyperlinkAddress() As String
         Get
             Dim shpButton As Shape
-            Dim hprHyperlink As Hyperlink
+            Dim hprHyperlink As Visio.Hyperlink
             Dim strHyperlinkAddress As String = Nothing
 
             If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
@@ -1680,7 +1680,7 @@ Public Class Node
             Dim bolFound As Boolean = True
             Dim strHyperlinkSubAddress As String = Nothing
             Dim shpBackButton As Shape
-            Dim hprHyperlink As Hyperlink
+            Dim hprHyperlink As Visio.Hyperlink
 
             If Me.ParentMap.SourceType = ProcessNavigatorConstants.enumObjMode.trVisio Then
                 shpBackButton = Me.BackButton

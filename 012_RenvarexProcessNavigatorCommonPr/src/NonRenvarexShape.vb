@@ -149,9 +149,9 @@ Partial Public Class NonRenvarexShape
                         ' tied back to this shape when read.
                         For Each gp As [Property] In Me.Properties
                             If Not MatchingReference() Is Nothing Then
-                                .Append(gp.SolutionXML(MatchingReference()))
+                                .Append(gp.SolutionXML2(MatchingReference()))
                             Else
-                                .Append(gp.SolutionXML(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
+                                .Append(gp.SolutionXML2(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                             End If
                         Next
                         .Append(GetXMLElementClose(c_strPropertiesTagName))

@@ -195,9 +195,9 @@ Partial Public Class OffPageConnector
                 End If
                 For Each gp As [Property] In Me.Properties
                     If Not MatchingReference() Is Nothing Then
-                        sbXML.Append(gp.SolutionXML(MatchingReference()))
+                        sbXML.Append(gp.SolutionXML2(MatchingReference()))
                     Else
-                        sbXML.Append(gp.SolutionXML(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
+                        sbXML.Append(gp.SolutionXML2(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                     End If
                 Next
                 sbXML.Append(GetXMLElementClose(c_strPropertiesTagName))

@@ -234,6 +234,24 @@ Public MustInherit Class PageBase
         End Set
     End Property
 
+    ''' <summary>
+    ''' Queues the formula of a custom property cell (shape ID, row and cell of the Prop section)
+    ''' for the one SetFormulas call made when PropertiesCacheWrite is set False.
+    ''' </summary>
+    Friend Sub AddPropertiesCacheEntry(ByVal intShapeID As Integer, ByVal intRow As Integer, ByVal intCell As Integer, ByVal strFormula As String)
+        If mashtCacheCellRefs Is Nothing Then
+            mashtCacheCellRefs = New ArrayList
+            mastrCacheFormulas = New ArrayList
+        End If
+        mashtCacheCellRefs.Add(CShort(intShapeID))
+        mashtCacheCellRefs.Add(CShort(Visio.VisSectionIndices.visSectionProp))
+        mashtCacheCellRefs.Add(CShort(intRow))
+        mashtCacheCellRefs.Add(CShort(intCell))
+        mastrCacheFormulas.Add(strFormula)
+        mintItemCount += 1
+    End Sub
+
+
     Public ReadOnly Property Source() As Visio.Page
         Get
             Return mpagSource
@@ -2065,7 +2083,7 @@ Public MustInherit Class PageBase
                 ' share a stem. strMultiMapRoot is ByVal, so this does not carry over to the
                 ' caller or to the next hyperlink.
                 If blnMultiMapRootIsUNC OrElse
-                    (i = FileSupport.enumPathType.trPhysicalUNCPath OrElse i = FileSupport.enumPathType.trMappedUNCPath) Then
+                    (i = FileSupport.enumPathType.trUNCPath) Then
                     strMultiMapRoot = FileSupport.GetEquivalentUNCPath(strMultiMapRoot)
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("9 Multi Map Root: " & strMultiMapRoot, ProcessNavigatorConstants.MessageStatus.trLow)
                     strProcAddressFullPath = FileSupport.GetEquivalentUNCPath(strProcAddressFullPath)

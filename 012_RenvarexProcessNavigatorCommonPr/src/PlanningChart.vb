@@ -12,6 +12,8 @@ Imports Microsoft.Office.Interop.Visio
 
 Public Class PlanningChart
     Inherits DocumentBase
+    Private Const c_strPlanningChartTagName As String = SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PLANNINGCHART
+    Private Const c_strPlanningChartPagesTagName As String = "PlanningChartPages"
 
 #Region " New "
 
@@ -103,7 +105,7 @@ Public Class PlanningChart
             strbuilder.Append(GetXMLElementOpen(c_strPlanningChartTagName))
             strbuilder.Append(GetXMLElementOpen(c_strPlanningChartPagesTagName))
             For Each objMapPage In Me.PlanningChartPages
-                strbuilder.Append(objMapPage.SolutionXML(intSolutionXMLSaveType))
+                strbuilder.Append(objMapPage.SolutionXML2(intSolutionXMLSaveType))
             Next
             strbuilder.Append(GetXMLElementClose(c_strPlanningChartPagesTagName))
 

@@ -4,6 +4,7 @@ Imports System.Web.HttpUtility
 Imports Renvarex.DataAccess.VisioFileInterface
 Public Class ProcessHierarchy
     Inherits DocumentBase
+    Private mstrVersion As String
 
 #Region "Constructors"
     ''' <summary>

@@ -1,6 +1,8 @@
 Imports Renvarex.DataAccess.VisioFileInterface.VisioFileInterface
 Imports Renvarex.ProcessNavigator.Common.Helper.RegistryInterface
 Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.Helper.FileSupport
+Imports Renvarex.ProcessNavigator.Common.Helper.VisioSupport
 Imports Renvarex.DataAccess.Entities.Diagram
 Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
 ''' <summary>
@@ -9,6 +11,8 @@ Imports Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants
 ''' </summary>
 Public Class ProcessHierarchyPage
     Inherits PageBase
+    Private Const c_strProcessHierarchyPageTagName As String = "ProcessHierarchyPage"
+    Private Const c_strProcessesTagName As String = "Processes"
 
     Private mobjProcessHierarchy As ProcessHierarchy
     Private mcolProcesses As Collection
@@ -217,7 +221,7 @@ Public Class ProcessHierarchyPage
             SetDoubleClickActionGotoPage(objNewProcess.Source)
             ' Relative shortcut addresses are resolved against the activity's map folder rather
             ' than this hierarchy's folder, so the link still points to the same file from here.
-            If lngActivityBehaviour = AssemblyConstants.enumDrillDownBehaviour.trShortcutToParentDrillDown Then
+            If lngActivityBehaviour = ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink Then
                 strShortcutAddress = objActivity.HyperlinkAddress
                 If IsRelativePath(strShortcutAddress) Then
                     strShortcutAddress = GetFullPathFromRelative(strShortcutAddress, objActivity.ParentMap.Path)
@@ -269,7 +273,7 @@ Public Class ProcessHierarchyPage
 
     End Sub
 
-    Friend ReadOnly Property SolutionXML(ByVal intSolutionXMLSaveType As enumSolutionXMLSaveType) As String
+    Friend ReadOnly Property SolutionXML2(ByVal intSolutionXMLSaveType As enumSolutionXMLSaveType) As String
         Get
             Dim objProcess As Process
             Dim objRegistry As New RegistryInterface
@@ -294,7 +298,7 @@ Public Class ProcessHierarchyPage
             Else
                 objStringBuilder.Append(GetXMLElementOpen(c_strProcessesTagName))
                 For Each objProcess In mcolProcesses
-                    objStringBuilder.Append(objProcess.SolutionXML(intSolutionXMLSaveType))
+                    objStringBuilder.Append(objProcess.SolutionXML2(intSolutionXMLSaveType))
                 Next
                 objStringBuilder.Append(GetXMLElementClose(c_strProcessesTagName))
             End If

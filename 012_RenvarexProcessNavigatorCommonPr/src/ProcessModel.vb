@@ -1551,7 +1551,7 @@ Public Class ProcessModel : Implements System.IDisposable
         End If
 
         'Identify running Visio processes prior to invoking limited automation
-        Dim visioProcesses As Process() = Process.GetProcessesByName("VISIO")
+        Dim visioProcesses As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("VISIO")
 
         Dim ctr As Short = vaoCreateGIO()
         If ctr = -1 Then

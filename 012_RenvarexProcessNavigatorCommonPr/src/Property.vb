@@ -365,7 +365,7 @@ Public Class [Property]
 	''' Every element carries an MR attribute of "&lt;ID&gt;#&lt;lower-case name&gt;", e.g. ID "A1"
 	''' with name "Cost" gives "A1#cost".
 	''' </summary>
-	Friend ReadOnly Property SolutionXML2(ByVal strUniqueID As String) As String
+	Default Friend ReadOnly Property SolutionXML2(ByVal strUniqueID As String) As String
 		Get
 			Dim objStringBuilder As New System.Text.StringBuilder
 			objStringBuilder.Append(GetXMLElementOpenWithAttributes(c_strPropertyTagName, c_strNameTagName, strUniqueID & "#" & Name.ToLower))

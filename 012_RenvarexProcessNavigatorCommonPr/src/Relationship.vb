@@ -375,9 +375,9 @@ Public Class Relationship
 
                 For Each objProperty As [Property] In Properties
                     If MatchingReference IsNot Nothing Then
-                        strbXML.Append(objProperty.Item(MatchingReference))
+                        strbXML.Append(objProperty.SolutionXML2(MatchingReference))
                     Else
-                        strbXML.Append(objProperty.Item(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
+                        strbXML.Append(objProperty.SolutionXML2(HTMLEncodeString(Me.ParentMap.FullPathAndFileName) & "#" & Me.UniqueID))
                     End If
                 Next
                 strbXML.Append(GetXMLElementClose(c_strPropertiesTagName))

@@ -384,7 +384,7 @@ Public Class UnknownShapePlaceholder
     ''' recreates each incoming and outgoing link whose other element can be found on that page by
     ''' its GeneratedUniqueID. Links to elements not found there are skipped.
     ''' </summary>
-    Friend Sub OutputTo(ByVal objGeneratedMapPage As MapPage)
+    Friend Overloads Sub OutputTo(ByVal objGeneratedMapPage As MapPage)
         Dim objNewUnknownShapePlaceholder As UnknownShapePlaceholder
         Dim colConnectedElements As Collection
         Dim objOutputElement As VariableConnectionPointsElementBase
@@ -587,9 +587,9 @@ Public Class UnknownShapePlaceholder
                 ' Each property gets the same reference value that the MR attributes use.
                 For Each objCurrentProperty As [Property] In Properties
                     If MatchingReference IsNot Nothing Then
-                        strReturnString.Append(objCurrentProperty.SolutionXML(MatchingReference))
+                        strReturnString.Append(objCurrentProperty.SolutionXML2(MatchingReference))
                     Else
-                        strReturnString.Append(objCurrentProperty.SolutionXML(HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & UniqueID))
+                        strReturnString.Append(objCurrentProperty.SolutionXML2(HTMLEncodeString(ParentMap.FullPathAndFileName) & "#" & UniqueID))
                     End If
                 Next objCurrentProperty
 

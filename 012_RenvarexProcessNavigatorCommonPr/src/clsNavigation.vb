@@ -426,7 +426,7 @@ Public Class Hyperlinks
 
                 strXML.Append(GetXMLElementOpen(c_strHyperlinksTagName))
                 For Each objHlink As Hyperlink In Me
-                    strXML.Append(objHlink.SolutionXML(bolOK, intSolutionXMLSaveType))
+                    strXML.Append(objHlink.SolutionXML2(bolOK, intSolutionXMLSaveType))
                 Next
                 strXML.Append(GetXMLElementClose(c_strHyperlinksTagName))
             End If

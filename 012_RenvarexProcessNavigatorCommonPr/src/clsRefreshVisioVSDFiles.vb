@@ -90,7 +90,7 @@ Friend Class clsRefreshVisioVSDFiles
 
 							' The file is processed only when this call returns this mode.
 							' Otherwise it is skipped without a message.
-							If vaoGetObject() = VAOMode.WhichVisioVersionIsInstalled Then
+							If vaoGetObject() = visOK Then
 
 								blnVisioStarted = True
 								' Forwards the handler's messages and exceptions to progress

@@ -23,6 +23,7 @@ Partial Public Class RelationshipConnection
 	''' </summary>
 	Private mintSide As ShapeSides = ShapeSides.ssUnknown
 	Private mintPinPoint, mintNumberOfPinPoints As Integer
+	Private mobjMapPage As MapPage
 
 	Private Const c_strElementIDTagName As String = "ElementID"
 	Private Const c_strShapeTypeTagName As String = "ShapeType"

@@ -17,6 +17,19 @@ Friend Module mdlMain
 
 #Region "Module-level variables"
     Public mblncheckLTA As Boolean = True
+    ''' <summary>
+    ''' Tag names shared by the solution XML of the documents and pages. The element classes
+    ''' declare their own in ElementBase.
+    ''' </summary>
+    Friend Const c_strVersionTagName As String = "Version"
+    Friend Const c_strProcessHierarchyTagName As String = Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PROCESSHIERARCHY
+    Friend Const c_strProcessHierarchyPagesTagName As String = "ProcessHierarchyPages"
+    Friend Const c_strNameTagName As String = "Name"
+    Friend Const c_strUniqueIDTagName As String = "UniqueID"
+    Friend Const c_strHeightTagName As String = "Height"
+    Friend Const c_strWidthTagName As String = "Width"
+    Friend Const c_strHTMLURLTagName As String = "HTMLURL"
+    Friend Const c_strIsBackgroundTagName As String = "IsBackground"
 
 #End Region 'Module-level variables
 
@@ -42,6 +55,24 @@ Friend Module mdlMain
         End Set
     End Property
 #Region "Functions and procedures"
+    ''' <summary>
+    ''' The document type named by the first element of a file's solution XML.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Friend Function PNDocumentType(ByVal objSolutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface) As ProcessNavigatorConstants.enumPNDocumentType
+        Select Case objSolutionXmlFileInterface.PNDocumentTypeString
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_MAP
+                Return ProcessNavigatorConstants.enumPNDocumentType.trMap
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PROCESSHIERARCHY
+                Return ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PLANNINGCHART
+                Return ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_E2EDIAGRAM
+                Return ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
+            Case Else
+                Return ProcessNavigatorConstants.enumPNDocumentType.trUnknown
+        End Select
+    End Function
     Public Sub SortArray(ByRef vArray As Object, ByVal lngLower As Integer, ByVal lngUpper As Integer)
 
         Dim lngFirst As Integer

@@ -122,7 +122,7 @@ Errhand:
         If t.Join(5 * 1000) Then
           Return Thread.VolatileRead(objectChecked)
         Else
-          For Each p As Process In System.Diagnostics.Process.GetProcessesByName("Visio")
+          For Each p As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName("Visio")
             p.Kill()
           Next
         End If

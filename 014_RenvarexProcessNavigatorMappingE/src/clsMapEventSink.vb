@@ -1132,7 +1132,7 @@ Public Class clsMapEventSink
 
                         ' Orphan is cleared only once the deliverable reports a bidirectional
                         ' connection. It is never set back to True here.
-                        If objDeliverable.ConnectedStatus = Renvarex.ProcessNavigator.Common.ProcessObjects.Deliverable.trConnectedStatus.trBidirectionalConnection Then
+                        If objDeliverable.ConnectedStatus = Renvarex.ProcessNavigator.Common.ProcessObjects.Deliverable.trConnectedStatus.trBoth Then
                             objDeliverable.Orphan = False
                         End If
                     End If

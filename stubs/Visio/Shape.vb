@@ -396,6 +396,11 @@ Public Class IVShape
         Dim strRowName As String = Nothing
         Dim intColumn As Short
         If Not CellNames.Locate(name, intSection, intRow, strRowName, intColumn) Then Return Nothing
+        ' Every shape has the first row of the Character and Paragraph sections, as in Visio.
+        If (intSection = VisSectionIndices.visSectionCharacter OrElse intSection = VisSectionIndices.visSectionParagraph) AndAlso intRow = 0 AndAlso mType <> VisShapeTypes.visTypePage Then
+            Dim sText As Section = GetSection(intSection, True)
+            If sText.mRows.Count = 0 Then sText.mRows.Add(New Row(sText))
+        End If
         Dim s As Section = GetSection(intSection, intSection = VisSectionIndices.visSectionObject OrElse createRow)
         If s Is Nothing Then Return Nothing
         Dim r As Row

@@ -80,8 +80,6 @@ Module Program
         End If
 
         Application.EnableVisualStyles()
-        ' An installed Visio has its drawing type registered (Visio 2013 here).
-        If Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".vsd") Is Nothing Then Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
         mappVisio = New Visio.Application
 
         ' Visio connects its COM add-ins as it starts, then asks for their ribbon.

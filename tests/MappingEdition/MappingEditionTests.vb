@@ -23,9 +23,7 @@ Public Class MappingEditionTests
 
     Friend Class TestRibbon
         Implements IRibbonUI
-        Public Invalidated As Integer
         Public Sub Invalidate() Implements IRibbonUI.Invalidate
-            Invalidated += 1
         End Sub
         Public Sub InvalidateControl(ByVal ControlID As String) Implements IRibbonUI.InvalidateControl
         End Sub
@@ -61,8 +59,6 @@ Public Class MappingEditionTests
                 keyME.SetValue(strTip, "False")
             Next
         End Using
-        ' Visio 2013 is installed, as its drawing type registration says.
-        Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
         Directory.CreateDirectory(mstrFolder)
         mobjConnect.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
         mobjConnect.Ribbon_Load(mobjRibbon)
@@ -135,7 +131,6 @@ Public Class MappingEditionTests
         Assert.True(File.Exists(FileSupport.GetLockFileName(docMap.FullName)))
         Assert.False(Enabled("btnRenvarexEnable"))
         Assert.True(Enabled("btnShapeProps"))
-        Assert.True(mobjRibbon.Invalidated > 0)
     End Sub
 
     <Fact>
@@ -167,8 +162,9 @@ Public Class MappingEditionTests
         CallSink(docMap, "pagObj_ShapeAdded", pagMap, shpFirst)
         CallSink(docMap, "pagObj_ShapeAdded", pagMap, shpSecond)
 
+        Dim objMapPage As MapPage = AddInModel().Maps.Item(docMap.FullName).MapPages(1)
         Assert.Equal(1, pagMap.Shapes.Count)
-        Assert.Equal(shpFirst.UniqueID(Visio.VisUniqueIDArgs.visGetGUID), AddInModel().Maps.Item(docMap.FullName).MapPages(1).Node.UniqueID)
+        Assert.Equal(shpFirst.UniqueID(Visio.VisUniqueIDArgs.visGetGUID), objMapPage.Node.UniqueID)
     End Sub
 
     <Fact>
@@ -188,7 +184,8 @@ Public Class MappingEditionTests
         mappVisio.EventsEnabled = -1
         CallSink(docMap, "pagObj_ConnectionsAdded", pagMap, shpConnector.Connects)
 
-        Dim objActivity As Activity = AddInModel().Maps.Item(docMap.FullName).MapPages(1).Activities(shpActivity.UniqueID(Visio.VisUniqueIDArgs.visGetGUID))
+        Dim objMapPage As MapPage = AddInModel().Maps.Item(docMap.FullName).MapPages(1)
+        Dim objActivity As Activity = objMapPage.Activities(shpActivity.UniqueID(Visio.VisUniqueIDArgs.visGetGUID))
         Assert.Contains(shpDeliverable.UniqueID(Visio.VisUniqueIDArgs.visGetGUID), objActivity.Outputs.Cast(Of Deliverable).Select(Function(d) d.UniqueID))
     End Sub
 

@@ -34,7 +34,7 @@ Namespace VisioInterface
       _document.SolutionXMLElement("Process Navigator") =
         _
           "<SolutionXML Name = '" & "Process Navigator" & "'>" &
-          documentBase.SolutionXML(ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX) & "</SolutionXML>"
+          documentBase.SolutionXML2(ProcessNavigatorConstants.enumSolutionXMLSaveType.trVDX) & "</SolutionXML>"
     End Sub
   End Class
 End Namespace
