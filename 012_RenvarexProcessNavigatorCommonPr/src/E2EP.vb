@@ -213,18 +213,18 @@ Public Class E2EP
     ''' <summary>
     ''' Each ClosePath adds one here and one to a Frequency.
     ''' </summary>
-    Private mintTotalExecutions As Integer = 0
+    Public mintTotalExecutions As Integer = 0
     Public E2EPActivities As New ObjectModel.Collection(Of Activity)
     Public E2EPDeliverables As New ObjectModel.Collection(Of Deliverable)
     Public E2EPJobRoles As New ObjectModel.Collection(Of String)
     Public E2EPMapPages As New ObjectModel.Collection(Of MapPage)
     Public E2EPTokens As New ObjectModel.Collection(Of TokenPass)
-    Private maxPathRank As Integer = 0
+    Public maxPathRank As Integer = 0
 
     ''' <summary>
     ''' Stays Nothing until OpenNewPath is called, and AddObjectToPath and ClosePath need it set.
     ''' </summary>
-    Private CurrentExecutionPath As ExecutionPath
+    Public CurrentExecutionPath As ExecutionPath
     ''' <summary>
     ''' Built by the first TopXMostLikelyExecutionPaths call and returned unchanged after that,
     ''' whatever count is asked for later and whatever paths close afterwards.

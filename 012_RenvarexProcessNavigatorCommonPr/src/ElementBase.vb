@@ -131,7 +131,7 @@ Partial Public MustInherit Class ElementBase
 
     Public IsShallow As Boolean = False
 
-    Friend E2EPsInWhichToDecommission As New Collection(Of E2EP)
+    Public E2EPsInWhichToDecommission As New Collection(Of E2EP)
 
     Public Event InfiniteLoop(ByVal objToken As TokenPass)
     Private mintObjectType As enumObjectType

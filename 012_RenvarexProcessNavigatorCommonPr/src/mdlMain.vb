@@ -55,24 +55,6 @@ Friend Module mdlMain
         End Set
     End Property
 #Region "Functions and procedures"
-    ''' <summary>
-    ''' The document type named by the first element of a file's solution XML.
-    ''' </summary>
-    <System.Runtime.CompilerServices.Extension()>
-    Friend Function PNDocumentType(ByVal objSolutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface) As ProcessNavigatorConstants.enumPNDocumentType
-        Select Case objSolutionXmlFileInterface.PNDocumentTypeString
-            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_MAP
-                Return ProcessNavigatorConstants.enumPNDocumentType.trMap
-            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PROCESSHIERARCHY
-                Return ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
-            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PLANNINGCHART
-                Return ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
-            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_E2EDIAGRAM
-                Return ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
-            Case Else
-                Return ProcessNavigatorConstants.enumPNDocumentType.trUnknown
-        End Select
-    End Function
     Public Sub SortArray(ByRef vArray As Object, ByVal lngLower As Integer, ByVal lngUpper As Integer)
 
         Dim lngFirst As Integer
@@ -1120,4 +1102,28 @@ Friend Module mdlMain
 
 #End Region 'Functions and procedures
 
+End Module
+
+''' <summary>
+''' The solution-XML document type as the product's enum, for 001 and 012 alike.
+''' </summary>
+Public Module SolutionXmlFileInterfaceExtensions
+    ''' <summary>
+    ''' The document type named by the first element of a file's solution XML.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function PNDocumentType(ByVal objSolutionXmlFileInterface As Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface) As ProcessNavigatorConstants.enumPNDocumentType
+        Select Case objSolutionXmlFileInterface.PNDocumentTypeString
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_MAP
+                Return ProcessNavigatorConstants.enumPNDocumentType.trMap
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PROCESSHIERARCHY
+                Return ProcessNavigatorConstants.enumPNDocumentType.trProcessHierarchy
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_PLANNINGCHART
+                Return ProcessNavigatorConstants.enumPNDocumentType.trPlanningChart
+            Case Renvarex.DataAccess.VisioFileInterface.SolutionXmlFileInterface.PN_DOCUMENT_TYPE_E2EDIAGRAM
+                Return ProcessNavigatorConstants.enumPNDocumentType.trE2EDiagram
+            Case Else
+                Return ProcessNavigatorConstants.enumPNDocumentType.trUnknown
+        End Select
+    End Function
 End Module

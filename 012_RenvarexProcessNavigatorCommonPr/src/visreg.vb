@@ -67,7 +67,6 @@ Friend Module visreg
     End If
     Exit Function
 Errhand:
-    Exit Function
     Resume Next
   End Function
 
@@ -112,15 +111,15 @@ Errhand:
 
         Dim t As New Thread(Sub()
                               Try
-                                Dim lngDocumentCount As Short = Thread.VolatileRead(g_appVisio.Documents.Count)
-                                Thread.VolatileWrite(objectChecked, True)
+                                Dim lngDocumentCount As Short = g_appVisio.Documents.Count
+                                objectChecked = True
                               Catch ex As Exception
-                                Thread.VolatileWrite(objectChecked, False)
+                                objectChecked = False
                               End Try
                             End Sub)
         t.Start()
         If t.Join(5 * 1000) Then
-          Return Thread.VolatileRead(objectChecked)
+          Return objectChecked
         Else
           For Each p As System.Diagnostics.Process In System.Diagnostics.Process.GetProcessesByName("Visio")
             p.Kill()

@@ -25,7 +25,10 @@ Public Class DrillDownTests
         End Using
         Directory.CreateDirectory(strFolder)
         objConnect.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
+        ' A drawing as the product's template makes it: with the approval lock master.
         Dim docMap As Visio.Document = appVisio.Documents.Add("")
+        docMap.Masters.Add().Name = VisioSupport.c_strApprovalLock
+        docMap.Masters(VisioSupport.c_strApprovalLock).DrawRectangle(0, 0, 1, 1)
         docMap.SaveAsEx(Path.Combine(strFolder, "parent.vsdx"), 0)
         appVisio.QueueMarkerEvent("PNENABLEDOC")
 

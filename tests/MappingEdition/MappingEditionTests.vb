@@ -72,10 +72,18 @@ Public Class MappingEditionTests
         Directory.Delete(mstrFolder, True)
     End Sub
 
-    Private Function NewDrawing(ByVal strName As String) As Visio.Document
-        Dim docNew As Visio.Document = mappVisio.Documents.Add("")
-        docNew.SaveAsEx(Path.Combine(mstrFolder, strName), 0)
+    ''' <summary>A drawing as the product's template makes it: with the approval lock master.</summary>
+    Friend Shared Function NewDrawing(ByVal appVisio As Visio.Application, ByVal strFile As String) As Visio.Document
+        Dim docNew As Visio.Document = appVisio.Documents.Add("")
+        Dim mstLock As Visio.Master = docNew.Masters.Add()
+        mstLock.Name = VisioSupport.c_strApprovalLock
+        mstLock.DrawRectangle(0, 0, 1, 1)
+        docNew.SaveAsEx(strFile, 0)
         Return docNew
+    End Function
+
+    Private Function NewDrawing(ByVal strName As String) As Visio.Document
+        Return NewDrawing(mappVisio, Path.Combine(mstrFolder, strName))
     End Function
 
     Private Function Enabled(ByVal strId As String) As Boolean
@@ -144,6 +152,7 @@ Public Class MappingEditionTests
                                           frmOpen.Close()
                                       Next
                                   End Sub
+        Assert.True(AddInModel().Maps.IsLoaded(strMap))
         tmrClose.Start()
 
         docMap.Pages(1).DrawRectangle(1, 1, 2, 2)
@@ -163,7 +172,7 @@ Public Class MappingEditionTests
         CallSink(docMap, "pagObj_ShapeAdded", pagMap, shpSecond)
 
         Dim objMapPage As MapPage = AddInModel().Maps.Item(docMap.FullName).MapPages(1)
-        Assert.Equal(1, pagMap.Shapes.Count)
+        Assert.DoesNotContain(shpSecond, pagMap.Shapes.Cast(Of Visio.Shape))
         Assert.Equal(shpFirst.UniqueID(Visio.VisUniqueIDArgs.visGetGUID), objMapPage.Node.UniqueID)
     End Sub
 

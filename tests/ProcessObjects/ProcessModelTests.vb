@@ -1,0 +1,165 @@
+Imports System.IO
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Xunit
+Imports Visio = Microsoft.Office.Interop.Visio
+
+' Part 012: the process model as the Analyst Edition (001) and the add-in (014) drive it. Maps are
+' documents made from the shipped template through the Visio stand-in.
+Public Class ProcessModelTests
+    Private ReadOnly Template As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx")
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx012_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mErrors As New List(Of String)
+
+    ' An order process: "Approve order" takes Order in and gives Invoice out.
+    Private Const OrderMap As String = "<Map><MapPages><MapPage Name=""P1"">" &
+        "<Activities><Activity><UniqueID>{A1}</UniqueID><Name>Approve order</Name><IDEFInputs><DeliverableID>{D1}</DeliverableID></IDEFInputs>" &
+        "<Outputs><DeliverableID>{D2}</DeliverableID></Outputs></Activity></Activities>" &
+        "<Deliverables><Deliverable><UniqueID>{D1}</UniqueID><Name>Order</Name><Customers><ActivityID>{A1}</ActivityID></Customers></Deliverable>" &
+        "<Deliverable><UniqueID>{D2}</UniqueID><Name>Invoice</Name><Suppliers><ActivityID>{A1}</ActivityID></Suppliers></Deliverable></Deliverables>" &
+        "<Name>Page-1</Name><UniqueID>{P1}</UniqueID></MapPage></MapPages><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map>"
+
+    ' A page whose node is named like an activity on the same page: the node's level depends on itself.
+    Private Const LoopMap As String = "<Map><MapPages><MapPage Name=""P1"">" &
+        "<Activities><Activity><UniqueID>{A9}</UniqueID><Name>Ship</Name></Activity></Activities>" &
+        "<Node><UniqueID>{N9}</UniqueID><Name>Ship</Name></Node>" &
+        "<Name>Page-1</Name><UniqueID>{P9}</UniqueID></MapPage></MapPages><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map>"
+
+    Public Sub New()
+        Directory.CreateDirectory(mFolder)
+    End Sub
+
+    Private Function NewModel(ByVal enmCallingApplication As ProcessNavigatorConstants.enumCallingApplication) As ProcessModel
+        Dim objModel As New ProcessModel(enmCallingApplication)
+        AddHandler objModel.EventProgress.ProgressException, Sub(strInformation, ex) mErrors.Add(strInformation & ": " & ex.Message)
+        Return objModel
+    End Function
+
+    ''' <summary>
+    ''' A drawing made from the template and enabled for Process Navigator as the product enables
+    ''' one, with the given map solution XML.
+    ''' </summary>
+    Private Function MakeMapFile(ByVal strName As String, ByVal strMapXml As String) As String
+        Dim strFile As String = Path.Combine(mFolder, strName)
+        Dim app As New Visio.Application
+        Dim doc As Visio.Document = app.Documents.Add(Path.GetFullPath(Template))
+        doc.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'>" & strMapXml & "</SolutionXML>"
+        doc.SaveAs(strFile)
+        doc.Close()
+        Return strFile
+    End Function
+
+    Private Function LoadFolder(ByVal objModel As ProcessModel) As Map
+        For Each strFile As String In Directory.GetFiles(mFolder, "*.vsdx")
+            objModel.Maps.Add(strFile)
+        Next
+        Return objModel.Maps.Item(Path.Combine(mFolder, "order.vsdx"))
+    End Function
+
+    <Fact>
+    Public Sub AFolderOfMapsLoadsWithItsActivitiesDeliverablesAndConnections()
+        MakeMapFile("order.vsdx", OrderMap)
+        MakeMapFile("loop.vsdx", LoopMap)
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+
+        Dim objMap As Map = LoadFolder(objModel)
+
+        Assert.Equal(2, objModel.Maps.Count)
+        Dim objActivity As Activity = Assert.Single(objMap.Activities.Cast(Of Activity)())
+        Assert.Equal("Approve order", objActivity.Name)
+        Assert.Equal("Order", Assert.Single(objActivity.IDEFInputs.Cast(Of Deliverable)()).Name)
+        Assert.Equal("Invoice", Assert.Single(objActivity.Outputs.Cast(Of Deliverable)()).Name)
+        Dim colStatus = objMap.Deliverables.Cast(Of Deliverable)().ToDictionary(Function(d) d.Name, Function(d) d.ConnectedStatus)
+        Assert.Equal(Deliverable.trConnectedStatus.trInput, colStatus("Order"))
+        Assert.Equal(Deliverable.trConnectedStatus.trOutput, colStatus("Invoice"))
+        Assert.Empty(mErrors)
+    End Sub
+
+    <Fact>
+    Public Sub CircularityIsFoundOnlyInTheMapWhoseNodeLeadsBackToItself()
+        MakeMapFile("order.vsdx", OrderMap)
+        Dim strLoop As String = MakeMapFile("loop.vsdx", LoopMap)
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        LoadFolder(objModel)
+
+        Assert.False(objModel.CheckForCircularity(Path.Combine(mFolder, "order.vsdx")))
+        Assert.True(objModel.CheckForCircularity(strLoop))
+    End Sub
+
+    <Fact>
+    Public Sub TheXmlHierarchyAndTheXmlCatalogueHoldTheLoadedMaps()
+        MakeMapFile("order.vsdx", OrderMap)
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        LoadFolder(objModel)
+        Dim strHierarchy As String = Path.Combine(mFolder, "hierarchy.xml")
+        Dim strCatalogue As String = Path.Combine(mFolder, "catalogue.xml")
+
+        objModel.WriteXml(strHierarchy)
+        objModel.WriteXMLCatalogue(strCatalogue)
+
+        Dim xmlHierarchy As XDocument = XDocument.Load(strHierarchy)
+        Assert.Contains(xmlHierarchy.Descendants(), Function(e) e.Value = "Approve order")
+        Dim xmlCatalogue As XDocument = XDocument.Load(strCatalogue)
+        Assert.Contains(xmlCatalogue.Descendants("FullPathAndFileName"), Function(e) e.Value.EndsWith("order.vsdx"))
+        Assert.Contains(xmlCatalogue.Descendants(), Function(e) e.Name.LocalName = "Deliverable" AndAlso e.Value.Contains("Invoice"))
+        Assert.Empty(mErrors)
+    End Sub
+
+    ''' <summary>
+    ''' The add-in's way of drawing a map: the document opens in Visio, the model adds its
+    ''' elements, and the solution XML is written before the save.
+    ''' </summary>
+    Private Function DrawMapInVisio(ByVal objModel As ProcessModel, ByVal app As Visio.Application, ByVal strFile As String) As Map
+        Dim doc As Visio.Document = app.Documents.Add(Path.GetFullPath(Template))
+        doc.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map></SolutionXML>"
+        doc.SaveAs(strFile)
+        objModel.Maps.Add(doc, True)
+        Dim objMap As Map = objModel.Maps.Item(strFile)
+        Dim objPage As MapPage = objMap.MapPages(1)
+        Dim objActivity As Activity = objPage.CreateActivity("Approve order", 2.0, 3.0)
+        Dim objOrder As Deliverable = objPage.CreateDeliverable("Order", "Deliverable", 2.0, 3.0)
+        objOrder.ConnectCustomer(objActivity)
+        Using objFileInterface As New VisioInterface.VisioAPISolutionXmlFileInterface(doc)
+            objFileInterface.UpdateSolutionXML(objMap)
+        End Using
+        doc.Save()
+        Return objMap
+    End Function
+
+    <Fact>
+    Public Sub AQueuedLoadTimeItemIsAppliedWhenTheMapNextOpensInVisio()
+        Dim strFile As String = Path.Combine(mFolder, "order.vsdx")
+        Dim app As New Visio.Application
+        Dim objEditor As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
+        Dim objDrawn As Map = DrawMapInVisio(objEditor, app, strFile)
+        objDrawn.Document.Close()
+        objEditor.Maps.Delete(strFile)
+
+        ' The Analyst Edition queues the change into the file without Visio.
+        Dim objAnalyst As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        objAnalyst.Maps.Add(strFile)
+        Dim objMap As Map = objAnalyst.Maps.Item(strFile)
+        Dim objQueued As Activity = objMap.Activities.Cast(Of Activity)().Single()
+        objMap.AddUpdateCustomPropertyLoadTimeAction(objQueued.MatchingReference, "Owner", "Sales")
+        objMap.SaveLoadTimeActions()
+
+        ' The add-in applies it when the document is opened.
+        Dim objOpener As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
+        objOpener.Maps.Add(app.Documents.Open(strFile), True)
+        Dim objApplied As Activity = objOpener.Maps.Item(strFile).Activities.Cast(Of Activity)().Single()
+        Assert.Equal("Sales", objApplied.Properties.Item("Owner").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AutoLayoutSetsThePagePlacementAndRoutingStyles()
+        Dim app As New Visio.Application
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
+        Dim objPage As MapPage = DrawMapInVisio(objModel, app, Path.Combine(mFolder, "layout.vsdx")).MapPages(1)
+
+        objPage.LayoutShapes()
+
+        ' Flowchart placement, one level deep, with centre-to-centre routing.
+        Assert.Equal({2.0, 1.0, 6.0}, {"PlaceStyle", "PlaceDepth", "RouteStyle"}.Select(Function(c) objPage.Source.PageSheet.Cells(c).ResultIU).ToArray())
+        Assert.Empty(mErrors)
+    End Sub
+End Class
