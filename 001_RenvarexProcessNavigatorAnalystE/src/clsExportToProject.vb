@@ -59,7 +59,7 @@ Public Class clsExportToProject
         Next
 
         xmlProject.Save(strTargetFile)
-        gEventProgress.ReportEvent(colTasks.Count & " activities exported to " & strTargetFile)
+        gEventProgress.RaiseDisplayProgressMessage(colTasks.Count & " activities exported to " & strTargetFile, ProcessNavigatorConstants.MessageStatus.trMedium)
     End Sub
 
     Private Shared Sub AddTask(ByVal xmlTasks As XmlElement, ByVal xmlActivity As XmlNode, ByVal intOutlineLevel As Integer, ByVal dicTaskUIDs As Dictionary(Of String, Integer), ByVal colTasks As List(Of KeyValuePair(Of XmlElement, XmlNode)))

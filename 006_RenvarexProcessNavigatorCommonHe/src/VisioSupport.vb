@@ -2194,14 +2194,15 @@ ExitWithValue:
 
     ''' <summary>
     ''' Every process named VISIO that is not in the snapshot is killed, including instances
-    ''' started after the snapshot was taken. Passing Nothing kills every Visio process.
+    ''' started after the snapshot was taken. Passing Nothing kills every Visio process but the
+    ''' current one (Visio may run in this process).
     ''' Failures to kill, wait or dispose are ignored, so a process that has already exited does
     ''' not stop the loop.
     ''' </summary>
     Public Shared Sub KillVisios(ByVal visioProcessesAlreadyRunning As Process())
         Dim processesVisio As Process() = Process.GetProcessesByName("VISIO")
         For Each processVisio In processesVisio
-            Dim okToKill As Boolean = True
+            Dim okToKill As Boolean = processVisio.Id <> Process.GetCurrentProcess().Id
             If visioProcessesAlreadyRunning IsNot Nothing Then
                 For Each processAlreadyRunning In visioProcessesAlreadyRunning
                     If processVisio.Id = processAlreadyRunning.Id Then

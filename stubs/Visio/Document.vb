@@ -24,6 +24,8 @@ Public Class IVDocument
     Friend mProperties As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Friend mClosed As Boolean
     Friend mTemplate As String = ""
+    ''' <summary>The windows part the document was read with (Nothing when it had none).</summary>
+    Friend mWindowsXml As System.Xml.XmlDocument
 
     Friend Sub New(ByVal app As Application)
         mApp = app
@@ -263,7 +265,7 @@ Public Class IVDocument
             For Each kv As KeyValuePair(Of String, String) In mSolutionXml
                 If String.Equals(kv.Key, bstrName, StringComparison.OrdinalIgnoreCase) Then Return kv.Value
             Next
-            Throw New System.Runtime.InteropServices.COMException("No SolutionXML element named " & bstrName & ".", -2032465751)
+            Throw New System.Runtime.InteropServices.COMException("No SolutionXML element named " & bstrName & ".", -2032465660)
         End Get
         Set(ByVal value As String)
             For i As Integer = 0 To mSolutionXml.Count - 1
@@ -391,7 +393,7 @@ Public Class IVDocuments
         Get
             If TypeOf NameOrIndex Is String Then
                 Dim d As Document = Find(CStr(NameOrIndex))
-                If d Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                If d Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
                 Return d
             End If
             Return mList(Convert.ToInt32(NameOrIndex) - 1)
@@ -435,6 +437,7 @@ Public Class IVDocuments
         doc.mUntitledName = "Drawing" & mUntitled
         doc.mSaved = True
         Register(doc, True)
+        If Not String.IsNullOrEmpty(FileName) Then RestoreWindows(doc, ResolvePath(FileName))
         mApp.FireEvent(VisEventCodes.visEvtCodeDocCreate, doc, doc, Nothing)
         Return doc
     End Function
@@ -460,6 +463,7 @@ Public Class IVDocuments
         doc.mReadOnly = (Flags And VisOpenSaveArgs.visOpenRO) <> 0
         doc.mSaved = True
         Register(doc, (Flags And VisOpenSaveArgs.visOpenHidden) = 0)
+        RestoreWindows(doc, strFull)
         mApp.FireEvent(VisEventCodes.visEvtCodeDocOpen, doc, doc, Nothing)
         Return doc
     End Function
@@ -467,10 +471,31 @@ Public Class IVDocuments
     Private Function ResolvePath(ByVal fileName As String) As String
         Dim strFull As String = System.IO.Path.GetFullPath(fileName)
         If Not File.Exists(strFull) Then
-            Throw New System.Runtime.InteropServices.COMException("File not found: " & fileName, -2032465766)
+            Throw New System.Runtime.InteropServices.COMException("File not found: " & fileName, -2032465466)
         End If
         Return strFull
     End Function
+
+    ''' <summary>As Visio does on opening a file: its drawing window shows the page the windows part names and
+    ''' docks the stencils listed for it. A stencil not at its path is looked for by file name beside the file.</summary>
+    Private Sub RestoreWindows(ByVal doc As Document, ByVal fileName As String)
+        If doc.mWindowsXml Is Nothing Then Return
+        Dim win As Window = mApp.mWindows.mList.Find(Function(w) w.mDocument Is doc AndAlso w.mType = VisWinTypes.visDrawing)
+        If win Is Nothing Then Return
+        Dim ns As New System.Xml.XmlNamespaceManager(doc.mWindowsXml.NameTable)
+        ns.AddNamespace("v", VisioPackage.NS_MAIN)
+        Dim xDrawing As System.Xml.XmlElement = CType(doc.mWindowsXml.SelectSingleNode("/v:Windows/v:Window[@WindowType='Drawing']", ns), System.Xml.XmlElement)
+        If xDrawing Is Nothing Then Return
+        Dim p As Page = doc.mPages.mList.Find(Function(q) CStr(q.mID) = xDrawing.GetAttribute("Page"))
+        If p IsNot Nothing Then win.mPage = p
+        For Each xStencil As System.Xml.XmlElement In doc.mWindowsXml.SelectNodes("/v:Windows/v:Window[@WindowType='Stencil'][@ParentWindow='" & xDrawing.GetAttribute("ID") & "']", ns)
+            Dim strPath As String = xStencil.GetAttribute("Document")
+            If Not File.Exists(strPath) Then strPath = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileName(strPath.Replace("\"c, "/"c)))
+            If Not File.Exists(strPath) Then Continue For
+            Dim st As Document = OpenEx(strPath, VisOpenSaveArgs.visOpenDocked Or VisOpenSaveArgs.visOpenRO)
+            If Not win.mDocked.Contains(st) Then win.mDocked.Add(st)
+        Next
+    End Sub
 
     Private Sub Register(ByVal doc As Document, ByVal withWindow As Boolean)
         mApp.mNextDocID += 1
@@ -753,10 +778,10 @@ Public Class IVPages
                 For Each p As Page In mList
                     If String.Equals(p.mName, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase) OrElse String.Equals(p.NameU, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase) Then Return p
                 Next
-                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
             End If
             Dim i As Integer = Convert.ToInt32(NameOrIndex)
-            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid page index.", -2032465766)
+            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid page index.", -2032465758)
             Return mList(i - 1)
         End Get
     End Property
@@ -769,7 +794,9 @@ Public Class IVPages
 
     Public ReadOnly Property ItemFromID(ByVal ObjectID As Integer) As Page
         Get
-            Return mList.Find(Function(p) p.mID = ObjectID)
+            Dim p As Page = mList.Find(Function(x) x.mID = ObjectID)
+            If p Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Invalid page identifier.", -2032465765)
+            Return p
         End Get
     End Property
 
@@ -784,6 +811,8 @@ Public Class IVPages
         p.mNameU = p.mName
         p.mSheet.Cells("PageWidth").mFormula = "8.5 in"
         p.mSheet.Cells("PageHeight").mFormula = "11 in"
+        p.mSheet.Cells("AvenueSizeX").mFormula = "0.375 in"
+        p.mSheet.Cells("AvenueSizeY").mFormula = "0.375 in"
         mList.Add(p)
         mDoc.mSaved = False
         mDoc.mApp.FireEvent(VisEventCodes.visEvtAdd + VisEventCodes.visEvtPage, mDoc, p, Nothing)
@@ -1033,10 +1062,12 @@ Public Class IVMasters
         Get
             If TypeOf NameOrIndex Is String Then
                 Dim m As Master = Find(CStr(NameOrIndex))
-                If m Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                If m Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
                 Return m
             End If
-            Return mList(Convert.ToInt32(NameOrIndex) - 1)
+            Dim i As Integer = Convert.ToInt32(NameOrIndex)
+            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid index.", -2032465756)
+            Return mList(i - 1)
         End Get
     End Property
 
@@ -1261,7 +1292,7 @@ Public Class IVLayers
                     Dim lyr As New Layer(mSheet, r)
                     If String.Equals(lyr.Name, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase) Then Return lyr
                 Next
-                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
             End If
             Return New Layer(mSheet, Rows()(Convert.ToInt32(NameOrIndex) - 1))
         End Get
@@ -1398,7 +1429,7 @@ Public Class IVStyles
         Get
             If TypeOf NameOrIndex Is String Then
                 Dim st As Style = mList.Find(Function(x) String.Equals(x.mName, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase))
-                If st Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                If st Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
                 Return st
             End If
             Return mList(Convert.ToInt32(NameOrIndex) - 1)
@@ -1557,7 +1588,7 @@ Public Class IVFonts
             Dim arr() As String = Names()
             If TypeOf NameOrIndex Is String Then
                 Dim i As Integer = Array.FindIndex(arr, Function(n) String.Equals(n, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase))
-                If i < 0 Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465766)
+                If i < 0 Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
                 Return New Font(i, arr(i))
             End If
             Dim intIndex As Integer = Convert.ToInt32(NameOrIndex) - 1

@@ -351,7 +351,7 @@ Public Class IVShape
     Public Function AddNamedRow(ByVal Section As Short, ByVal RowName As String, ByVal RowTag As Short) As Short
         Dim s As Section = GetSection(Section, False)
         If s IsNot Nothing AndAlso s.FindNamedRow(RowName) IsNot Nothing Then
-            Throw New System.Runtime.InteropServices.COMException("Row name already exists: " & RowName, -2032465766)
+            Throw New System.Runtime.InteropServices.COMException("Row name already exists: " & RowName, -2032464561)
         End If
         Return InsertRow(Section, VisRowIndices.visRowLast, RowName, RowTag)
     End Function
@@ -501,16 +501,19 @@ Public Class IVShape
         End Get
     End Property
 
-    ''' <summary>The shape's first hyperlink, made when it has none.</summary>
+    ''' <summary>The shape's first hyperlink; a shape with none throws, as in Visio.</summary>
     Public ReadOnly Property Hyperlink As Hyperlink
         Get
             Dim s As Section = GetSection(VisSectionIndices.visSectionHyperlink, False)
-            If s Is Nothing OrElse s.mRows.Count = 0 Then Return AddHyperlink()
+            If s Is Nothing OrElse s.mRows.Count = 0 Then Throw New System.Runtime.InteropServices.COMException("The shape has no hyperlink.", -2032465765)
             Return New Hyperlink(s.mRows(0))
         End Get
     End Property
 
+    ''' <summary>The shape's hyperlink, added when it has none (an existing one is returned, as in Visio).</summary>
     Public Function AddHyperlink() As Hyperlink
+        Dim s As Section = GetSection(VisSectionIndices.visSectionHyperlink, False)
+        If s IsNot Nothing AndAlso s.mRows.Count > 0 Then Return New Hyperlink(s.mRows(0))
         Return Hyperlinks.Add()
     End Function
 
@@ -763,10 +766,12 @@ Public Class IVShapes
                 For Each shp As Shape In mList
                     If String.Equals(shp.NameID, strName, StringComparison.OrdinalIgnoreCase) Then Return shp
                 Next
-                Throw CellNames.NoSuchCell("shape " & strName)
+                ' A unique ID "{GUID}" is looked up as one; a miss is a bad index, as for ItemFromID.
+                If strName.StartsWith("{") Then Return ItemFromUniqueID(strName)
+                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
             End If
             Dim i As Integer = Convert.ToInt32(NameOrIndex)
-            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid sheet identifier.", -2032465753)
+            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid index.", -2032465756)
             Return mList(i - 1)
         End Get
     End Property
@@ -786,7 +791,7 @@ Public Class IVShapes
                     If inner.mID = nID Then Return inner
                 Next
             Next
-            Throw New System.Runtime.InteropServices.COMException("Invalid sheet identifier.", -2032465753)
+            Throw New System.Runtime.InteropServices.COMException("Invalid index.", -2032465756)
         End Get
     End Property
 
@@ -798,7 +803,7 @@ Public Class IVShapes
                     If String.Equals(inner.mUniqueID, uniqueID, StringComparison.OrdinalIgnoreCase) Then Return inner
                 Next
             Next
-            Throw New System.Runtime.InteropServices.COMException("Invalid sheet identifier.", -2032465753)
+            Throw New System.Runtime.InteropServices.COMException("Invalid index.", -2032465756)
         End Get
     End Property
 
@@ -1035,6 +1040,7 @@ Public Class IVConnects
 
     Default Public ReadOnly Property Item(ByVal Index As Integer) As Connect
         Get
+            If Index < 1 OrElse Index > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid parameter.", -2032465751)
             Return mList(Index - 1)
         End Get
     End Property
@@ -1252,9 +1258,11 @@ Public Class IVHyperlinks
                 For Each r As Row In Rows()
                     If String.Equals(r.Name, CStr(NameOrIndex), StringComparison.OrdinalIgnoreCase) Then Return New Hyperlink(r)
                 Next
-                Throw CellNames.NoSuchCell("hyperlink " & CStr(NameOrIndex))
+                Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
             End If
-            Return New Hyperlink(Rows()(Convert.ToInt32(NameOrIndex) - 1))
+            Dim i As Integer = Convert.ToInt32(NameOrIndex)
+            If i < 1 OrElse i > Rows().Count Then Throw New System.Runtime.InteropServices.COMException("Invalid parameter.", -2032465751)
+            Return New Hyperlink(Rows()(i - 1))
         End Get
     End Property
 

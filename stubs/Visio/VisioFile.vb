@@ -18,7 +18,7 @@ Friend NotInheritable Class VisioFile
         ElseIf header(0) = AscW("<"c) OrElse header(0) = &HEF OrElse header(0) = &HFF OrElse header(0) = &HFE Then
             VisioXml.Load(doc, fileName)
         Else
-            Throw New System.Runtime.InteropServices.COMException("This stand-in does not read the binary Visio format: " & fileName, -2032465766)
+            Throw New System.Runtime.InteropServices.COMException("This stand-in does not read the binary Visio format: " & fileName, -2032466955)
         End If
         doc.mTimeSaved = File.GetLastWriteTime(fileName)
     End Sub

@@ -30,6 +30,7 @@ Friend NotInheritable Class VisioPackage
     Private Const REL_MASTER As String = "http://schemas.microsoft.com/visio/2010/relationships/master"
     Private Const REL_SOLUTIONS As String = "http://schemas.microsoft.com/visio/2010/relationships/solutions"
     Private Const REL_SOLUTION As String = "http://schemas.microsoft.com/visio/2010/relationships/solution"
+    Private Const REL_WINDOWS As String = "http://schemas.microsoft.com/visio/2010/relationships/windows"
 
     ''' <summary>Windows-1252: the encoding Visio (and part 009) keep a solution part in, without a declaration.</summary>
     Private Const ANSI_CODE_PAGE As Integer = 1252
@@ -57,6 +58,7 @@ Friend NotInheritable Class VisioPackage
             WriteMasters(pkg, partDoc, doc)
             WritePages(pkg, partDoc, doc)
             WriteSolutions(pkg, partDoc, doc)
+            WriteWindows(pkg, partDoc, doc, fileName)
         End Using
         If File.Exists(fileName) Then File.Delete(fileName)
         File.Move(strTemp, fileName)
@@ -353,6 +355,60 @@ Friend NotInheritable Class VisioPackage
         WriteXml(part, x)
     End Sub
 
+    ''' <summary>visio/windows.xml as Visio 2013 writes it: the document's drawing window (WindowType "Drawing",
+    ''' the ID of the page it shows) and a "Stencil" window for each stencil docked in it (ParentWindow, the
+    ''' stencil's Document path). A document with no window open keeps the windows part it was read with.</summary>
+    Private Shared Sub WriteWindows(ByVal pkg As Package, ByVal partDoc As PackagePart, ByVal doc As Document, ByVal fileName As String)
+        Dim part As PackagePart = pkg.CreatePart(New Uri("/visio/windows.xml", UriKind.Relative), "application/vnd.ms-visio.windows+xml", CompressionOption.Normal)
+        partDoc.CreateRelationship(New Uri("windows.xml", UriKind.Relative), TargetMode.Internal, REL_WINDOWS, "rId4")
+        Dim win As Window = doc.mApp.mWindows.mList.Find(Function(w) w.mDocument Is doc)
+        If win Is Nothing AndAlso doc.mWindowsXml IsNot Nothing Then
+            WriteXml(part, doc.mWindowsXml)
+            Return
+        End If
+        Dim x As XmlDocument = NewVisioXml("Windows")
+        x.DocumentElement.SetAttribute("ClientWidth", "1024")
+        x.DocumentElement.SetAttribute("ClientHeight", "768")
+        Dim e As XmlElement = x.CreateElement("Window", NS_MAIN)
+        e.SetAttribute("ID", "0")
+        Select Case Path.GetExtension(fileName).ToLowerInvariant()
+            Case ".vss", ".vssx", ".vssm", ".vsx"
+                e.SetAttribute("WindowType", "Stencil")
+                e.SetAttribute("WindowState", "67109889")
+                e.SetAttribute("WindowLeft", "0")
+                e.SetAttribute("WindowTop", "0")
+                e.SetAttribute("WindowWidth", "200")
+                e.SetAttribute("WindowHeight", "768")
+            Case Else
+                e.SetAttribute("WindowType", "Drawing")
+                e.SetAttribute("WindowState", "1073741824")
+                e.SetAttribute("WindowLeft", "0")
+                e.SetAttribute("WindowTop", "0")
+                e.SetAttribute("WindowWidth", "1024")
+                e.SetAttribute("WindowHeight", "768")
+                e.SetAttribute("ContainerType", "Page")
+                Dim p As Page = If(win IsNot Nothing, CType(win.Page, Page), doc.mPages.mList.Find(Function(q) Not q.mBackground))
+                If p IsNot Nothing Then e.SetAttribute("Page", CStr(p.mID))
+                e.SetAttribute("ViewScale", "1")
+        End Select
+        x.DocumentElement.AppendChild(e)
+        If win IsNot Nothing Then
+            Dim n As Integer = 0
+            For Each st As Document In win.mDocked
+                n += 1
+                Dim xs As XmlElement = x.CreateElement("Window", NS_MAIN)
+                xs.SetAttribute("ID", CStr(n))
+                xs.SetAttribute("WindowType", "Stencil")
+                xs.SetAttribute("WindowState", "67109889")
+                xs.SetAttribute("ParentWindow", "0")
+                xs.SetAttribute("Document", st.FullName)
+                If st.mReadOnly Then xs.SetAttribute("ReadOnly", "1")
+                x.DocumentElement.AppendChild(xs)
+            Next
+        End If
+        WriteXml(part, x)
+    End Sub
+
     Private Shared Function StripDeclaration(ByVal text As String) As String
         Dim s As String = If(text, "").TrimStart()
         If s.StartsWith("<?xml") Then
@@ -369,7 +425,7 @@ Friend NotInheritable Class VisioPackage
     Public Shared Sub Load(ByVal doc As Document, ByVal fileName As String)
         Using pkg As Package = Package.Open(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
             Dim partDoc As PackagePart = RelatedPart(pkg, Nothing, REL_DOCUMENT)
-            If partDoc Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Not a Visio package: " & fileName, -2032465766)
+            If partDoc Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Not a Visio package: " & fileName, -2032466955)
             ReadProperties(pkg, doc)
             Dim xDoc As XmlDocument = ReadXml(partDoc)
             Dim ns As XmlNamespaceManager = NsManager(xDoc)
@@ -447,6 +503,9 @@ Friend NotInheritable Class VisioPackage
                     doc.mSolutionXml.Add(New KeyValuePair(Of String, String)(e.GetAttribute("Name"), StripDeclaration(strText)))
                 Next
             End If
+
+            Dim partWindows As PackagePart = RelatedPart(pkg, partDoc, REL_WINDOWS)
+            If partWindows IsNot Nothing Then doc.mWindowsXml = ReadXml(partWindows)
         End Using
     End Sub
 

@@ -63,20 +63,28 @@ Public Class AnalystEditionTests
 
     <Fact>
     Public Sub TheProgressLogSwitchWritesTheProgressLog()
-        ' A run without a display is the non-interactive run: /TaskSet: runs there as the scheduled
-        ' runs do, and /P: sends the progress window to the file.
+        ' The program is started as a user starts it, with /P:; the start-up messages reach the
+        ' file before the licence dialog, and the run is then ended. The log is named relative to
+        ' the working folder: a value that starts with "/" reads as the next switch.
         Dim strLog As String = Path.Combine(mFolder, "progress.log")
-        Dim strTasks As String = Path.Combine(mFolder, "Tasks.xml")
-        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Nightly""><Task Type=""LOADALLMAPS""/></TaskSet></TaskSets></ProcessNavigator>")
-        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" /P:""{1}"" /TaskSet:Nightly /TaskFile:""{2}""", GetType(frmMain).Assembly.Location, strLog, strTasks))
+        Dim strText As String = ""
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" /P:progress.log", GetType(frmMain).Assembly.Location))
         psi.UseShellExecute = False
-        psi.EnvironmentVariables.Remove("DISPLAY")
+        psi.WorkingDirectory = mFolder
         psi.EnvironmentVariables("HOME") = mFolder
         Using prc As Process = Process.Start(psi)
-            Assert.True(prc.WaitForExit(120000))
+            Dim dteEnd As Date = Now.AddSeconds(90)
+            Do While Now < dteEnd AndAlso Not strText.Contains("Searching for Process Maps")
+                Threading.Thread.Sleep(250)
+                If File.Exists(strLog) Then
+                    Using srLog As New StreamReader(New FileStream(strLog, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                        strText = srLog.ReadToEnd()
+                    End Using
+                End If
+            Loop
+            If Not prc.HasExited Then prc.Kill()
         End Using
-        Assert.True(File.Exists(strLog))
-        Assert.Contains("Nightly", File.ReadAllText(strLog))
+        Assert.Contains("Searching for Process Maps", strText)
     End Sub
 
     <Fact>

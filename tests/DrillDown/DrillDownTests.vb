@@ -36,15 +36,18 @@ Public Class DrillDownTests
         Dim shpActivity As Visio.Shape = docMap.Pages(1).DrawRectangle(2, 4, 3, 4.5)
         VisioSupport.GetOrMakeCustomProperty(shpActivity, "ShapeType", True, False).Formula = """Activity"""
         shpActivity.Text = "Approve order"
-        appVisio.EventsEnabled = -1
+        ' The stencil's Activity carries the hyperlink its drill-down points at.
+        shpActivity.AddHyperlink()
         Dim objModel As ProcessModel = GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         Dim objMapPage As MapPage = objModel.Maps.Item(docMap.FullName).MapPages(1)
         objMapPage.Add(shpActivity)
         Dim objActivity As Activity = objMapPage.Activities(shpActivity.UniqueID(Visio.VisUniqueIDArgs.visGetGUID))
 
+        ' Visio's events stay off: the new page's event handlers are behind the licence check.
         Using objDrillDown As New Renvarex.ProcessNavigator.Common.DrillDown.trInterface(objModel, enumCallingApplication.trMappingEdition)
             objDrillDown.DrillDown(objActivity)
         End Using
+        appVisio.EventsEnabled = -1
 
         Assert.NotNull(objActivity.Node)
         Assert.Equal(2, docMap.Pages.Count)

@@ -7,7 +7,7 @@ Imports Visio = Microsoft.Office.Interop.Visio
 ' Part 012: the process model as the Analyst Edition (001) and the add-in (014) drive it. Maps are
 ' documents made from the shipped template through the Visio stand-in.
 Public Class ProcessModelTests
-    Private ReadOnly Template As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx")
+    Private ReadOnly Template As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx")
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx012_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly mErrors As New List(Of String)
 
@@ -105,11 +105,43 @@ Public Class ProcessModelTests
         Assert.Empty(mErrors)
     End Sub
 
+    <Fact>
+    Public Sub VisioStartsAndClosesInsideTheProgramWithoutEndingIt()
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+
+        Assert.Equal(7S, objModel.StartVisio())   ' visOK
+        Assert.True(objModel.IsVisioRunning)
+        objModel.CloseVisio()
+
+        ' Still here: closing quit the in-process Visio and killed no process.
+        Assert.False(objModel.IsVisioRunning)
+    End Sub
+
+    <Fact>
+    Public Sub SavingThroughVisioEnablesADrawingAsAMap()
+        Dim strFile As String = Path.Combine(mFolder, "plain.vsdx")
+        Dim app As New Visio.Application
+        Dim doc As Visio.Document = app.Documents.Add("")
+        doc.SaveAs(strFile)
+        doc.Close()
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        Assert.Equal(ProcessNavigatorConstants.enumPNDocumentType.trUnknown, objModel.GetPNDocumentType(strFile))
+
+        objModel.SaveUsingVisioNoProgressNoDialogs(strFile, True, True, True)
+
+        Assert.Equal(ProcessNavigatorConstants.enumPNDocumentType.trMap, objModel.GetPNDocumentType(strFile))
+        Assert.False(objModel.IsVisioRunning)
+    End Sub
+
     ''' <summary>
     ''' The add-in's way of drawing a map: the document opens in Visio, the model adds its
+
+
     ''' elements, and the solution XML is written before the save.
     ''' </summary>
     Private Function DrawMapInVisio(ByVal objModel As ProcessModel, ByVal app As Visio.Application, ByVal strFile As String) As Map
+        ' As the options dialog records it: the stencil the elements are dropped from.
+        ProcessNavigatorSupport.StencilFileName = Path.Combine(Path.GetDirectoryName(Template), "Renvarex Process Map.vssx")
         Dim doc As Visio.Document = app.Documents.Add(Path.GetFullPath(Template))
         doc.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map></SolutionXML>"
         doc.SaveAs(strFile)

@@ -1,0 +1,22 @@
+#!/usr/bin/env bash
+# Starts a program of the product under Mono, as the README says:
+#   bash start.sh analyst [switches]      the Analyst Edition (e.g. /TaskSet:Name /TaskFile:file.xml, /P:log)
+#   bash start.sh visio-host [commands]   the Mapping Edition add-in inside the VISIO.exe host example
+# It builds what is not built, points the registry (kept in files by Mono) at the shipped templates as an install
+# would, and runs under Xvfb when there is no display.
+set -e
+cd "$(dirname "$0")"
+here="$(pwd)"
+export MONO_IOMAP=all
+aebin="$here/001_RenvarexProcessNavigatorAnalystE/src/bin/Debug/net48"
+hostbin="$here/stubs/VisioHost/bin/Debug/net48"
+[ -f "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" ] && [ -f "$hostbin/VISIO.exe" ] || dotnet build build.proj -nologo -v:q -clp:ErrorsOnly
+# The installation folder (templates and stencils below it) and Visio 2013 or later registered for drawings.
+csharp -e "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Renvarex\\Process Navigator\").SetValue(\"Installation Folder\", \"$aebin\"); Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(\".vsd\").SetValue(\"\", \"Visio.Drawing.15\");"
+run() { if [ -n "$DISPLAY" ]; then mono "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" mono "$@"; fi; }
+what="$1"; shift || true
+case "$what" in
+  analyst) run "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" "$@" ;;
+  visio-host) run "$hostbin/VISIO.exe" "$@" ;;
+  *) sed -n 2,6p "$0"; exit 2 ;;
+esac

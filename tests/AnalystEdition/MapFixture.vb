@@ -1,0 +1,101 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Visio = Microsoft.Office.Interop.Visio
+
+' Shared by the Analyst Edition job tests: the registry as an install leaves it, maps drawn from the
+' shipped template through the Visio stand-in, and a folder of maps loaded as frmMain loads it.
+Friend Module MapFixture
+
+    ''' <summary>
+    ''' The installation folder is the test output (the 001 project copies Process Navigator\Templates
+    ''' and Stencils\Renvarex there); .vsd names Visio 2013. No user override of template or stencil.
+    ''' </summary>
+    Friend Sub RegisterInstallation()
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Renvarex\Process Navigator").SetValue("Installation Folder", AppDomain.CurrentDomain.BaseDirectory)
+        Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition")
+            key.DeleteValue("Template File", False)
+            key.DeleteValue("Stencil File", False)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Draws a map in strFolder from the shipped template as the add-in does: masters dropped from the
+    ''' shipped stencil, connections glued, the solution XML written, then saved and closed.
+    ''' A connection "Order>Approve" makes deliverable Order an input of activity Approve;
+    ''' "Approve>Invoice" makes Invoice an output. onPage may add more to the page before the save.
+    ''' </summary>
+    Friend Function MakeMap(ByVal strFolder As String, ByVal strName As String, ByVal strActivities As String(), ByVal strDeliverables As String(),
+                            Optional ByVal strConnections As String() = Nothing, Optional ByVal strNode As String = "",
+                            Optional ByVal onPage As Action(Of MapPage) = Nothing) As String
+        RegisterInstallation()
+        Directory.CreateDirectory(strFolder)
+        Dim strFile As String = Path.Combine(strFolder, strName)
+        Dim app As New Visio.Application
+        Dim doc As Visio.Document = app.Documents.Add(ProcessNavigatorSupport.TemplateFileName)
+        doc.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map></SolutionXML>"
+        doc.SaveAs(strFile)
+        Dim objModel As New ProcessModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
+        objModel.Maps.Add(doc, True)
+        Dim objMap As Map = objModel.Maps.Item(strFile)
+        Dim objPage As MapPage = objMap.MapPages(1)
+        Dim colElements As New Dictionary(Of String, Object)
+        Dim dblX As Double = 1.5
+        For Each strActivity As String In strActivities
+            colElements(strActivity) = objPage.CreateActivity(strActivity, dblX, 5.0)
+            dblX += 2.0
+        Next
+        dblX = 1.5
+        For Each strDeliverable As String In strDeliverables
+            colElements(strDeliverable) = objPage.CreateDeliverable(strDeliverable, "Deliverable", dblX, 2.0)
+            dblX += 2.0
+        Next
+        For Each strConnection As String In If(strConnections, {})
+            Dim strEnds As String() = strConnection.Split(">"c)
+            If TypeOf colElements(strEnds(0)) Is Activity Then
+                CType(colElements(strEnds(0)), Activity).ConnectOutput(CType(colElements(strEnds(1)), Deliverable))
+            Else
+                CType(colElements(strEnds(1)), Activity).ConnectIDEFInput(CType(colElements(strEnds(0)), Deliverable))
+            End If
+        Next
+        If strNode <> "" Then objPage.CreateNode(strNode)
+        If onPage IsNot Nothing Then onPage(objPage)
+        Using objFileInterface As New VisioInterface.VisioAPISolutionXmlFileInterface(doc)
+            objFileInterface.UpdateSolutionXML(objMap)
+        End Using
+        doc.Save()
+        doc.Close()
+        objModel.Maps.Delete(strFile)
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' Behind the licence check, as Main goes on: the main form on the folder as multi-map root, then the
+    ''' maps loaded into gProcessObjects as a task run loads them (frmMain.CheckAndAddAllMaps).
+    ''' Maps loaded by an earlier test are unloaded first.
+    ''' </summary>
+    Friend Sub LoadMaps(ByVal strFolder As String)
+        RegisterInstallation()
+        UnloadMaps()
+        ProcessNavigatorSupport.MultiMapRoot(True) = strFolder
+        ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
+        mdlMain.gfrmMainMDI = New frmMain
+        mdlMain.gfrmMainMDI.InitialiseForm()
+        mdlMain.LoadDocuments()
+    End Sub
+
+    Friend Sub UnloadMaps()
+        For Each strFile As String In gProcessObjects.Maps.Cast(Of Map)().Select(Function(m) m.FullPathAndFileName).ToList()
+            gProcessObjects.Maps.Delete(strFile)
+        Next
+        For Each strFile As String In gProcessObjects.ProcessHierarchies.Cast(Of ProcessHierarchy)().Select(Function(h) h.FullPathAndFileName).ToList()
+            gProcessObjects.ProcessHierarchies.Delete(strFile)
+        Next
+        If mdlMain.gfrmMainMDI IsNot Nothing Then mdlMain.gfrmMainMDI.Dispose()
+        mdlMain.gfrmMainMDI = Nothing
+    End Sub
+
+End Module
