@@ -81,7 +81,7 @@ Public Class ResetLibraryFiles
 
         LoadDocuments()
         For Each objMap As Map In gProcessObjects.Maps
-            If objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess Then
+            If objMap.LoadStatus = ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval Then
                 m_colLockedInPrelive.Add(objMap)
             End If
 

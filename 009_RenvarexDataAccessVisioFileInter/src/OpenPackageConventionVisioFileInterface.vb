@@ -88,7 +88,10 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
 
         Dim formattedCurrentTime As String = currentTime.ToString(m_currentTimeSavedDateFormat)
 
-        _package.OpenWithRetries(fileName, fileAccess)
+        ' Mono's Package rewrites the whole file whenever a writable package closes, changed or
+        ' not (a file watcher then sees a change on every read), so an existing file opens for
+        ' reading and again for writing when its solution xml is persisted.
+        _package.OpenWithRetries(fileName, If(isNewFileFromCopyingTemplate, fileAccess, FileAccess.Read))
 
         Dim solutionXml As New Xml.XmlDocument
         solutionXml.PreserveWhitespace = True
@@ -590,6 +593,10 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
 
         End If
 
+        If _package.FileOpenAccess = FileAccess.Read Then
+            _package.Close()
+            _package.OpenWithRetries(FileName, MyBase.FileAccess)
+        End If
         GetSolutionXmlPart.WriteXmlToPart(SolutionXmlElement, Encoding.GetEncoding(ANSI_CODE_PAGE), True)
 
     End Sub

@@ -936,7 +936,7 @@ Public Class ProcessModel : Implements System.IDisposable
                         writer.WriteRaw(HTMLEncodeString(objMap.FullPathAndFileName))
                         writer.WriteFullEndElement()
 
-                        Dim multiMapPrefix As String = ProcessNavigatorSupport.MultiMapRoot(True) & "\"
+                        Dim multiMapPrefix As String = FileSupport.EnsurePathWithTrailingSlash(ProcessNavigatorSupport.MultiMapRoot(True))
 
                         Dim relativePath As String = objMap.FullPathAndFileName
                         ' Removes the multimap root prefix with a case-sensitive Replace. For

@@ -258,14 +258,17 @@ Namespace ADOX
             m_objTable = Table
         End Sub
 
-        ''' <summary>Creates the index; a primary key or unique index becomes a unique SQLite index.</summary>
+        ''' <summary>
+        ''' Creates the index; a primary key or unique index becomes a unique SQLite index. An Access index name
+        ''' belongs to its table, a SQLite one to the database: the table name goes before it.
+        ''' </summary>
         Public Sub Append(ByVal Item As Object)
             Dim l_objIndex As Index = DirectCast(Item, Index)
             Dim l_colNames As New List(Of String)
             For Each l_strName As String In l_objIndex.Columns.Names
                 l_colNames.Add("[" & l_strName & "]")
             Next
-            m_objTable.Connection.ExecuteNonQuery("CREATE " & If(l_objIndex.PrimaryKey OrElse l_objIndex.Unique, "UNIQUE ", "") & "INDEX [" & l_objIndex.Name & "] ON [" & m_objTable.Name & "] (" & String.Join(", ", l_colNames) & ")")
+            m_objTable.Connection.ExecuteNonQuery("CREATE " & If(l_objIndex.PrimaryKey OrElse l_objIndex.Unique, "UNIQUE ", "") & "INDEX [" & m_objTable.Name & "." & l_objIndex.Name & "] ON [" & m_objTable.Name & "] (" & String.Join(", ", l_colNames) & ")")
         End Sub
 
     End Class

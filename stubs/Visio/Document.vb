@@ -160,12 +160,8 @@ Public Class IVDocument
         End Get
     End Property
 
-    ''' <summary>No VBA project here.</summary>
-    Public ReadOnly Property VBProject As Object
-        Get
-            Return Nothing
-        End Get
-    End Property
+    ''' <summary>The document's VBA project (VBProject.vb).</summary>
+    Public ReadOnly Property VBProject As Object = New VBProject
 
     Public ReadOnly Property Version As Integer
         Get
@@ -477,7 +473,8 @@ Public Class IVDocuments
     End Function
 
     ''' <summary>As Visio does on opening a file: its drawing window shows the page the windows part names and
-    ''' docks the stencils listed for it. A stencil not at its path is looked for by file name beside the file.</summary>
+    ''' docks the stencils listed for it. A stencil is looked for by file name beside the file first (a template ships
+    ''' with its stencils), then at the path written.</summary>
     Private Sub RestoreWindows(ByVal doc As Document, ByVal fileName As String)
         If doc.mWindowsXml Is Nothing Then Return
         Dim win As Window = mApp.mWindows.mList.Find(Function(w) w.mDocument Is doc AndAlso w.mType = VisWinTypes.visDrawing)
@@ -489,8 +486,8 @@ Public Class IVDocuments
         Dim p As Page = doc.mPages.mList.Find(Function(q) CStr(q.mID) = xDrawing.GetAttribute("Page"))
         If p IsNot Nothing Then win.mPage = p
         For Each xStencil As System.Xml.XmlElement In doc.mWindowsXml.SelectNodes("/v:Windows/v:Window[@WindowType='Stencil'][@ParentWindow='" & xDrawing.GetAttribute("ID") & "']", ns)
-            Dim strPath As String = xStencil.GetAttribute("Document")
-            If Not File.Exists(strPath) Then strPath = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileName(strPath.Replace("\"c, "/"c)))
+            Dim strPath As String = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileName(xStencil.GetAttribute("Document").Replace("\"c, "/"c)))
+            If Not File.Exists(strPath) Then strPath = xStencil.GetAttribute("Document")
             If Not File.Exists(strPath) Then Continue For
             Dim st As Document = OpenEx(strPath, VisOpenSaveArgs.visOpenDocked Or VisOpenSaveArgs.visOpenRO)
             If Not win.mDocked.Contains(st) Then win.mDocked.Add(st)
@@ -809,6 +806,7 @@ Public Class IVPages
         End While
         p.mName = "Page-" & n
         p.mNameU = p.mName
+        p.mSheet.mUniqueID = "{" & Guid.NewGuid().ToString().ToUpperInvariant() & "}" ' a new page's sheet has its unique ID from the start
         p.mSheet.Cells("PageWidth").mFormula = "8.5 in"
         p.mSheet.Cells("PageHeight").mFormula = "11 in"
         p.mSheet.Cells("AvenueSizeX").mFormula = "0.375 in"

@@ -233,6 +233,11 @@ Public Class IVShape
 
     Public ReadOnly Property CellsSRC(ByVal Section As Short, ByVal Row As Short, ByVal Column As Short) As Cell
         Get
+            ' Every shape has the first row of the Character and Paragraph sections, as in Visio (see FindCell).
+            If (Section = VisSectionIndices.visSectionCharacter OrElse Section = VisSectionIndices.visSectionParagraph) AndAlso Row = 0 AndAlso mType <> VisShapeTypes.visTypePage Then
+                Dim sText As Section = GetSection(Section, True)
+                If sText.mRows.Count = 0 Then sText.mRows.Add(New Row(sText))
+            End If
             Dim s As Section = GetSection(Section, Section = VisSectionIndices.visSectionObject)
             Dim r As Row = Nothing
             If s IsNot Nothing Then r = s.FindRow(Row, True)
@@ -766,6 +771,8 @@ Public Class IVShapes
                 For Each shp As Shape In mList
                     If String.Equals(shp.NameID, strName, StringComparison.OrdinalIgnoreCase) Then Return shp
                 Next
+                ' "ThePage" is the page's (or master's) own sheet, as in Visio.
+                If mGroup Is Nothing AndAlso String.Equals(strName, "ThePage", StringComparison.OrdinalIgnoreCase) Then Return If(mPage IsNot Nothing, mPage.PageSheet, mMaster.PageSheet)
                 ' A unique ID "{GUID}" is looked up as one; a miss is a bad index, as for ItemFromID.
                 If strName.StartsWith("{") Then Return ItemFromUniqueID(strName)
                 Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
@@ -1260,9 +1267,10 @@ Public Class IVHyperlinks
                 Next
                 Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
             End If
+            ' Visio's Hyperlinks collection counts from 0, as the hyperlink rows do.
             Dim i As Integer = Convert.ToInt32(NameOrIndex)
-            If i < 1 OrElse i > Rows().Count Then Throw New System.Runtime.InteropServices.COMException("Invalid parameter.", -2032465751)
-            Return New Hyperlink(Rows()(i - 1))
+            If i < 0 OrElse i >= Rows().Count Then Throw New System.Runtime.InteropServices.COMException("Invalid parameter.", -2032465751)
+            Return New Hyperlink(Rows()(i))
         End Get
     End Property
 

@@ -3,7 +3,7 @@
 ' add-in (Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect, ProgId trMEWrapper_Net.Connect),
 ' loads its ribbon, opens a drawing and does what its command line says, then shuts the add-in down.
 '
-'   mono VISIO.exe <drawing> [command ...]
+'   mono VISIO.exe <drawing> [command ...]      (a drawing that does not exist is made new)
 '
 ' Commands, run in order:
 '   ribbon                  print each ribbon control's label and enabled state
@@ -95,8 +95,17 @@ Module Program
         CallRibbon(mxmlRibbon.DocumentElement.GetAttribute("onLoad"), New HostRibbonUI)
         Console.WriteLine("Ribbon loaded: " & mxmlRibbon.SelectNodes("//r:button", mnsRibbon).Count & " buttons")
 
-        Dim docDrawing As Visio.Document = mappVisio.Documents.Open(System.IO.Path.GetFullPath(args(0)))
-        Console.WriteLine("Opened " & docDrawing.FullName)
+        Dim strDrawing As String = System.IO.Path.GetFullPath(args(0))
+        Dim docDrawing As Visio.Document
+        If System.IO.File.Exists(strDrawing) Then
+            docDrawing = mappVisio.Documents.Open(strDrawing)
+            Console.WriteLine("Opened " & docDrawing.FullName)
+        Else
+            ' A drawing that is not there yet is made new and saved under that name (File > New, Save As).
+            docDrawing = mappVisio.Documents.Add("")
+            docDrawing.SaveAsEx(strDrawing, 0)
+            Console.WriteLine("New drawing " & docDrawing.FullName)
+        End If
         DoEvents()
 
         For intArg As Integer = 1 To args.Length - 1

@@ -3,7 +3,6 @@ Imports Microsoft.Win32
 Imports Renvarex.ProcessNavigator.AnalystEdition
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
-Imports Visio = Microsoft.Office.Interop.Visio
 
 ' Shared by the Analyst Edition job tests: the registry as an install leaves it, maps drawn from the
 ' shipped template through the Visio stand-in, and a folder of maps loaded as frmMain loads it.
@@ -23,9 +22,9 @@ Friend Module MapFixture
     End Sub
 
     ''' <summary>
-    ''' Draws a map in strFolder from the shipped template as the add-in does: masters dropped from the
-    ''' shipped stencil, connections glued, the solution XML written, then saved and closed.
-    ''' A connection "Order>Approve" makes deliverable Order an input of activity Approve;
+    ''' Draws a map in strFolder as Generate Next Level does: made from the shipped template through
+    ''' gProcessObjects, masters dropped from the shipped stencil, connections glued, then saved (with
+    ''' the solution XML the add-in writes on save) and unloaded. A connection "Order>Approve" makes deliverable Order an input of activity Approve;
     ''' "Approve>Invoice" makes Invoice an output. onPage may add more to the page before the save.
     ''' </summary>
     Friend Function MakeMap(ByVal strFolder As String, ByVal strName As String, ByVal strActivities As String(), ByVal strDeliverables As String(),
@@ -34,13 +33,7 @@ Friend Module MapFixture
         RegisterInstallation()
         Directory.CreateDirectory(strFolder)
         Dim strFile As String = Path.Combine(strFolder, strName)
-        Dim app As New Visio.Application
-        Dim doc As Visio.Document = app.Documents.Add(ProcessNavigatorSupport.TemplateFileName)
-        doc.SolutionXMLElement("Process Navigator") = "<SolutionXML Name = 'Process Navigator'><Map><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map></SolutionXML>"
-        doc.SaveAs(strFile)
-        Dim objModel As New ProcessModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
-        objModel.Maps.Add(doc, True)
-        Dim objMap As Map = objModel.Maps.Item(strFile)
+        Dim objMap As Map = gProcessObjects.Maps.CreateOrOpenMap(strFile)
         Dim objPage As MapPage = objMap.MapPages(1)
         Dim colElements As New Dictionary(Of String, Object)
         Dim dblX As Double = 1.5
@@ -63,29 +56,40 @@ Friend Module MapFixture
         Next
         If strNode <> "" Then objPage.CreateNode(strNode)
         If onPage IsNot Nothing Then onPage(objPage)
-        Using objFileInterface As New VisioInterface.VisioAPISolutionXmlFileInterface(doc)
+        ' The add-in's part when Visio saves: the map's solution XML written into the drawing.
+        Using objFileInterface As New VisioInterface.VisioAPISolutionXmlFileInterface(objMap.Document)
             objFileInterface.UpdateSolutionXML(objMap)
         End Using
-        doc.Save()
-        doc.Close()
-        objModel.Maps.Delete(strFile)
+        objMap.Save()
+        gProcessObjects.Maps.Delete(strFile)
         Return strFile
     End Function
 
     ''' <summary>
-    ''' Behind the licence check, as Main goes on: the main form on the folder as multi-map root, then the
-    ''' maps loaded into gProcessObjects as a task run loads them (frmMain.CheckAndAddAllMaps).
-    ''' Maps loaded by an earlier test are unloaded first.
+    ''' Behind the licence check, as Main goes on: the main form (one for the whole run, as in the
+    ''' program) on the folder as multi-map root, then the maps loaded into gProcessObjects as a task
+    ''' run loads them (frmMain.CheckAndAddAllMaps). Maps loaded by an earlier test are unloaded first.
     ''' </summary>
     Friend Sub LoadMaps(ByVal strFolder As String)
         RegisterInstallation()
         UnloadMaps()
         ProcessNavigatorSupport.MultiMapRoot(True) = strFolder
         ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
-        mdlMain.gfrmMainMDI = New frmMain
-        mdlMain.gfrmMainMDI.InitialiseForm()
+        If mdlMain.gfrmMainMDI Is Nothing OrElse mdlMain.gfrmMainMDI.IsDisposed Then
+            mdlMain.gfrmMainMDI = New frmMain
+            mdlMain.gfrmMainMDI.InitialiseForm()
+        Else
+            mdlMain.gfrmMainMDI.InitialiseMapsList()
+        End If
         mdlMain.LoadDocuments()
     End Sub
+
+    ''' <summary>The map as the Analyst Edition reads it from its file again.</summary>
+    Friend Function Reloaded(ByVal strFile As String) As Map
+        If gProcessObjects.Maps.IsLoaded(strFile) Then gProcessObjects.Maps.Delete(strFile)
+        gProcessObjects.Maps.Add(strFile)
+        Return gProcessObjects.Maps.Item(strFile)
+    End Function
 
     Friend Sub UnloadMaps()
         For Each strFile As String In gProcessObjects.Maps.Cast(Of Map)().Select(Function(m) m.FullPathAndFileName).ToList()
@@ -94,8 +98,6 @@ Friend Module MapFixture
         For Each strFile As String In gProcessObjects.ProcessHierarchies.Cast(Of ProcessHierarchy)().Select(Function(h) h.FullPathAndFileName).ToList()
             gProcessObjects.ProcessHierarchies.Delete(strFile)
         Next
-        If mdlMain.gfrmMainMDI IsNot Nothing Then mdlMain.gfrmMainMDI.Dispose()
-        mdlMain.gfrmMainMDI = Nothing
     End Sub
 
 End Module

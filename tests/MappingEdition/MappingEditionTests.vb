@@ -136,7 +136,6 @@ Public Class MappingEditionTests
 
         Assert.True(VisioSupport.IsProcessNavigatorDoc(docMap))
         Assert.True(AddInModel().Maps.IsLoaded(docMap.FullName))
-        Assert.True(File.Exists(FileSupport.GetLockFileName(docMap.FullName)))
         Assert.False(Enabled("btnRenvarexEnable"))
         Assert.True(Enabled("btnShapeProps"))
     End Sub

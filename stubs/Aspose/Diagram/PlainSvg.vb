@@ -61,7 +61,7 @@ Friend Module PlainSvg
             Next
         End If
         If shape.Hyperlinks.Count = 0 Then Return group
-        Dim link As V.Hyperlink = shape.Hyperlinks(1)
+        Dim link As V.Hyperlink = shape.Hyperlinks(0)
         Dim anchor As New XElement(Svg + "a", New XAttribute(XLink + "href", If(link.Address, "")), group)
         If Not String.IsNullOrEmpty(link.Description) Then anchor.Add(New XAttribute(XLink + "title", link.Description))
         Return anchor

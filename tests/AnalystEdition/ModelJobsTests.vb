@@ -1,0 +1,195 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Xunit
+
+' Part 001, jobs 19, 21, 22, 23 and 25 (import, process metrics, data managers, XSLT reports, options),
+' behind the licence check, through the classes as frmMain and clsTaskManager call them, on maps drawn
+' from the shipped template (MapFixture).
+<Collection("AnalystEdition")>
+Public Class ModelJobsTests
+    Private Const c_strAE As String = "SOFTWARE\Renvarex\Process Navigator\Analyst Edition"
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxjobs_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mcolProblems As New List(Of String)
+
+    Public Sub New()
+        Directory.CreateDirectory(mFolder)
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Rollbacks", Path.Combine(mFolder, "Rollbacks"))
+        For Each objEventProgress As HelperEventProgress In {gEventProgress, gProcessObjects.EventProgress}
+            AddHandler objEventProgress.ProgressException, Sub(s, ex) mcolProblems.Add(s & ": " & ex.ToString())
+            AddHandler objEventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add(s & ": " & d)
+        Next
+    End Sub
+
+    ''' <summary>Runs one task set from a task file, as /TaskSet: /TaskFile: does.</summary>
+    Private Sub RunTaskSet(ByVal strTasks As String)
+        Dim strTaskFile As String = Path.Combine(mFolder, "Tasks.xml")
+        File.WriteAllText(strTaskFile, "<ProcessNavigator><TaskSets><TaskSet Name=""Jobs"">" & strTasks & "</TaskSet></TaskSets></ProcessNavigator>")
+        Dim objTaskManager As New clsTaskManager
+        objTaskManager.CommandLine = "/TaskSet:""Jobs"" /TaskFile:""" & strTaskFile & """"
+        objTaskManager.RunTasks()
+    End Sub
+
+    ''' <summary>Answers the next modal dialog of type T (a form or a message box) from a timer.</summary>
+    Private Function Answer(Of T As Form)(ByVal act As Action(Of T)) As Timer
+        Dim tmr As New Timer With {.Interval = 300}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                 If frm IsNot Nothing AndAlso frm.Visible Then
+                                     tmr.Stop()
+                                     act(frm)
+                                 End If
+                             End Sub
+        tmr.Start()
+        Return tmr
+    End Function
+
+    <Fact>
+    Public Sub ImportFromCatalogueTaskRebuildsTheMapsOfTheCatalogue()
+        Dim strSource As String = Path.Combine(mFolder, "Source")
+        MakeMap(strSource, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        LoadMaps(strSource)
+        Dim strTarget As String = Path.Combine(mFolder, "Target")
+        Directory.CreateDirectory(strTarget)
+        gProcessObjects.WriteXMLCatalogue(Path.Combine(strTarget, "catalogue.xml"))
+        LoadMaps(strTarget)
+
+        RunTaskSet("<Task Type=""IMPORTFROMCATALOGUE"" Source=""" & Path.Combine(strTarget, "catalogue.xml") & """/>")
+
+        ' The map is made from the template with the catalogue's page queued as a load-time action;
+        ' the Mapping Edition draws it when Visio next opens the map.
+        Dim strMap As String = Path.Combine(strTarget, "order.vsdx")
+        Assert.True(File.Exists(strMap), String.Join(Environment.NewLine, mcolProblems))
+        Using objFile As Renvarex.DataAccess.VisioFileInterface.VisioFileInterface = Renvarex.DataAccess.VisioFileInterface.VisioFileInterface.GetVisioFileInterface(strMap, FileAccess.Read)
+            Dim objAction As Renvarex.DataAccess.VisioFileInterface.GenerateFromCatalogueLTPItem = Assert.Single(New Renvarex.DataAccess.VisioFileInterface.LoadTimeProcessingInterface(objFile).ReadGenerateFromCatalogue())
+            Assert.Equal(Path.Combine(strTarget, "catalogue.xml"), objAction.CatalogueFileName)
+            Assert.Equal(Path.Combine(strSource, "order.vsdx"), Assert.Single(objAction.ReadGenerateFileFromCatalogue()).FileRef)
+        End Using
+        UnloadMaps()
+    End Sub
+
+    <Fact>
+    Public Sub RefreshProcessMetricsWritesTheStatusComparisonAndTransformationReports()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        For Each strSite As String In {"Maps for As-Is", "Maps for To-Be"}
+            MakeMap(Path.Combine(strRoot, strSite), "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        Next
+        Dim strOut As String = Path.Combine(mFolder, "Metrics")
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", strOut)
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Simulation Runs", 20)
+        LoadMaps(strRoot)
+
+        RunTaskSet("<Task Type=""REFRESHPROCESSMETRICS""/>")
+
+        Dim strReports As String() = Directory.GetFiles(strOut, "*.docx", SearchOption.AllDirectories)
+        Dim strNames As String = String.Join(", ", strReports.Select(Function(f) f.Substring(strOut.Length)))
+        Assert.True(strReports.Count(Function(f) Path.GetFileName(f) = "PSR.docx") = 2 AndAlso strReports.Any(Function(f) Path.GetFileName(f) = "PCR.docx") AndAlso strReports.Any(Function(f) Path.GetFileName(f) = "PTR.docx"),
+                    strNames & Environment.NewLine & String.Join(Environment.NewLine, mcolProblems))
+        Using objPSR As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strReports.First(Function(f) f.EndsWith(Path.Combine("To-Be", "PSR.docx"))), False)
+            Assert.Contains("Process Status Report for 'Library\To-Be'", objPSR.MainDocumentPart.Document.Body.InnerText)
+        End Using
+        UnloadMaps()
+    End Sub
+
+    <Fact>
+    Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        LoadMaps(strRoot)
+        Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
+
+        ' Data Manager > Create: the dialog with the multi-map root and an activity property ticked, then
+        ' the settings copied into the Data Manager as frmMain.DisplayDM does.
+        Dim frmDM As New frmDataManager
+        frmDM.Create()
+        frmDM.tvFolders.Nodes(0).Checked = True
+        frmDM.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
+        frmDM.cmdOK.PerformClick()
+        Assert.True(frmDM.bolOK, String.Join(Environment.NewLine, mcolProblems))
+        Dim objDM As New DataManager(strFile)
+        objDM.ChosenFiles = frmDM.ChosenFoldersAndFiles(False, True)
+        objDM.ChosenFolders = frmDM.ChosenFoldersAndFiles(True, False)
+        For Each strProperty In frmDM.ChosenProperties()
+            objDM.AddObject(strProperty, False)
+        Next
+        objDM.LevelScope = frmDM.LevelScope
+        objDM.ChosenLevels = frmDM.ChosenLevels
+        objDM.EndToEndOnly = frmDM.EndToEndOnly
+        objDM.ExternalOnly = frmDM.ExternalOnly
+        objDM.InternalOnly = frmDM.InternalOnly
+        objDM.SpecificProperties = frmDM.SpecificProperties
+        objDM.SyncConflict = frmDM.SyncConflict
+        objDM.SyncDirection = frmDM.SyncDirection
+        objDM.BaseFile = frmDM.BaseFile
+        Try
+            objDM.Create(True)
+        Catch ex As System.ComponentModel.Win32Exception
+            ' Create opens the new workbook with its program; there is none here.
+        End Try
+
+        Dim objWorkbook As New Aspose.Cells.Workbook(strFile)
+        Dim objSheet As Aspose.Cells.Worksheet = objWorkbook.Worksheets("Activity")
+        Assert.True(objSheet.Cells.FindString("Approve order", Nothing) IsNot Nothing, String.Join(Environment.NewLine, mcolProblems))
+        UnloadMaps()
+    End Sub
+
+    <Fact>
+    Public Sub UserDefinedReportTransformsTheLoadedMapsIntoTheReportsFolder()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        LoadMaps(strRoot)
+        Dim strReports As String = Path.Combine(mFolder, "Reports")
+        Directory.CreateDirectory(strReports)
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Reports", strReports)
+        Dim strTransform As String = Path.Combine(mFolder, "Activities.xsl")
+        File.WriteAllText(strTransform, "<xsl:stylesheet version=""1.0"" xmlns:xsl=""http://www.w3.org/1999/XSL/Transform""><xsl:template match=""/""><html><body>" &
+                          "<xsl:for-each select=""//Activity/Name""><p><xsl:value-of select="".""/></p></xsl:for-each></body></html></xsl:template></xsl:stylesheet>")
+
+        ' Reports: the report definition chosen, Generate pressed and the question answered Yes.
+        Dim frmReport As New frmXSLTransform
+        frmReport.txtXSLFile.Text = strTransform
+        Using tmrYes As Timer = Answer(Of Form)(Sub(frm) frm.DialogResult = DialogResult.Yes)
+            frmReport.Button4.PerformClick()
+        End Using
+
+        Dim strReport As String = Assert.Single(Directory.GetFiles(strReports, "*Activities.html"))
+        Assert.Contains("<p>Approve order</p>", File.ReadAllText(strReport))
+        UnloadMaps()
+    End Sub
+
+    <Fact>
+    Public Sub OptionsAndMappingOptionsDialogsSaveWhatTheUserSets()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        Dim strOther As String = Path.Combine(mFolder, "Other Library")
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order"})
+        MakeMap(strOther, "invoice.vsdx", {"Send invoice"}, {"Invoice"})
+        LoadMaps(strRoot)
+
+        ' Tools > Options: another multi-map root, OK; the map list shows that library.
+        Using tmrOptions As Timer = Answer(Of frmOptions)(Sub(frm)
+                                                              frm.txtMultiMapRootLocation.Text = strOther
+                                                              frm.cmdOK.PerformClick()
+                                                          End Sub)
+            gfrmMainMDI.mnuToolsOption.PerformClick()
+        End Using
+        Assert.Equal(strOther, ProcessNavigatorSupport.MultiMapRoot(True))
+        Assert.Equal("invoice", Assert.Single(gfrmMainMDI.lvwMaps.Items.Cast(Of ListViewItem)()).SubItems(1).Text)
+
+        ' Mapping Options: the IDEF tab option turned over, OK; the Mapping Edition reads it from the registry.
+        Dim blnShowIDEF As Boolean = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False))
+        Using tmrMapping As Timer = Answer(Of Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)(Sub(frm)
+                                                                                                               CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked = Not blnShowIDEF
+                                                                                                               CType(frm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                                               If frm.Visible Then frm.Close()
+                                                                                                           End Sub)
+            gfrmMainMDI.mnuMappingOptions.PerformClick()
+        End Using
+        Assert.Equal(Not blnShowIDEF, CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False)))
+        UnloadMaps()
+    End Sub
+
+End Class
