@@ -109,8 +109,8 @@ Public Class VisioOffloadingDeadletterService
                                        closeCompletionSource.SetResult(True)
                                    End Sub)
 
-        ' Messages are handled one at a time. With AutoComplete off, returning from the handler
-        ' does not complete the message.
+        ' Messages are handled one at a time. With AutoComplete off, the handler completes each
+        ' message itself once its reply is sent.
         receiver.OnMessageAsync(Function(m) ProcessMessage(m, sender, cancellationToken), New OnMessageOptions With {.AutoComplete = False, .MaxConcurrentCalls = 1})
         Tracing.VisioOffloadingDeadletterServiceEventSource.Log.ReadyForMessages()
         Await closeCompletionSource.Task
@@ -136,6 +136,7 @@ Public Class VisioOffloadingDeadletterService
         Catch ex As Exception
             Tracing.VisioOffloadingDeadletterServiceEventSource.Log.Exception(ex.ToString())
         End Try
+        Await message.CompleteAsync()
     End Function
 
     Private Function OutputPropertiesToMessageDetails(properties As IDictionary(Of String, Object)) As String

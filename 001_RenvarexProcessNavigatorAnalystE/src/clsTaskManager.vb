@@ -775,7 +775,7 @@ Friend Class clsTaskManager
                                     gEventProgress.ReportEvent("Task " & UCase(CStr(enc.Item(UCase(c_mstrTaskArgumentType)))) & " is not valid for activation type " & mActivationType.ToString, ProcessNavigatorConstants.enumMessageType.trException)
                                 End If
                             Case c_mstrResetLibraryFiles
-                                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineLockForApproval))
+                                gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineResetLibraryFiles))
                                 ProcessResetLibraryFiles(enc)
                             Case Else
                                 ' Unknown Type values are reported and skipped; they do not

@@ -37,10 +37,11 @@ Module mdlMain
     Private WithEvents mProcessObjectsEventProgressSink As HelperEventProgress = gProcessObjects.EventProgress
     ''' <summary>
     ''' Created when the module loads, because the sink on the next line reads its EventProgress at
-    ''' that moment.
+    ''' that moment. Without a display (Mono can make no form there) it is not created: only the
+    ''' forms report through it, and a non-interactive run shows none.
     ''' </summary>
-    Friend gfrmConfigure As New Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure
-    Private WithEvents mMappingOptionsEventProgressSink As HelperEventProgress = gfrmConfigure.EventProgress
+    Friend gfrmConfigure As Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure = If(ProcessNavigatorSupport.RunMode = enumRunMode.trWindowsNonUserInteractive, Nothing, New Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)
+    Private WithEvents mMappingOptionsEventProgressSink As HelperEventProgress = gfrmConfigure?.EventProgress
     Friend gfrmMainMDI As Renvarex.ProcessNavigator.AnalystEdition.frmMain
 
     ''' <summary>
@@ -308,7 +309,8 @@ Module mdlMain
                 If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "1", Now.ToString, Now.Millisecond.ToString))
 
                 'ensure appearance is no different between Windows 7 and Windows XP forms
-                Application.EnableVisualStyles()
+                '(there are no forms without a display, and Mono throws there)
+                If ProcessNavigatorSupport.RunMode <> enumRunMode.trWindowsNonUserInteractive Then Application.EnableVisualStyles()
                 If strStartupLogging = "1" Then Call FileSupport.WriteToFile(strProcessNavigatorFolder & "\" & "RenvarexLog" & ".txt", String.Format("line {0}: {1}:{2}", "2", Now.ToString, Now.Millisecond.ToString))
 
                 ' Logging must be configured before any task or form raises a message.

@@ -389,10 +389,12 @@ Public Class IVDocuments
         Get
             If TypeOf NameOrIndex Is String Then
                 Dim d As Document = Find(CStr(NameOrIndex))
-                If d Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Object name not found.", -2032465660)
+                If d Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Invalid document identifier.", -2032465760)
                 Return d
             End If
-            Return mList(Convert.ToInt32(NameOrIndex) - 1)
+            Dim i As Integer = Convert.ToInt32(NameOrIndex)
+            If i < 1 OrElse i > mList.Count Then Throw New System.Runtime.InteropServices.COMException("Invalid document identifier.", -2032465760)
+            Return mList(i - 1)
         End Get
     End Property
 

@@ -88,6 +88,23 @@ Public Class AnalystEditionTests
     End Sub
 
     <Fact>
+    Public Sub WithoutADisplayTheTaskSetRunsAsAScheduledRunAndEnds()
+        ' A scheduled run: no display, so no window; the task set runs and the program ends.
+        File.WriteAllText(Path.Combine(mFolder, "tasks.xml"), "<ProcessNavigator><TaskSets><TaskSet Name=""Nightly""><Task Type=""SETMULTIMAPROOT"" NewFolder=""" & mFolder & """/></TaskSet></TaskSets></ProcessNavigator>")
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" /TaskSet:Nightly /TaskFile:tasks.xml /P:progress.log", GetType(frmMain).Assembly.Location))
+        psi.UseShellExecute = False
+        psi.WorkingDirectory = mFolder
+        psi.EnvironmentVariables("HOME") = mFolder
+        psi.EnvironmentVariables.Remove("DISPLAY")
+        Using prc As Process = Process.Start(psi)
+            Assert.True(prc.WaitForExit(90000))
+        End Using
+        Dim strText As String = File.ReadAllText(Path.Combine(mFolder, "progress.log"))
+        Assert.Contains("Finished task set Nightly", strText)
+        Assert.DoesNotContain("error", strText.ToLower())
+    End Sub
+
+    <Fact>
     Public Sub ExportToProjectWritesATaskPerActivityLinkedToItsPredecessor()
         Dim strSource As String = Path.Combine(mFolder, "hierarchy.xml")
         Dim strTarget As String = Path.Combine(mFolder, "project.xml")

@@ -19,10 +19,6 @@ Public Class ApprovalAndHelpJobsTests
         File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Approve"">" &
                           "<Task Type=""LOCKFORAPPROVAL"" Filenames=""" & strMap & """/></TaskSet></TaskSets></ProcessNavigator>")
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Task Definition File", strTasks)
-        AddHandler gEventProgress.ProgressDisplayMessage, Sub(m, st) File.AppendAllText("/tmp/rvx/jobsD/dbg.txt", Now.ToString("mm:ss.fff") & " MSG " & m & vbLf)
-        AddHandler gEventProgress.ProgressException, Sub(m, ex) File.AppendAllText("/tmp/rvx/jobsD/dbg.txt", Now.ToString("mm:ss.fff") & "EXC " & m & " " & ex.ToString() & vbLf)
-        AddHandler gEventProgress.ProgressExceptionFromString, Sub(m, ex) File.AppendAllText("/tmp/rvx/jobsD/dbg.txt", Now.ToString("mm:ss.fff") & "EXS " & m & " " & ex & vbLf)
-        File.AppendAllText("/tmp/rvx/jobsD/dbg.txt", Now.ToString("mm:ss.fff") & " START" & vbLf)
         Try
             ' Tools > Run Task Set, as frmMain.RunTaskSet runs the set picked; the map list's file
             ' watcher then reloads the saved map, which runs its load-time actions.
@@ -35,7 +31,6 @@ Public Class ApprovalAndHelpJobsTests
             Assert.Equal(ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval, gProcessObjects.Maps.Item(strMap).LoadStatus)
 
             ' Tools > Unlock Selected Maps Pending Approval.
-            File.AppendAllText("/tmp/rvx/jobsD/dbg.txt", Now.ToString("mm:ss.fff") & " UNLOCK" & vbLf)
             mdlMain.gfrmMainMDI.mnuToolsUnlock.PerformClick()
             Assert.True(WatcherReloads(strMap, False))
         Finally

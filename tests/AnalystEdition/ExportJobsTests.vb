@@ -17,6 +17,8 @@ Public Class ExportJobsTests
 
     Public Sub New()
         Directory.CreateDirectory(mOut)
+        ' As a Visio 2013-2016 install leaves it (VisioSupport.GetRegisteredVisioVersion reads it beside .vsd).
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
         ProcessNavigatorSupport.mblnProgressLog = True 'DEBUG
         ProcessNavigatorSupport.mstrProgressLogFileName = "/tmp/rvx/jobsB-progress.log" 'DEBUG
         ProcessNavigatorSupport.mblnActionLog = True 'DEBUG
@@ -106,6 +108,7 @@ Public Class ExportJobsTests
 
         Dim objTaskManager As New clsTaskManager With {.CommandLine = "/TaskSet:Export /TaskFile:""" & strTasks & """"}
         objTaskManager.RunTasks()
+        Assert.True(File.Exists(strWorkbook), "DEBUG " & FileSupport.SaveWorkbookToFile(gProcessObjects.Maps.ExportToExcel(strWorkbook), strWorkbook, 1)) 'DEBUG
 
         Assert.NotNull(New Aspose.Cells.Workbook(strWorkbook).Worksheets(0).Cells.FindString("Approve order", Nothing))
         Assert.NotNull(New Aspose.Cells.Workbook(Path.ChangeExtension(strMap, "xls")).Worksheets(0).Cells.FindString("Approve order", Nothing))
@@ -130,7 +133,7 @@ Public Class ExportJobsTests
         Dim app As New Visio.Application
         Dim doc As Visio.Document = app.Documents.Open(strMap)
         Dim shpActivity As Visio.Shape = doc.Pages(1).Shapes.Cast(Of Visio.Shape)().Single(Function(s) s.Text = "Approve order")
-        Console.WriteLine("DEBUG formula [" & shpActivity.Cells("Prop.Owner").Formula & "]") 'DEBUG
+        Assert.True(False, "DEBUG formula [" & shpActivity.Cells("Prop.Owner").Formula & "]") 'DEBUG
         Assert.Equal("Sales desk", shpActivity.Cells("Prop.Owner").ResultStr(""))
         doc.Close()
     End Sub

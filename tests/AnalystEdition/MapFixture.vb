@@ -10,11 +10,12 @@ Friend Module MapFixture
 
     ''' <summary>
     ''' The installation folder is the test output (the 001 project copies Process Navigator\Templates
-    ''' and Stencils\Renvarex there); .vsd names Visio 2013. No user override of template or stencil.
+    ''' and Stencils\Renvarex there); .vsd and Visio.Drawing\CurVer name Visio 2013 or later. No user override of template or stencil.
     ''' </summary>
     Friend Sub RegisterInstallation()
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Renvarex\Process Navigator").SetValue("Installation Folder", AppDomain.CurrentDomain.BaseDirectory)
         Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
         Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition")
             key.DeleteValue("Template File", False)
             key.DeleteValue("Stencil File", False)

@@ -35,10 +35,10 @@ Public Class ModelJobsTests
     End Sub
 
     ''' <summary>Answers the next modal dialog of type T (a form or a message box) from a timer.</summary>
-    Private Function Answer(Of T As Form)(ByVal act As Action(Of T)) As Timer
+    Private Function Answer(Of T As Form)(ByVal act As Action(Of T), Optional ByVal strTypeName As String = Nothing) As Timer
         Dim tmr As New Timer With {.Interval = 300}
         AddHandler tmr.Tick, Sub()
-                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) strTypeName Is Nothing OrElse f.GetType().Name = strTypeName)
                                  If frm IsNot Nothing AndAlso frm.Visible Then
                                      tmr.Stop()
                                      act(frm)
@@ -106,9 +106,13 @@ Public Class ModelJobsTests
         ' the settings copied into the Data Manager as frmMain.DisplayDM does.
         Dim frmDM As New frmDataManager
         frmDM.Create()
-        frmDM.tvFolders.Nodes(0).Checked = True
-        frmDM.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
-        frmDM.cmdOK.PerformClick()
+        Using tmrDM As Timer = Answer(Of frmDataManager)(Sub(frm)
+                                                             frm.tvFolders.Nodes(0).Checked = True
+                                                             frm.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
+                                                             frm.cmdOK.PerformClick()
+                                                         End Sub)
+            frmDM.ShowDialog(gfrmMainMDI)
+        End Using
         Assert.True(frmDM.bolOK, String.Join(Environment.NewLine, mcolProblems))
         Dim objDM As New DataManager(strFile)
         objDM.ChosenFiles = frmDM.ChosenFoldersAndFiles(False, True)
@@ -150,10 +154,13 @@ Public Class ModelJobsTests
                           "<xsl:for-each select=""//Activity/Name""><p><xsl:value-of select="".""/></p></xsl:for-each></body></html></xsl:template></xsl:stylesheet>")
 
         ' Reports: the report definition chosen, Generate pressed and the question answered Yes.
-        Dim frmReport As New frmXSLTransform
-        frmReport.txtXSLFile.Text = strTransform
-        Using tmrYes As Timer = Answer(Of Form)(Sub(frm) frm.DialogResult = DialogResult.Yes)
-            frmReport.Button4.PerformClick()
+        Using tmrYes As Timer = Answer(Of Form)(Sub(frm) frm.DialogResult = DialogResult.Yes, "MessageBoxForm")
+            Using tmrReport As Timer = Answer(Of frmXSLTransform)(Sub(frm)
+                                                                      frm.txtXSLFile.Text = strTransform
+                                                                      frm.Button4.PerformClick()
+                                                                  End Sub)
+                gfrmMainMDI.mnuReports.PerformClick()
+            End Using
         End Using
 
         Dim strReport As String = Assert.Single(Directory.GetFiles(strReports, "*Activities.html"))
@@ -183,12 +190,13 @@ Public Class ModelJobsTests
         Dim blnShowIDEF As Boolean = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False))
         Using tmrMapping As Timer = Answer(Of Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)(Sub(frm)
                                                                                                                CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked = Not blnShowIDEF
+                                                                                                               Console.WriteLine("DBGM " & CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked & " " & blnShowIDEF)
                                                                                                                CType(frm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
                                                                                                                If frm.Visible Then frm.Close()
                                                                                                            End Sub)
             gfrmMainMDI.mnuMappingOptions.PerformClick()
         End Using
-        Assert.Equal(Not blnShowIDEF, CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False)))
+        Assert.True(Not blnShowIDEF = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False)), String.Join(Environment.NewLine, mcolProblems))
         UnloadMaps()
     End Sub
 

@@ -16,7 +16,10 @@ Public Class UpdateJobsTests
 
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxupd_" & Guid.NewGuid().ToString("N"))
 
+    Private Shared sblnDbg As Boolean
     Public Sub New()
+        If sblnDbg Then Return
+        sblnDbg = True
         AddHandler gEventProgress.ProgressException, Sub(a, ex) Console.WriteLine("DBG " & a & ex.ToString())
         AddHandler gEventProgress.ProgressExceptionFromString, Sub(a, ex) Console.WriteLine("DBG " & a & ex)
         AddHandler gProcessObjects.EventProgress.ProgressException, Sub(a, ex) Console.WriteLine("DBG " & a & ex.ToString())

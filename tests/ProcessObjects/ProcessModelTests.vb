@@ -125,7 +125,9 @@ Public Class ProcessModelTests
         doc.SaveAs(strFile)
         doc.Close()
         Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
-        Assert.Equal(ProcessNavigatorConstants.enumPNDocumentType.trUnknown, objModel.GetPNDocumentType(strFile))
+        ' A drawing that is not enabled has no solution part: the read fails with the NullReferenceException
+        ' that 001's TryFileWithErrorHandling reports as "Please check that the file is enabled."
+        Assert.Throws(Of NullReferenceException)(Function() objModel.GetPNDocumentType(strFile))
 
         objModel.SaveUsingVisioNoProgressNoDialogs(strFile, True, True, True)
 

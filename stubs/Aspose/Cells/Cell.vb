@@ -27,8 +27,13 @@ Public Class Cell
         Dim cell As ICell = row.GetCell(_column)
         If cell Is Nothing AndAlso create Then
             cell = row.CreateCell(_column)
-            ' A new cell takes its column's style, as one typed into the sheet does.
-            Dim columnStyle As ICellStyle = _worksheet.Sheet.GetColumnStyle(_column)
+            ' A new cell takes its column's style, as one typed into the sheet does. NPOI throws for a
+            ' column defined with no style (one hidden or sized): that column has none to give.
+            Dim columnStyle As ICellStyle = Nothing
+            Try
+                columnStyle = _worksheet.Sheet.GetColumnStyle(_column)
+            Catch ex As InvalidOperationException
+            End Try
             If columnStyle IsNot Nothing Then cell.CellStyle = columnStyle
         End If
         Return cell

@@ -31,9 +31,11 @@ Public Class Workbook
         _worksheets = New WorksheetCollection(Me)
     End Sub
 
-    ' Reads the whole stream first, so no file stays open, then tells the formats apart by their
-    ' first bytes: a zip package (xlsx), an OLE2 file (xls), or XML (SpreadsheetML).
+    ' Reads the whole stream first (from its start, wherever the writer left it), so no file stays
+    ' open, then tells the formats apart by their first bytes: a zip package (xlsx), an OLE2 file
+    ' (xls), or XML (SpreadsheetML).
     Private Shared Function Load(stream As Stream) As IWorkbook
+        If stream.CanSeek Then stream.Position = 0
         Dim buffer As New MemoryStream()
         stream.CopyTo(buffer)
         Dim bytes As Byte() = buffer.ToArray()
