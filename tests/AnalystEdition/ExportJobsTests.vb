@@ -29,7 +29,10 @@ Public Class ExportJobsTests
         ' The main form of an earlier test, disposed by LoadMaps, must stop handling the model's events
         ' (its emptied status bar fails them): detached here, as the program has only the one form.
         If mdlMain.gfrmMainMDI IsNot Nothing Then GetType(frmMain).GetProperty("mobjProcessModel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mdlMain.gfrmMainMDI, Nothing)
-        Return MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell", onPage)
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell", onPage)
+        ' MakeMap leaves the drawing open in Visio; Visio closes as a generating job ends.
+        gProcessObjects.CloseVisio()
+        Return strMap
     End Function
 
     <Fact>
@@ -126,6 +129,7 @@ Public Class ExportJobsTests
         Dim objActivity As Activity = objMap.Activities.Cast(Of Activity)().Single()
         objMap.AddUpdateCustomPropertyLoadTimeAction(objActivity.MatchingReference, "Owner", "Sales desk")
         objMap.SaveLoadTimeActions()
+        File.Copy(strMap, "/tmp/rvx/jobsB-lta.vsdx", True) 'DEBUG
 
         Dim objUpgrade As New clsUpgradeMaps
         objUpgrade.Upgrade(True, Nothing)

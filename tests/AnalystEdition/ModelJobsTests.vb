@@ -190,8 +190,9 @@ Public Class ModelJobsTests
         Dim blnShowIDEF As Boolean = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False))
         Using tmrMapping As Timer = Answer(Of Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)(Sub(frm)
                                                                                                                CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked = Not blnShowIDEF
-                                                                                                               Console.WriteLine("DBGM " & CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked & " " & blnShowIDEF)
+                                                                                                               Console.WriteLine("DBGM " & frm.cmdOK.CanSelect & frm.cmdOK.Enabled & frm.cmdOK.Visible & frm.Enabled & " " & CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked)
                                                                                                                CType(frm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                                               Console.WriteLine("DBGM2 " & frm.Visible & " " & CStr(Registry.CurrentUser.OpenSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").GetValue("ShowIDEFTab", "none")) & String.Join("/", mcolProblems))
                                                                                                                If frm.Visible Then frm.Close()
                                                                                                            End Sub)
             gfrmMainMDI.mnuMappingOptions.PerformClick()

@@ -1,0 +1,91 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Xunit
+Imports Visio = Microsoft.Office.Interop.Visio
+
+' Part 001, jobs 9 to 11 (refresh inheritance, generate next level, generate process hierarchy):
+' behind the licence check, each class called as clsTaskManager or its frmMain wizard calls it, on a
+' two-level model drawn from the shipped template: "Sell" on the top map, drilled down into a map
+' whose node is "Sell".
+<Collection("AnalystEdition")>
+Public Class GenerateJobsTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxgen_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        UnloadMaps()
+    End Sub
+
+    Private Function MakeTwoLevels(Optional ByVal onTopPage As Action(Of MapPage) = Nothing) As String
+        MakeMap(mFolder, "top.vsdx", {"Sell"}, {}, strNode:="Company", onPage:=onTopPage)
+        Return MakeMap(mFolder, "sell.vsdx", {"Take order", "Ship goods"}, {}, strNode:="Sell")
+    End Function
+
+    ''' <summary>The texts of the shapes on the drawing's pages, as Visio shows them.</summary>
+    Private Function ShapeTexts(ByVal strFile As String) As List(Of String)
+        Dim doc As Visio.Document = New Visio.Application().Documents.Open(strFile)
+        Try
+            Return doc.Pages.Cast(Of Visio.Page)().SelectMany(Function(p) p.Shapes.Cast(Of Visio.Shape)()).Select(Function(s) s.Text).ToList()
+        Finally
+            doc.Close()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub RefreshInheritanceCopiesAnInheritablePropertyDownToTheChildActivities()
+        Dim strProperties As String = Path.Combine(mFolder, "Properties.xml")
+        Directory.CreateDirectory(mFolder)
+        File.WriteAllText(strProperties, "<Properties><ActivityProperties><group groupName=""G"" groupCaption=""General"">" &
+            "<row rowName=""Owner"" rowCaption=""Owner"" rowType=""0"" rowInheritable=""true""></row>" &
+            "</group></ActivityProperties><DeliverableProperties/><NodeProperties/></Properties>")
+        Dim strSell As String = MakeTwoLevels(Sub(p) p.Activities.Cast(Of Activity)().Single().Properties.Item("Owner", True).Value = "Sales")
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition")
+            key.SetValue("Properties XML File", strProperties)
+            Try
+                LoadMaps(mFolder)
+
+                Dim inherit As New clsInherit
+                inherit.PerformInheritance()
+
+                Assert.All(Reloaded(strSell).Activities.Cast(Of Activity)(), Sub(a) Assert.Equal("Sales", a.Properties.Item("Owner").Value))
+            Finally
+                key.DeleteValue("Properties XML File", False)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenerateNextLevelDrawsAnActivityPerSelectedPage()
+        Dim strSell As String = MakeTwoLevels()
+        LoadMaps(mFolder)
+        Dim strTarget As String = Path.Combine(mFolder, "next", "level.vsdm")
+
+        Dim objGNL As New clsGNL
+        objGNL.MapPages = New Collection From {gProcessObjects.Maps.Item(strSell).MapPages(1)}
+        objGNL.FullPathAndFileName = strTarget
+        objGNL.PageName = "Map Page-1"
+        objGNL.GenerateNextLevel()
+
+        Assert.Contains("Sell", ShapeTexts(strTarget))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateProcessHierarchyDrawsEveryProcessLevel()
+        MakeTwoLevels()
+        LoadMaps(mFolder)
+        Dim strTarget As String = Path.Combine(mFolder, "hierarchy", "hierarchy.vsdx")
+        Directory.CreateDirectory(Path.GetDirectoryName(strTarget))
+
+        Dim phGenerator As New clsProcessHierarchy
+        phGenerator.FullPathAndFileName = strTarget
+        phGenerator.GenerateProcessHierarchy(False)
+
+        Dim colTexts As List(Of String) = ShapeTexts(strTarget)
+        Assert.Contains("Sell", colTexts)
+        Assert.Contains("Take order", colTexts)
+    End Sub
+
+End Class
