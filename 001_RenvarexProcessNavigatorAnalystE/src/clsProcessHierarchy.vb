@@ -209,8 +209,9 @@ Public Class clsProcessHierarchy
                     ' Close Visio if we opened it to generate the Process Hierarchy.
                     gProcessObjects.CloseVisio()
                 Else
-                    ' Close the processhierarchy chart if we opened it.
-                    If objHierarchy IsNot Nothing Then gProcessObjects.ProcessHierarchies.EndVisioScope(objHierarchy.FullPathAndFileName, False, True, True)
+                    ' Close the processhierarchy chart if we opened it and it is still loaded (a
+                    ' finished chart was already removed from the loaded hierarchies above).
+                    If objHierarchy IsNot Nothing AndAlso gProcessObjects.ProcessHierarchies.IsLoaded(objHierarchy.FullPathAndFileName) Then gProcessObjects.ProcessHierarchies.EndVisioScope(objHierarchy.FullPathAndFileName, False, True, True)
                 End If
             End If
 

@@ -17,18 +17,9 @@ Public Class ExportJobsTests
 
     Public Sub New()
         Directory.CreateDirectory(mOut)
-        ' As a Visio 2013-2016 install leaves it (VisioSupport.GetRegisteredVisioVersion reads it beside .vsd).
-        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
-        ProcessNavigatorSupport.mblnProgressLog = True 'DEBUG
-        ProcessNavigatorSupport.mstrProgressLogFileName = "/tmp/rvx/jobsB-progress.log" 'DEBUG
-        ProcessNavigatorSupport.mblnActionLog = True 'DEBUG
-        ProcessNavigatorSupport.mstrActionLogFileName = "/tmp/rvx/jobsB-action.log" 'DEBUG
     End Sub
 
     Private Function MakeOrderMap(Optional ByVal onPage As Action(Of MapPage) = Nothing) As String
-        ' The main form of an earlier test, disposed by LoadMaps, must stop handling the model's events
-        ' (its emptied status bar fails them): detached here, as the program has only the one form.
-        If mdlMain.gfrmMainMDI IsNot Nothing Then GetType(frmMain).GetProperty("mobjProcessModel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mdlMain.gfrmMainMDI, Nothing)
         Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell", onPage)
         ' MakeMap leaves the drawing open in Visio; Visio closes as a generating job ends.
         gProcessObjects.CloseVisio()
@@ -111,7 +102,6 @@ Public Class ExportJobsTests
 
         Dim objTaskManager As New clsTaskManager With {.CommandLine = "/TaskSet:Export /TaskFile:""" & strTasks & """"}
         objTaskManager.RunTasks()
-        Assert.True(File.Exists(strWorkbook), "DEBUG " & FileSupport.SaveWorkbookToFile(gProcessObjects.Maps.ExportToExcel(strWorkbook), strWorkbook, 1)) 'DEBUG
 
         Assert.NotNull(New Aspose.Cells.Workbook(strWorkbook).Worksheets(0).Cells.FindString("Approve order", Nothing))
         Assert.NotNull(New Aspose.Cells.Workbook(Path.ChangeExtension(strMap, "xls")).Worksheets(0).Cells.FindString("Approve order", Nothing))
@@ -129,7 +119,6 @@ Public Class ExportJobsTests
         Dim objActivity As Activity = objMap.Activities.Cast(Of Activity)().Single()
         objMap.AddUpdateCustomPropertyLoadTimeAction(objActivity.MatchingReference, "Owner", "Sales desk")
         objMap.SaveLoadTimeActions()
-        File.Copy(strMap, "/tmp/rvx/jobsB-lta.vsdx", True) 'DEBUG
 
         Dim objUpgrade As New clsUpgradeMaps
         objUpgrade.Upgrade(True, Nothing)
@@ -137,7 +126,6 @@ Public Class ExportJobsTests
         Dim app As New Visio.Application
         Dim doc As Visio.Document = app.Documents.Open(strMap)
         Dim shpActivity As Visio.Shape = doc.Pages(1).Shapes.Cast(Of Visio.Shape)().Single(Function(s) s.Text = "Approve order")
-        Assert.True(False, "DEBUG formula [" & shpActivity.Cells("Prop.Owner").Formula & "]") 'DEBUG
         Assert.Equal("Sales desk", shpActivity.Cells("Prop.Owner").ResultStr(""))
         doc.Close()
     End Sub

@@ -1,6 +1,8 @@
 Imports System.IO
 Imports Microsoft.Win32
+Imports Renvarex.DataAccess.VisioFileInterface
 Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 Imports Visio = Microsoft.Office.Interop.Visio
@@ -19,9 +21,24 @@ Public Class GenerateJobsTests
         UnloadMaps()
     End Sub
 
+    ''' <summary>
+    ''' "Sell" drills down to the lower map, whose node links back up to the top map (queued in its
+    ''' file as Generate Next Level queues it).
+    ''' </summary>
     Private Function MakeTwoLevels(Optional ByVal onTopPage As Action(Of MapPage) = Nothing) As String
-        MakeMap(mFolder, "top.vsdx", {"Sell"}, {}, strNode:="Company", onPage:=onTopPage)
-        Return MakeMap(mFolder, "sell.vsdx", {"Take order", "Ship goods"}, {}, strNode:="Sell")
+        Dim strTop As String = MakeMap(mFolder, "top.vsdx", {"Sell"}, {}, strNode:="Company",
+                                       onPage:=Sub(p)
+                                                   p.Activities.Cast(Of Activity)().Single().HyperlinkAddress = "sell.vsdx"
+                                                   If onTopPage IsNot Nothing Then onTopPage(p)
+                                               End Sub)
+        Dim strNodeId As String = Nothing
+        Dim strSell As String = MakeMap(mFolder, "sell.vsdx", {"Take order", "Ship goods"}, {}, strNode:="Sell", onPage:=Sub(p) strNodeId = p.Node.UniqueID)
+        Using objFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(strSell, FileAccess.ReadWrite, False)
+            Dim objActions As New LoadTimeProcessingInterface(objFile)
+            objActions.AddBackButton(0.9, 0.8, FileSupport.GetRelativePath(strSell, strTop, Nothing), "Page-1", strNodeId)
+            objActions.Save(objFile)
+        End Using
+        Return strSell
     End Function
 
     ''' <summary>The texts of the shapes on the drawing's pages, as Visio shows them.</summary>

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports Microsoft.Win32
 Imports Renvarex.ProcessNavigator.AnalystEdition
 Imports Renvarex.ProcessNavigator.Common.Helper
@@ -73,6 +74,7 @@ Friend Module MapFixture
     ''' </summary>
     Friend Sub LoadMaps(ByVal strFolder As String)
         RegisterInstallation()
+        DropDisposedMainForms()
         UnloadMaps()
         ProcessNavigatorSupport.MultiMapRoot(True) = strFolder
         ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
@@ -98,6 +100,27 @@ Friend Module MapFixture
         Next
         For Each strFile As String In gProcessObjects.ProcessHierarchies.Cast(Of ProcessHierarchy)().Select(Function(h) h.FullPathAndFileName).ToList()
             gProcessObjects.ProcessHierarchies.Delete(strFile)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The program has one main form for its life; a test that disposed its own frmMain leaves the
+    ''' form's WithEvents handlers on the model and the progress events, so those are dropped.
+    ''' </summary>
+    Private Sub DropDisposedMainForms()
+        For Each objSource As Object In {gProcessObjects, gProcessObjects.Maps, gEventProgress, gProcessObjects.EventProgress}
+            Dim t As Type = objSource.GetType()
+            While t IsNot Nothing
+                For Each fld As FieldInfo In t.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+                    Dim del As [Delegate] = TryCast(fld.GetValue(objSource), [Delegate])
+                    If del Is Nothing Then Continue For
+                    For Each d As [Delegate] In del.GetInvocationList()
+                        Dim frm As frmMain = TryCast(d.Target, frmMain)
+                        If frm IsNot Nothing AndAlso frm.IsDisposed Then fld.SetValue(objSource, [Delegate].Remove(CType(fld.GetValue(objSource), [Delegate]), d))
+                    Next
+                Next
+                t = t.BaseType
+            End While
         Next
     End Sub
 

@@ -13,6 +13,7 @@ Imports Xunit
 <Collection("AnalystEdition")>
 Public Class ModelJobsTests
     Private Const c_strAE As String = "SOFTWARE\Renvarex\Process Navigator\Analyst Edition"
+    Private Const c_strME As String = "SOFTWARE\Renvarex\Process Navigator\Mapping Edition"
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxjobs_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly mcolProblems As New List(Of String)
 
@@ -135,9 +136,10 @@ Public Class ModelJobsTests
             ' Create opens the new workbook with its program; there is none here.
         End Try
 
+        Assert.Empty(mcolProblems)
         Dim objWorkbook As New Aspose.Cells.Workbook(strFile)
         Dim objSheet As Aspose.Cells.Worksheet = objWorkbook.Worksheets("Activity")
-        Assert.True(objSheet.Cells.FindString("Approve order", Nothing) IsNot Nothing, String.Join(Environment.NewLine, mcolProblems))
+        Assert.NotNull(objSheet.Cells.FindString("Approve order", Nothing))
         UnloadMaps()
     End Sub
 
@@ -186,18 +188,28 @@ Public Class ModelJobsTests
         Assert.Equal(strOther, ProcessNavigatorSupport.MultiMapRoot(True))
         Assert.Equal("invoice", Assert.Single(gfrmMainMDI.lvwMaps.Items.Cast(Of ListViewItem)()).SubItems(1).Text)
 
-        ' Mapping Options: the IDEF tab option turned over, OK; the Mapping Edition reads it from the registry.
-        Dim blnShowIDEF As Boolean = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False))
-        Using tmrMapping As Timer = Answer(Of Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)(Sub(frm)
-                                                                                                               CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked = Not blnShowIDEF
-                                                                                                               Console.WriteLine("DBGM " & frm.cmdOK.CanSelect & frm.cmdOK.Enabled & frm.cmdOK.Visible & frm.Enabled & " " & CType(frm.Controls.Find("chkShowIDEF", True)(0), CheckBox).Checked)
-                                                                                                               CType(frm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                                                                               Console.WriteLine("DBGM2 " & frm.Visible & " " & CStr(Registry.CurrentUser.OpenSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").GetValue("ShowIDEFTab", "none")) & String.Join("/", mcolProblems))
-                                                                                                               If frm.Visible Then frm.Close()
-                                                                                                           End Sub)
-            gfrmMainMDI.mnuMappingOptions.PerformClick()
-        End Using
-        Assert.True(Not blnShowIDEF = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowIDEFTab", False)), String.Join(Environment.NewLine, mcolProblems))
+        ' Mapping Options: the IDEF tab option turned over and a properties file named (none ships), OK;
+        ' the Mapping Edition reads both from the registry.
+        Dim strProperties As String = Path.Combine(mFolder, "Properties.xml")
+        File.WriteAllText(strProperties, "<Properties><ActivityProperties/><DeliverableProperties/><NodeProperties/></Properties>")
+        Dim blnShowIDEF As Boolean = CBool(RegistryInterface.ReadValue(Registry.CurrentUser, c_strME, "ShowIDEFTab", False))
+        Dim blnStillOpen As Boolean
+        Try
+            Using tmrMapping As Timer = Answer(Of Renvarex.ProcessNavigator.MappingEdition.Forms.frmConfigure)(Sub(frm)
+                                                                                                                   frm.chkShowIDEF.CheckState = If(blnShowIDEF, CheckState.Unchecked, CheckState.Checked)
+                                                                                                                   frm.txtProperties.Text = strProperties
+                                                                                                                   frm.cmdOK.PerformClick()
+                                                                                                                   blnStillOpen = frm.Visible
+                                                                                                                   If blnStillOpen Then frm.Close()
+                                                                                                               End Sub)
+                gfrmMainMDI.mnuMappingOptions.PerformClick()
+            End Using
+            Assert.False(blnStillOpen)
+            Assert.Equal(Not blnShowIDEF, CBool(RegistryInterface.ReadValue(Registry.CurrentUser, c_strME, "ShowIDEFTab", False)))
+            Assert.Equal(strProperties, ProcessNavigatorSupport.PropertiesFileName)
+        Finally
+            Registry.CurrentUser.CreateSubKey(c_strME).DeleteValue("Properties XML File", False)
+        End Try
         UnloadMaps()
     End Sub
 

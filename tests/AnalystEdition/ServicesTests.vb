@@ -41,7 +41,7 @@ Public Class ServicesTests
         ' The re-save's time stamp (to the second) then differs from the posted drawing's.
         Thread.Sleep(1100)
         Dim intPort As Integer
-        Dim objServer As Process = StartAzureFiles(intPort)
+        Dim objServer As Diagnostics.Process = StartAzureFiles(intPort)
         Dim objService As New OffloadingService
         Try
             Post(mRequests, {"guid", mGuid}, {"targetFileSasUri", "http://127.0.0.1:" & intPort & "/devstoreaccount1/maps/Job1.vsdx?sv=2018-03-28&sig=local"},
@@ -103,12 +103,12 @@ Public Class ServicesTests
     End Class
 
     ''' <summary>The Azure Files replacement serving mAzureFiles on a free port, once it listens.</summary>
-    Private Function StartAzureFiles(ByRef intPort As Integer) As Process
+    Private Function StartAzureFiles(ByRef intPort As Integer) As Diagnostics.Process
         Dim objListener As New TcpListener(IPAddress.Loopback, 0)
         objListener.Start()
         intPort = CType(objListener.LocalEndpoint, IPEndPoint).Port
         objListener.Stop()
-        Dim objServer As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AzureFilesServer.exe") & """ " & intPort & " """ & mAzureFiles & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim objServer As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AzureFilesServer.exe") & """ " & intPort & " """ & mAzureFiles & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         objServer.StandardOutput.ReadLine()
         Return objServer
     End Function

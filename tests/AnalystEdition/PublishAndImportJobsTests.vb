@@ -1,0 +1,163 @@
+Imports System.IO
+Imports System.IO.Packaging
+Imports System.Linq
+Imports System.Text.RegularExpressions
+Imports System.Xml
+Imports Microsoft.Win32
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Xunit
+
+' Part 001, issue 12: export to HTML (job 15), refresh levels (job 9), re-attach stencils (job 26) and
+' generate from Excel (job 19), each through its class as frmMain or clsTaskManager calls it behind the
+' licence check, on maps made from the shipped template (MapFixture).
+<Collection("AnalystEdition")>
+Public Class PublishAndImportJobsTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx12_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mOut As String = Path.Combine(Path.GetTempPath(), "rvx12out_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mOut)
+        ' The disposed main form of an earlier test would go on answering gProcessObjects' events.
+        If mdlMain.gfrmMainMDI IsNot Nothing Then GetType(frmMain).GetProperty("mobjProcessModel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mdlMain.gfrmMainMDI, Nothing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        UnloadMaps()
+        If mdlMain.gfrmMainMDI IsNot Nothing Then GetType(frmMain).GetProperty("mobjProcessModel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mdlMain.gfrmMainMDI, Nothing)
+    End Sub
+
+    ''' <summary>Tools > Run Task Set: the one task of the type given, with its attributes.</summary>
+    Private Sub RunTask(ByVal strTask As String)
+        Dim strTasks As String = Path.Combine(mOut, "tasks.xml")
+        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Issue12"">" & strTask & "</TaskSet></TaskSets></ProcessNavigator>")
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Task Definition File", strTasks)
+        Dim h1 As HelperEventProgress.ProgressExceptionEventHandler = Sub(a, ex) Console.WriteLine("DBG EX " & a & " " & ex.ToString())
+        Dim h2 As HelperEventProgress.ProgressExceptionFromStringEventHandler = Sub(a, b) Console.WriteLine("DBG EXS " & a & " " & b)
+        Dim h3 As HelperEventProgress.ProgressDisplayMessageEventHandler = Sub(a, b) Console.WriteLine("DBG MSG " & a)
+        Dim h4 As HelperEventProgress.ProgressIncrementEventHandler = Sub(a, b, c) Console.WriteLine("DBG INC " & a)
+        AddHandler gEventProgress.ProgressException, h1
+        AddHandler gEventProgress.ProgressExceptionFromString, h2
+        AddHandler gEventProgress.ProgressDisplayMessage, h3
+        AddHandler gEventProgress.ProgressIncrement, h4
+        Try
+            Dim objTaskManager As New clsTaskManager
+            objTaskManager.CommandLine = "/TaskSet:""Issue12"""
+            objTaskManager.StartDateTime = Now
+            objTaskManager.RunTasks()
+        Finally
+            Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").DeleteValue("Task Definition File", False)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportToHtmlTaskWritesAPagePerMapPageWithWorkingLinks()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, {"Order>Approve order"}, "Sell",
+                Sub(objPage) objPage.ParentMap.CreatePage("Detail"))
+        Dim strSite As String = Path.Combine(mOut, "site")
+        Directory.CreateDirectory(strSite)
+        LoadMaps(mFolder)
+        RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
+
+        ' The site is the intranet the pages name (Options, or task SETINTRANET).
+        Dim strIntranet As String = ProcessNavigatorSupport.Intranet(True)
+        ProcessNavigatorSupport.Intranet(True) = strSite
+        Try
+            For Each objPage As MapPage In gProcessObjects.Maps.Item(Path.Combine(mFolder, "order.vsdx")).MapPages
+                Assert.True(File.Exists(objPage.HTMLURL), objPage.HTMLURL)
+            Next
+        Finally
+            ProcessNavigatorSupport.Intranet(True) = strIntranet
+        End Try
+        Dim colPages As List(Of String) = Directory.GetFiles(strSite, "*.htm*", SearchOption.AllDirectories).ToList()
+        ' Every relative link of every page leads to a file of the site.
+        For Each strPage As String In colPages
+            For Each objMatch As Match In Regex.Matches(File.ReadAllText(strPage), "(?:href|src)=""([^""#:?]+)")
+                Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(strPage), Uri.UnescapeDataString(objMatch.Groups(1).Value))), strPage & " -> " & objMatch.Groups(1).Value)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RefreshLevelsTaskWritesTheNodeLevelIntoTheLevelProperty()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
+        LoadMaps(mFolder)
+        mdlMain.gfrmMainMDI.ProcessFileChanges = False
+        RunTask("<Task Type=""REFRESHLEVELS""/>")
+        ' The level is queued in the map and applied as the map loads again.
+        Assert.Equal("1", CType(Reloaded(strMap).Nodes(1), Node).Properties("ProcessLevel").Value.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ReattachStencilsWritesTheTemplatesStencilIntoTheMap()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"})
+        ' The map was drawn on another machine: its docked stencil names a folder not here.
+        Dim strTemplateWindows As String = ReadPart(strMap, "/visio/windows.xml")
+        WritePart(strMap, "/visio/windows.xml", strTemplateWindows.Replace("Document=""", "Document=""C:\Elsewhere\"))
+        Dim strTemplate As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx")
+        LoadMaps(mFolder)
+
+        ' Tools > Re-attach Stencils, the map template chosen.
+        FixStencils.FixStencilsForProjectEdition({gProcessObjects.Maps, gProcessObjects.E2EDiagrams}, strTemplate)
+
+        Dim strStencil As String = Regex.Match(ReadPart(strTemplate, "/visio/windows.xml"), "WindowType=""Stencil""[^>]*Document=""([^""]+)""").Groups(1).Value
+        Assert.Contains("Document=""" & strStencil & """", ReadPart(strMap, "/visio/windows.xml"))
+        Assert.DoesNotContain("Elsewhere", ReadPart(strMap, "/visio/windows.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateFromExcelTaskBuildsTheMapOfTheWorkbook()
+        Directory.CreateDirectory(mFolder)
+        Dim wbk As New Aspose.Cells.Workbook()
+        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
+        wks.Name = "Process Elements"
+        Dim strRows As String()() = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"},
+                                     New String() {"Activity", "A1", "Take order", ""},
+                                     New String() {"Activity", "A2", "Ship goods", "A1"}}
+        For intRow As Integer = 0 To strRows.Length - 1
+            For intColumn As Integer = 0 To 3
+                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
+            Next
+        Next
+        wbk.Save(Path.Combine(mFolder, "sales.xlsx"))
+        LoadMaps(mFolder)
+        Using sr As New StreamReader(FileSupport.AsConvertXLS(Path.Combine(mFolder, "sales.xlsx")))
+            Dim strXml As String = sr.ReadToEnd()
+            Console.WriteLine("DBG XML " & strXml)
+            Dim xd As New XmlDocument
+            xd.PreserveWhitespace = True
+            xd.LoadXml(strXml)
+            Dim enc As Encyclopaedia = New ExcelImportHelper(xd.DocumentElement, True, Path.Combine(mFolder, "sales.xlsx")).InitialiseFromExcel(False)
+            For Each m As Map In enc
+                m.WriteSingleFileCatalogue(Path.Combine(mOut, "cat.xml"))
+                Console.WriteLine("DBG CAT " & File.ReadAllText(Path.Combine(mOut, "cat.xml")))
+            Next
+        End Using
+
+        RunTask("<Task Type=""GENERATEFROMEXCEL"" Target=""" & mFolder & """/>")
+
+        Dim objMap As Map = Reloaded(Directory.GetFiles(mFolder).Single(Function(f) Not f.EndsWith(".xlsx")))
+        Assert.Equal({"Ship goods", "Take order"}, objMap.Activities.Cast(Of Activity).Select(Function(a) a.Name).OrderBy(Function(n) n).ToArray())
+    End Sub
+
+    Private Shared Function ReadPart(ByVal strFile As String, ByVal strPart As String) As String
+        Using pkg As Package = Package.Open(strFile, FileMode.Open, FileAccess.Read)
+            Using sr As New StreamReader(pkg.GetPart(New Uri(strPart, UriKind.Relative)).GetStream())
+                Return sr.ReadToEnd()
+            End Using
+        End Using
+    End Function
+
+    Private Shared Sub WritePart(ByVal strFile As String, ByVal strPart As String, ByVal strText As String)
+        Using pkg As Package = Package.Open(strFile, FileMode.Open, FileAccess.ReadWrite)
+            Using sw As New StreamWriter(pkg.GetPart(New Uri(strPart, UriKind.Relative)).GetStream(FileMode.Create))
+                sw.Write(strText)
+            End Using
+        End Using
+    End Sub
+
+End Class
