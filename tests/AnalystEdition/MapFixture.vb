@@ -33,6 +33,7 @@ Friend Module MapFixture
                             Optional ByVal strConnections As String() = Nothing, Optional ByVal strNode As String = "",
                             Optional ByVal onPage As Action(Of MapPage) = Nothing) As String
         RegisterInstallation()
+        DropDisposedMainForms()
         Directory.CreateDirectory(strFolder)
         Dim strFile As String = Path.Combine(strFolder, strName)
         Dim objMap As Map = gProcessObjects.Maps.CreateOrOpenMap(strFile)
