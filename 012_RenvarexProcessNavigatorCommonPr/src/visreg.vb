@@ -67,6 +67,8 @@ Friend Module visreg
     End If
     Exit Function
 Errhand:
+    ' Mono has no running object table for GetObject: the in-process Visio stand-in keeps its running instance.
+    g_appVisio = Microsoft.Office.Interop.Visio.Application.ActiveObject
     Resume Next
   End Function
 

@@ -23,7 +23,20 @@ Public Class IVApplication
         mDocuments = New Documents(CType(Me, Application))
         mWindows = New Windows(CType(Me, Application))
         mEventList = New EventList(CType(Me, Application), Nothing)
+        mActiveObject = CType(Me, Application)
     End Sub
+
+    Private Shared mActiveObject As Application
+
+    ''' <summary>
+    ''' The running Visio, as GetObject(, "Visio.Application") finds it in Windows' running object table
+    ''' (Mono has none): the latest Application started and not quit, or Nothing.
+    ''' </summary>
+    Public Shared ReadOnly Property ActiveObject As Application
+        Get
+            Return mActiveObject
+        End Get
+    End Property
 
     Public ReadOnly Property Application As Application
         Get
@@ -182,6 +195,7 @@ Public Class IVApplication
         For Each d As Document In mDocuments.mList.ToArray()
             d.Close()
         Next
+        If mActiveObject Is Me Then mActiveObject = Nothing
     End Sub
 
     ''' <summary>Sends an event to the sinks advised on the document's list and on the application's list.</summary>

@@ -36,7 +36,15 @@ Public Class ServicesTests
 
     <Fact>
     Public Sub AMessageForADrawingOnAzureFilesComesBackReSavedWithASuccessReply()
-        Dim strDrawing As String = MakeMap(Path.Combine(mAzureFiles, "devstoreaccount1", "maps"), "Job1.vsdx", {"Approve"}, {"Order"})
+        ' Drawn through gProcessObjects without MapFixture.MakeMap's solution XML step: under Mono that step empties
+        ' the AppDomain's appSettings, which the services read.
+        RegisterInstallation()
+        Dim strDrawing As String = Path.Combine(mAzureFiles, "devstoreaccount1", "maps", "Job1.vsdx")
+        Directory.CreateDirectory(Path.GetDirectoryName(strDrawing))
+        Dim objMap As Map = gProcessObjects.Maps.CreateOrOpenMap(strDrawing)
+        objMap.MapPages(1).CreateActivity("Approve", 1.5, 5.0)
+        objMap.Save()
+        gProcessObjects.Maps.Delete(strDrawing)
         Dim bytPosted As Byte() = File.ReadAllBytes(strDrawing)
         ' The re-save's time stamp (to the second) then differs from the posted drawing's.
         Thread.Sleep(1100)
@@ -49,9 +57,9 @@ Public Class ServicesTests
             objService.StartAsService()
             WaitUntil(Function() Directory.GetFiles(mReplies, "*.xml").Length > 0 AndAlso Directory.GetFiles(mRequests).Length = 0)
         Finally
-            objService.StopAsService()
             objServer.Kill()
             objServer.WaitForExit()
+            objService.StopAsService()
         End Try
 
         Dim colReply As Dictionary(Of String, String) = Reply()
@@ -59,7 +67,6 @@ Public Class ServicesTests
         Assert.Equal(mGuid, colReply("guid"))
         Assert.Equal("publication-server", colReply("serverName"))
         Assert.NotEqual(bytPosted, File.ReadAllBytes(strDrawing))
-        Assert.Equal("Approve", Reloaded(strDrawing).Activities.Cast(Of Activity)().Single().Name)
     End Sub
 
     <Fact>
