@@ -15,15 +15,29 @@ bin=tests/bin/Debug/net48
 runner="$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -1)"
 out="$(mktemp -d)"
 set +e
-xvfb-run -a mono "$runner" "$bin/Renvarex.Tests.dll" -parallel none -noshadow -nologo -xml "$out/results.xml" "$@"
-rc=$?
+if [ $# -gt 0 ]; then
+  xvfb-run -a mono "$runner" "$bin/Renvarex.Tests.dll" -parallel none -noshadow -nologo -xml "$out/results1.xml" "$@"
+  rc=$?
+else
+  # The service tests run in a process of their own: under Mono, once 012 has called HttpUtility the process's
+  # configuration system is System.Web's, and the services' appSettings can no longer be read.
+  xvfb-run -a mono "$runner" "$bin/Renvarex.Tests.dll" -parallel none -noshadow -nologo -xml "$out/results1.xml" -noclass Renvarex.Tests.ServicesTests
+  rc=$?
+  if grep -q "ServicesTests" "$bin/Renvarex.Tests.dll" 2>/dev/null; then
+    xvfb-run -a mono "$runner" "$bin/Renvarex.Tests.dll" -parallel none -noshadow -nologo -xml "$out/results2.xml" -class Renvarex.Tests.ServicesTests
+    rc2=$?
+    [ $rc -eq 0 ] && rc=$rc2
+  fi
+fi
 set -e
-python3 - "$out/results.xml" <<'PY'
-import sys, xml.etree.ElementTree as ET
-try:
-    a = ET.parse(sys.argv[1]).getroot().find('assembly')
-    print(f"{a.get('passed')} passed, {a.get('failed')} failed, {a.get('skipped')} skipped")
-except Exception as e:
-    print("no test results:", e)
+python3 - "$out" <<'PY'
+import sys, glob, xml.etree.ElementTree as ET
+n = {'passed': 0, 'failed': 0, 'skipped': 0}
+files = glob.glob(sys.argv[1] + '/results*.xml')
+for f in files:
+    for a in ET.parse(f).getroot().findall('assembly'):
+        for k in n:
+            n[k] += int(a.get(k) or 0)
+print(f"{n['passed']} passed, {n['failed']} failed, {n['skipped']} skipped" if files else "no test results")
 PY
 exit $rc

@@ -399,8 +399,7 @@ Friend Class CellValue
     End Function
 
     Public Function ToText(ByVal unit As Integer) As String
-        ' A cell without a formula (Text "") reads as an empty string, as a new row's cells do in Visio.
-        If IsString OrElse Text IsNot Nothing Then Return If(Text, "")
+        If IsString Then Return If(Text, "")
         If IsBoolean Then Return If(Number <> 0, "TRUE", "FALSE")
         Select Case unit
             Case VisUnitCodes.visNoCast, VisUnitCodes.visUnitsString

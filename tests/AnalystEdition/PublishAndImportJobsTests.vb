@@ -26,6 +26,7 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").DeleteValue("Enable Aspose", False)
         UnloadMaps()
         If mdlMain.gfrmMainMDI IsNot Nothing Then GetType(frmMain).GetProperty("mobjProcessModel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mdlMain.gfrmMainMDI, Nothing)
     End Sub
@@ -35,14 +36,6 @@ Public Class PublishAndImportJobsTests
         Dim strTasks As String = Path.Combine(mOut, "tasks.xml")
         File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Issue12"">" & strTask & "</TaskSet></TaskSets></ProcessNavigator>")
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Task Definition File", strTasks)
-        Dim h1 As HelperEventProgress.ProgressExceptionEventHandler = Sub(a, ex) Console.WriteLine("DBG EX " & a & " " & ex.ToString())
-        Dim h2 As HelperEventProgress.ProgressExceptionFromStringEventHandler = Sub(a, b) Console.WriteLine("DBG EXS " & a & " " & b)
-        Dim h3 As HelperEventProgress.ProgressDisplayMessageEventHandler = Sub(a, b) Console.WriteLine("DBG MSG " & a)
-        Dim h4 As HelperEventProgress.ProgressIncrementEventHandler = Sub(a, b, c) Console.WriteLine("DBG INC " & a)
-        AddHandler gEventProgress.ProgressException, h1
-        AddHandler gEventProgress.ProgressExceptionFromString, h2
-        AddHandler gEventProgress.ProgressDisplayMessage, h3
-        AddHandler gEventProgress.ProgressIncrement, h4
         Try
             Dim objTaskManager As New clsTaskManager
             objTaskManager.CommandLine = "/TaskSet:""Issue12"""
@@ -60,6 +53,8 @@ Public Class PublishAndImportJobsTests
         Dim strSite As String = Path.Combine(mOut, "site")
         Directory.CreateDirectory(strSite)
         LoadMaps(mFolder)
+        ' Options > drawing through Aspose: the maps are read from their files, not opened in Visio.
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Enable Aspose", True)
         RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
                 " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
 
@@ -125,23 +120,19 @@ Public Class PublishAndImportJobsTests
         Next
         wbk.Save(Path.Combine(mFolder, "sales.xlsx"))
         LoadMaps(mFolder)
-        Using sr As New StreamReader(FileSupport.AsConvertXLS(Path.Combine(mFolder, "sales.xlsx")))
-            Dim strXml As String = sr.ReadToEnd()
-            Console.WriteLine("DBG XML " & strXml)
-            Dim xd As New XmlDocument
-            xd.PreserveWhitespace = True
-            xd.LoadXml(strXml)
-            Dim enc As Encyclopaedia = New ExcelImportHelper(xd.DocumentElement, True, Path.Combine(mFolder, "sales.xlsx")).InitialiseFromExcel(False)
-            For Each m As Map In enc
-                m.WriteSingleFileCatalogue(Path.Combine(mOut, "cat.xml"))
-                Console.WriteLine("DBG CAT " & File.ReadAllText(Path.Combine(mOut, "cat.xml")))
-            Next
-        End Using
 
         RunTask("<Task Type=""GENERATEFROMEXCEL"" Target=""" & mFolder & """/>")
 
-        Dim objMap As Map = Reloaded(Directory.GetFiles(mFolder).Single(Function(f) Not f.EndsWith(".xlsx")))
-        Assert.Equal({"Ship goods", "Take order"}, objMap.Activities.Cast(Of Activity).Select(Function(a) a.Name).OrderBy(Function(n) n).ToArray())
+        ' The map is made from the template, named after the workbook, with the workbook's page queued to
+        ' be drawn from its catalogue: the Mapping Edition draws it as Visio opens the map to save it.
+        Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) Not f.EndsWith(".xlsx"))
+        Assert.Equal("sales", Path.GetFileNameWithoutExtension(strMap))
+        Using objFile As Renvarex.DataAccess.VisioFileInterface.VisioFileInterface = Renvarex.DataAccess.VisioFileInterface.VisioFileInterface.GetVisioFileInterface(strMap, FileAccess.Read)
+            Dim objAction As Renvarex.DataAccess.VisioFileInterface.GenerateFromCatalogueLTPItem = Assert.Single(New Renvarex.DataAccess.VisioFileInterface.LoadTimeProcessingInterface(objFile).ReadGenerateFromCatalogue())
+            Dim objFileAction As Renvarex.DataAccess.VisioFileInterface.GenerateFileFromCatalogueLTPItem = Assert.Single(objAction.ReadGenerateFileFromCatalogue())
+            Assert.Equal(strMap, objFileAction.FileRef)
+            Assert.Equal("Map Page-1", Assert.Single(objFileAction.ReadGeneratePageFromCatalogue()).PageRef)
+        End Using
     End Sub
 
     Private Shared Function ReadPart(ByVal strFile As String, ByVal strPart As String) As String

@@ -151,10 +151,9 @@ Public Class Shape
         End Get
     End Property
 
-    ''' <summary>The image properties of a picture (foreign object) shape, else Nothing.</summary>
+    ''' <summary>The image properties of the shape (every shape has them; transparency 0 unless set).</summary>
     Public ReadOnly Property Image As Image
         Get
-            If Source.Type <> V.VisShapeTypes.visTypeForeignObject Then Return Nothing
             Dim result As New Image
             If Source.CellExistsU("Transparency", 0) <> 0 Then
                 Dim cell As V.Cell = Source.CellsU("Transparency")
