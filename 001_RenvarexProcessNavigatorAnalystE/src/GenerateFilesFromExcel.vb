@@ -362,7 +362,8 @@ Public Class GenerateFilesFromExcel
             objExcelDataDirectory = New System.IO.DirectoryInfo(strExcelFolder)
             objExcelDataDirectory.Refresh()
 
-            For Each objExcelDataFile In objExcelDataDirectory.GetFiles("*.xls")
+            ' "*.xls*": Windows matches "*.xls" against .xlsx as well; Mono does not.
+            For Each objExcelDataFile In objExcelDataDirectory.GetFiles("*.xls*")
                 colListOfSortedFiles.Add(objExcelDataFile)
             Next
 
@@ -488,8 +489,9 @@ Public Class GenerateFilesFromExcel
                                     intExcelElementMatchCount = 0
                                     objExcelElementMatch = Nothing
                                     For Each objConsoleMapElement In mapConsoleMap.AllElements
-                                        ' Matching ignores case and surrounding spaces.
-                                        If objConsoleMapElement.MatchingReference(Nothing, Nothing).ToLower.Trim = objExcelElement.MatchingReference(Nothing, Nothing).ToLower.Trim Then
+                                        ' Matching ignores case and surrounding spaces. A workbook carries no Visio page or
+                                        ' shape IDs, so both sides are keyed by node, style and name ("Pre13.4").
+                                        If objConsoleMapElement.MatchingReference("Pre13.4", Nothing).ToLower.Trim = objExcelElement.MatchingReference("Pre13.4", Nothing).ToLower.Trim Then
                                             intExcelElementMatchCount += 1
                                             objExcelElementMatch = objConsoleMapElement
                                         End If

@@ -35,7 +35,7 @@ Partial Friend Class frmMain
                         ' A file has been Copied or written to the Multi-Map Root folder. If it is a supported file type, add its details in 
                         ' the Multi-Map.
                         If gfrmMainMDI.GetMapItemFromList(e.FullPath) Is Nothing Then   'if it's not already in the list view
-                            If FileSupport.GetExtension(e.FullPath).ToLower = VisioSupport.GetRegisteredVisioDocExtension(False, "").ToLower Then
+                            If FileSupport.GetExtension(e.FullPath).ToLower = VisioSupport.GetRegisteredVisioDocExtension(False, ProcessNavigatorSupport.TemplateFileName).ToLower Then
                                 ' If this is being used to create the MMAP, need to change this check
                                 If Not e.FullPath.Contains("'s conflicted copy ") Then
                                     gfrmMainMDI.CreateMapListItem(e.FullPath)
@@ -54,7 +54,7 @@ Partial Friend Class frmMain
                     Case WatcherChangeTypes.Deleted
                         ' a file has been deleted from the Multi-Map Root folder.
                         strExtension = FileSupport.GetExtension(e.FullPath).ToLower
-                        blnVisioDoc = (strExtension = VisioSupport.GetRegisteredVisioDocExtension(False, "").ToLower)
+                        blnVisioDoc = (strExtension = VisioSupport.GetRegisteredVisioDocExtension(False, ProcessNavigatorSupport.TemplateFileName).ToLower)
                         If blnVisioDoc Then
                             ' we add the file to the cache
                             If Not m_FileDeleteCache.Contains(e.FullPath) Then m_FileDeleteCache.Add(e.FullPath)

@@ -341,10 +341,10 @@ Public Class CommonDialog
             ' Trim treats Nothing and whitespace-only names as no current file.
             If Trim(strCurrentFilename) = "" Then
                 ' With no current file, the start folder is derived from the drive of the system
-                ' folder, with a trailing slash added.
+                ' folder, with a trailing slash added. Mono has no system folder: the path stays "".
                 strPath = FileSupport.GetSystemFolder
-                strPath = FileSupport.GetDrive(strPath)
-                strPath = FileSupport.EnsurePathWithTrailingSlash(strPath)
+                If strPath <> "" Then strPath = FileSupport.GetDrive(strPath)
+                If strPath <> "" Then strPath = FileSupport.EnsurePathWithTrailingSlash(strPath)
                 ' An empty path leaves InitialDirectory unset, and the dialog falls back to its
                 ' own default folder.
                 If strPath <> "" Then

@@ -1889,9 +1889,13 @@ Public Class FileSupport
     End If
 
     ' A colon anywhere marks the path as absolute, which also excludes http: paths. Example:
-    ' ..\img\a.png and /x/y are relative; C:\x and \\srv\x are not.
+    ' ..\img\a.png and /x/y (on Windows) are relative; C:\x and \\srv\x are not.
     If InStr(1, strPathAndFileName, ":", CompareMethod.Text) > 0 Then
       ' Proper full path as it has a Drive prefix (C:), returns false
+      Return False
+    End If
+    If IO.Path.DirectorySeparatorChar = "/"c AndAlso strPathAndFileName.StartsWith("/") Then
+      ' Where there are no drive letters (Mono on Unix) a rooted path is absolute.
       Return False
     End If
     If IsUNCPath(strPathAndFileName) Then

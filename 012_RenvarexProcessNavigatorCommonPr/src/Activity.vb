@@ -830,8 +830,8 @@ Public Class Activity
 
     ''' <summary>
     ''' Opens the child process for this activity. It finds the activity's node, or creates one on a
-    ''' new page (or on the first page of an empty document) when none exists. For the hyperlink
-    ''' behaviour, the target map is asked for when not yet set and is loaded if needed.
+    ''' new page (or on the first page of an empty document) when none exists. For the hyperlink and
+    ''' external behaviours, the target map is asked for when not yet set and is loaded if needed.
     ''' </summary>
     Public Function DrillDown() As Node
 
@@ -858,7 +858,7 @@ Public Class Activity
         'current Drill Down Behaviour property for the Activity
         intDrillDownBehaviour = Me.DrillDownBehaviour
         Select Case intDrillDownBehaviour
-            Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink
+            Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink, ElementBase.enumDrillDownBehaviour.trDrillDownExternal
                 blnUsingDifferentMap = True
         End Select
 
@@ -922,7 +922,7 @@ SearchMapForNode:
             Select Case intDrillDownBehaviour
                 Case ElementBase.enumDrillDownBehaviour.trDrillDownDefault
                     objMap = Me.ParentMap
-                Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink
+                Case ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink, ElementBase.enumDrillDownBehaviour.trDrillDownExternal
                     'Load the objMap object file, if not already loaded in ProcNavData
                     objMap = gProcessModel.Maps.Item(strDrillDownMapFullFileName)
 

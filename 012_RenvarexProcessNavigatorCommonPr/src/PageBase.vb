@@ -1678,11 +1678,15 @@ Public MustInherit Class PageBase
         ' A minimized window is restored first, then brought to the foreground.
         With appVisio
 
+            Try
             If (IsIconic(.WindowHandle32) <> 0) Then
                 OpenIcon(.WindowHandle32)
             End If
 
             SetForegroundWindow(.WindowHandle32)
+            Catch ex As TypeLoadException
+                ' No user32 (Mono): Visio has no window here to restore or bring forward.
+            End Try
 
         End With
 

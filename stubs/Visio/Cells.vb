@@ -276,7 +276,9 @@ Friend Class CellValue
         Dim s As String = If(formula, "").Trim()
         If s.StartsWith("=") Then s = s.Substring(1).Trim()
         If s.Length = 0 Then
+            ' A cell with no formula reads "" as text and 0 as a number, as in Visio.
             v.Text = ""
+            v.IsString = True
             Return v
         End If
         If s.StartsWith("GUARD(", StringComparison.OrdinalIgnoreCase) AndAlso s.EndsWith(")") Then

@@ -691,6 +691,8 @@ Public Class IVPage
         Dim clip As List(Of Shape) = mDoc.mApp.mClipboard
         If clip Is Nothing Then Return
         Dim win As Window = mDoc.mApp.ActiveWindow
+        ' The pasted shapes are selected in the window that shows this page, active or not.
+        If win Is Nothing OrElse win.mPage IsNot Me Then win = mDoc.mApp.mWindows.mList.Find(Function(w) w.mPage Is Me)
         Dim sel As Selection = Nothing
         If win IsNot Nothing AndAlso win.mPage Is Me Then
             sel = win.Selection
@@ -814,6 +816,9 @@ Public Class IVPages
         p.mSheet.Cells("AvenueSizeX").mFormula = "0.375 in"
         p.mSheet.Cells("AvenueSizeY").mFormula = "0.375 in"
         mList.Add(p)
+        ' Visio shows the new page in the document's drawing window.
+        Dim win As Window = mDoc.mApp.mWindows.mList.Find(Function(w) w.mDocument Is mDoc AndAlso w.mType = VisWinTypes.visDrawing)
+        If win IsNot Nothing Then win.mPage = p
         mDoc.mSaved = False
         mDoc.mApp.FireEvent(VisEventCodes.visEvtAdd + VisEventCodes.visEvtPage, mDoc, p, Nothing)
         Return p

@@ -1,5 +1,6 @@
 ' Stands in for Microsoft Visio's interop library (Microsoft.Office.Interop.Visio): Page.Export. Visio renders the
-' page; this stand-in writes a plain picture of it: a box and the text of each shape.
+' page; this stand-in writes a plain picture of it: a box and the text of each shape (for .htm/.html, a page
+' showing that picture, as Save as Web writes one).
 
 Imports System.IO
 Imports System.Xml
@@ -18,6 +19,12 @@ Friend NotInheritable Class PageExport
         Select Case Path.GetExtension(fileName).ToLowerInvariant()
             Case ".svg"
                 WriteSvg(fileName, dblWidth, dblHeight, boxes)
+            Case ".htm", ".html"
+                ' Save as Web: the page shows its picture, kept in the page's _files folder.
+                Dim strFiles As String = Path.GetFileNameWithoutExtension(fileName) & "_files"
+                Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(fileName), strFiles))
+                WriteSvg(Path.Combine(Path.GetDirectoryName(fileName), strFiles, "page.svg"), dblWidth, dblHeight, boxes)
+                File.WriteAllText(fileName, "<html><body><img src=""" & Uri.EscapeDataString(strFiles) & "/page.svg""/></body></html>")
             Case Else
                 WriteBitmap(fileName, dblWidth, dblHeight, boxes)
         End Select
@@ -88,7 +95,10 @@ Friend NotInheritable Class PageExport
                 Case ".gif" : fmt = Imaging.ImageFormat.Gif
                 Case ".bmp" : fmt = Imaging.ImageFormat.Bmp
             End Select
-            bmp.Save(fileName, fmt)
+            ' Through a managed stream, so a Windows path is mapped as the rest of the file calls are.
+            Using stm As FileStream = File.Create(fileName)
+                bmp.Save(stm, fmt)
+            End Using
         End Using
     End Sub
 

@@ -915,6 +915,9 @@ Public Class IVShapes
         End If
         shp.Cells("PinX").mFormula = CellValue.FormatNumber(x) & " in"
         shp.Cells("PinY").mFormula = CellValue.FormatNumber(y) & " in"
+        ' The layers the dropped shape belongs to are added to the page (or master) it lands on.
+        Dim sheet As Shape = If(OwnerPage() IsNot Nothing, OwnerPage().PageSheet, OwnerMaster()?.PageSheet)
+        If sheet IsNot Nothing Then shp.mLayers.ForEach(Sub(strLayer) Call New Layers(sheet).Add(strLayer))
         Adopt(shp, True)
         Return shp
     End Function

@@ -9,9 +9,10 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Part 001, issue 12: export to HTML (job 15), refresh levels (job 9), re-attach stencils (job 26) and
-' generate from Excel (job 19), each through its class as frmMain or clsTaskManager calls it behind the
-' licence check, on maps made from the shipped template (MapFixture).
+' Part 001, issue 12: export to HTML through Aspose and through Visio (job 15), refresh levels (job 9),
+' re-attach stencils (job 26), generate from Excel and import properties (job 19), each through its class
+' as frmMain or clsTaskManager calls it behind the licence check, on maps made from the shipped template
+' (MapFixture).
 <Collection("AnalystEdition")>
 Public Class PublishAndImportJobsTests
     Implements IDisposable
@@ -78,6 +79,27 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub ExportToHtmlTaskThroughVisioWritesAPagePerMapPage()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell", Sub(objPage) objPage.ParentMap.CreatePage("Detail"))
+        Dim strSite As String = Path.Combine(mOut, "site")
+        Directory.CreateDirectory(strSite)
+        LoadMaps(mFolder)
+        ' Options > drawing through Aspose left off: the pages are exported by Visio.
+        RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
+
+        Dim strIntranet As String = ProcessNavigatorSupport.Intranet(True)
+        ProcessNavigatorSupport.Intranet(True) = strSite
+        Try
+            For Each objPage As MapPage In gProcessObjects.Maps.Item(Path.Combine(mFolder, "order.vsdx")).MapPages
+                Assert.True(File.Exists(objPage.HTMLURL), objPage.HTMLURL)
+            Next
+        Finally
+            ProcessNavigatorSupport.Intranet(True) = strIntranet
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RefreshLevelsTaskWritesTheNodeLevelIntoTheLevelProperty()
         Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
         LoadMaps(mFolder)
@@ -133,6 +155,23 @@ Public Class PublishAndImportJobsTests
             Assert.Equal(strMap, objFileAction.FileRef)
             Assert.Equal("Map Page-1", Assert.Single(objFileAction.ReadGeneratePageFromCatalogue()).PageRef)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportPropertiesTaskWritesTheWorkbooksChangedValueIntoTheMap()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
+        LoadMaps(mFolder)
+        RunTask("<Task Type=""EXPORTTOMULTIPLEEXCEL""/>")
+        ' The user changes the activity's version in the exported workbook, saved as .xlsx.
+        Dim wbk As New Aspose.Cells.Workbook(Path.ChangeExtension(strMap, "xls"))
+        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets("Process Elements")
+        wks.Cells(wks.Cells.FindString("Approve order", Nothing).Row, wks.Cells.FindString("Prop:Version", Nothing).Column).PutValue("7")
+        wbk.Save(Path.ChangeExtension(strMap, "xlsx"))
+        File.Delete(Path.ChangeExtension(strMap, "xls"))
+
+        RunTask("<Task Type=""IMPORTPROPERTIES"" ExcelFilePath=""" & mFolder & """/>")
+
+        Assert.Equal("7", CType(Reloaded(strMap).Activities(1), Activity).Properties("Version").Value.ToString())
     End Sub
 
     Private Shared Function ReadPart(ByVal strFile As String, ByVal strPart As String) As String

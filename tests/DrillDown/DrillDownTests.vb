@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Runtime.CompilerServices
 Imports Microsoft.Win32
 Imports Xunit
 Imports Renvarex.ProcessNavigator.Common.Helper
@@ -9,52 +10,133 @@ Imports Renvarex.ProcessNavigator.MappingEdition.Wrapper
 Imports Visio = Microsoft.Office.Interop.Visio
 
 ''' <summary>
-''' Drill-down as the add-in's Drill Down button runs it once the licence check has passed.
+''' Drill-down as the add-in's Drill Down button runs it once the licence check has passed, on a map
+''' the add-in has hooked. A message box or dialog the drill-down shows is closed and fails the test.
 ''' </summary>
 Public Class DrillDownTests
+    Implements IDisposable
 
-    <Fact>
-    Public Sub DrillDown_FromAnActivityMakesItsChildMapPage()
-        Dim appVisio As New Visio.Application
-        Dim objConnect As New Connect
-        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "rvx-dd-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mappVisio As New Visio.Application
+    Private ReadOnly mobjConnect As New Connect
+    Private ReadOnly mstrFolder As String = Path.Combine(Path.GetTempPath(), "rvx-dd-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mcolShown As New List(Of String)
+    Private ReadOnly mtmrClose As New Timer With {.Interval = 200}
+
+    Public Sub New()
         Using keyME As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition")
             For Each strTip As String In {"Show on Activity", "Show on Node", "Show Double-Click Warning"}
                 keyME.SetValue(strTip, "False")
             Next
         End Using
-        Directory.CreateDirectory(strFolder)
-        objConnect.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
+        ' As the options dialog records them: the shipped stencil the node is dropped from and the
+        ' template a new map is made from.
+        ProcessNavigatorSupport.StencilFileName = Shipped("Renvarex Process Map.vssx")
+        ProcessNavigatorSupport.TemplateFileName = Shipped("Renvarex Process Map.vstx")
+        Directory.CreateDirectory(mstrFolder)
+        mobjConnect.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
+        AddHandler mtmrClose.Tick, Sub()
+                                       For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
+                                           mcolShown.Add(frmOpen.GetType().Name & ": " & frmOpen.Text)
+                                           frmOpen.Close()
+                                       Next
+                                   End Sub
+        mtmrClose.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mtmrClose.Dispose()
+        For intDoc As Integer = mappVisio.Documents.Count To 1 Step -1
+            mappVisio.Documents(intDoc).Close()
+        Next
+        mobjConnect.OnBeginShutdown(New Object() {})
+        Using keyME As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition", True)
+            keyME.DeleteValue("Stencil File", False)
+            keyME.DeleteValue("Template File", False)
+        End Using
+        Directory.Delete(mstrFolder, True)
+    End Sub
+
+    ''' <summary>A file of the shipped templates and stencils, found in the source tree beside this test.</summary>
+    Private Shared Function Shipped(ByVal strFile As String, <CallerFilePath> Optional ByVal strThisFile As String = "") As String
+        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(strThisFile), "..", "..", "001_RenvarexProcessNavigatorAnalystE", "src", "Templates and Stencils", "Renvarex", strFile))
+    End Function
+
+    Private Function AddInModel() As ProcessModel
+        Return GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+    End Function
+
+    ''' <summary>A saved drawing made a map by the Enable marker, with an activity added as the page's sink adds it.</summary>
+    Private Function NewActivity(ByVal strName As String) As Activity
         ' A drawing as the product's template makes it: with the approval lock master.
-        Dim docMap As Visio.Document = appVisio.Documents.Add("")
+        Dim docMap As Visio.Document = mappVisio.Documents.Add("")
         docMap.Masters.Add().Name = VisioSupport.c_strApprovalLock
         docMap.Masters(VisioSupport.c_strApprovalLock).DrawRectangle(0, 0, 1, 1)
-        docMap.SaveAsEx(Path.Combine(strFolder, "parent.vsdx"), 0)
-        appVisio.QueueMarkerEvent("PNENABLEDOC")
+        docMap.SaveAsEx(Path.Combine(mstrFolder, "parent.vsdx"), 0)
+        mappVisio.QueueMarkerEvent("PNENABLEDOC")
 
-        appVisio.EventsEnabled = 0
+        ' Visio's events stay off: the new shapes' event handlers are behind the licence check.
+        mappVisio.EventsEnabled = 0
         Dim shpActivity As Visio.Shape = docMap.Pages(1).DrawRectangle(2, 4, 3, 4.5)
         VisioSupport.GetOrMakeCustomProperty(shpActivity, "ShapeType", True, False).Formula = """Activity"""
-        shpActivity.Text = "Approve order"
-        ' The stencil's Activity carries the hyperlink its drill-down points at.
-        shpActivity.AddHyperlink()
-        Dim objModel As ProcessModel = GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim objMapPage As MapPage = objModel.Maps.Item(docMap.FullName).MapPages(1)
+        shpActivity.Text = strName
+        Dim objMapPage As MapPage = AddInModel().Maps.Item(docMap.FullName).MapPages(1)
         objMapPage.Add(shpActivity)
-        Dim objActivity As Activity = objMapPage.Activities(shpActivity.UniqueID(Visio.VisUniqueIDArgs.visGetGUID))
+        Return objMapPage.Activities(shpActivity.UniqueID(Visio.VisUniqueIDArgs.visGetGUID))
+    End Function
 
-        ' Visio's events stay off: the new page's event handlers are behind the licence check.
-        Using objDrillDown As New Renvarex.ProcessNavigator.Common.DrillDown.trInterface(objModel, enumCallingApplication.trMappingEdition)
-            objDrillDown.DrillDown(objActivity)
+    Private Sub DrillDown(ByVal objElement As Object)
+        Using objDrillDown As New Renvarex.ProcessNavigator.Common.DrillDown.trInterface(AddInModel(), enumCallingApplication.trMappingEdition)
+            AddHandler objDrillDown.EventProgress.ProgressDisplayMessage, Sub(strMessage, intStrength) mcolShown.Add(strMessage)
+            objDrillDown.DrillDown(objElement)
         End Using
-        appVisio.EventsEnabled = -1
+        mappVisio.EventsEnabled = -1
+    End Sub
 
+    <Fact>
+    Public Sub DrillDown_FromAnActivityMakesItsChildMapPage()
+        Dim objActivity As Activity = NewActivity("Approve order")
+        ' The activity's properties form stores its basic option, Drill-down, so.
+        objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
+
+        DrillDown(objActivity)
+
+        Assert.Empty(mcolShown)
         Assert.NotNull(objActivity.Node)
-        Assert.Equal(2, docMap.Pages.Count)
+        Assert.Equal(2, objActivity.ParentMap.Document.Pages.Count)
+        Assert.Equal(objActivity.Node.MapPage.Name, objActivity.HyperlinkSubAddress)
+    End Sub
 
-        docMap.Close()
-        objConnect.OnBeginShutdown(New Object() {})
-        Directory.Delete(strFolder, True)
+    <Fact>
+    Public Sub DrillDown_ExternalMakesTheChildMapFileWithItsNode()
+        ' An activity with no drill-down set drills to an external file; the target is named as the
+        ' properties form names it.
+        Dim objActivity As Activity = NewActivity("Ship order")
+        Assert.Equal(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, objActivity.DrillDownBehaviour)
+        objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, "child.vsdx")
+
+        DrillDown(objActivity)
+
+        Assert.Empty(mcolShown)
+        ' The node is looked up as the drill-down looks it up, without the link-back check.
+        Dim objNode As Node = objActivity.Node(False)
+        Assert.Equal(Path.Combine(mstrFolder, "child.vsdx"), objNode.ParentMap.FullPathAndFileName, ignoreCase:=True)
+        Assert.True(File.Exists(Path.Combine(mstrFolder, "child.vsdx")))
+        Assert.Equal("child.vsdx", objActivity.HyperlinkAddress)
+        Assert.Equal(objNode.MapPage.Name, objActivity.HyperlinkSubAddress)
+    End Sub
+
+    <Fact>
+    Public Sub DrillDown_FromTheButtonDrillsIntoTheSelectedActivity()
+        Dim objActivity As Activity = NewActivity("Pack order")
+        objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
+        mappVisio.ActiveWindow.Select(objActivity.Source, Visio.VisSelectArgs.visSelect)
+
+        ' The Drill Down button and a double-click queue PNDRILLDOWN; past the licence check the
+        ' add-in drills down with no element, so from the shape selected in Visio.
+        DrillDown(Nothing)
+
+        Assert.Empty(mcolShown)
+        Assert.NotNull(objActivity.Node)
     End Sub
 
 End Class

@@ -1,0 +1,128 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports Renvarex.ProcessNavigator.AnalystEdition
+Imports Renvarex.ProcessNavigator.Common.Helper
+Imports Renvarex.ProcessNavigator.Common.ProcessObjects
+Imports Renvarex.DataAccess.VisioFileInterface
+Imports Xunit
+Imports Visio = Microsoft.Office.Interop.Visio
+
+' Part 001 jobs whose drawing the Mapping Edition does (job 19 generate from Excel, the same path as import from a
+' catalogue; job 7 replace shapes): behind the licence check the Analyst Edition writes the map with its queued
+' load-time actions, then Visio opens the map with the add-in connected (as the host example stubs/VisioHost does)
+' and the add-in applies the queue and clears it.
+<Collection("AnalystEdition")>
+Public Class QueuedDrawingTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxltp_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mcolProblems As New List(Of String)
+
+    Public Sub New()
+        Directory.CreateDirectory(mFolder)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Rollbacks", mFolder & "_Rollbacks")
+        For Each objEventProgress As HelperEventProgress In {gEventProgress, gProcessObjects.EventProgress}
+            AddHandler objEventProgress.ProgressException, Sub(s, ex) mcolProblems.Add(s & ": " & ex.ToString())
+            AddHandler objEventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add(s & ": " & d)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        UnloadMaps()
+    End Sub
+
+    ''' <summary>
+    ''' Visio as a user starts it on the map: the Mapping Edition add-in connected (the test assembly holds it when the
+    ''' MappingEdition folder is built too), the drawing opened, saved and closed, the add-in shut down. The add-in
+    ''' runs in a Visio process of its own on Windows; here it shares part 012's globals, so the Analyst Edition's
+    ''' model is put back after.
+    ''' </summary>
+    Private Sub OpenInVisio(ByVal strMap As String)
+        Dim appVisio As New Visio.Application
+        Dim objAddIn As Object = Activator.CreateInstance(Assembly.Load("Renvarex.ProcessNavigator.MappingEdition.Wrapper").GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect"))
+        Dim custom As Array = New Object() {}
+        Try
+            objAddIn.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
+            objAddIn.OnStartupComplete(custom)
+            Dim objME As ProcessModel = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            AddHandler objME.EventProgress.ProgressException, Sub(s, ex) mcolProblems.Add("ME " & s & ": " & ex.ToString())
+            AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add("ME " & s & ": " & d)
+            Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
+            docMap.Save()
+            docMap.Close()
+            objAddIn.OnBeginShutdown(custom)
+        Finally
+            appVisio.Quit()
+            Dim typModule As Type = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain")
+            typModule.GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, gProcessObjects)
+            typModule.GetField("genumCallingApplication", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        End Try
+    End Sub
+
+    Private Shared Function QueuedActions(ByVal strMap As String) As Boolean
+        Using objFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(strMap, FileAccess.Read)
+            Return New LoadTimeProcessingInterface(objFile).HasItems
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ReplaceShapesSwapsTheMasterWhenVisioOpensTheMap()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"})
+        ' Visio is closed on the drawn map, as a user leaves it.
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        Dim strStencil As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx")
+        Dim colJobs As New Collection
+        colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Activity", "Decision", "True", "False", strStencil})))
+
+        Dim objUpdate As New clsFileUpdate
+        objUpdate.ReplaceShapes(colJobs, strStencil, False, "")
+        Assert.True(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
+
+        OpenInVisio(strMap)
+
+        Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
+        Dim appVisio As New Visio.Application
+        Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
+        Assert.Equal({"ApprovalLock", "Decision", "Deliverable"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
+        appVisio.Quit()
+    End Sub
+
+    <Fact>
+    Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
+        Dim wbk As New Aspose.Cells.Workbook()
+        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
+        wks.Name = "Process Elements"
+        Dim strRows As String()() = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"},
+                                     New String() {"Activity", "A1", "Take order", ""},
+                                     New String() {"Activity", "A2", "Ship goods", "A1"}}
+        For intRow As Integer = 0 To strRows.Length - 1
+            For intColumn As Integer = 0 To 3
+                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
+            Next
+        Next
+        wbk.Save(Path.Combine(mFolder, "sales.xlsx"))
+        LoadMaps(mFolder)
+        ' On Windows the Visio the job starts to save the new map runs the add-in, which draws the map from the
+        ' temporary catalogue before the job deletes it; here Visio opens the map with the add-in at that point.
+        Dim DrawBeforeTheCatalogueGoes As HelperEventProgress.ProgressDisplayMessageEventHandler =
+            Sub(strMessage, enmStrength)
+                If strMessage = "Deleting temporary XML catalogue" Then OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM")))
+            End Sub
+        AddHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
+
+        Try
+            Dim objGenerate As New GenerateFilesFromExcel
+            objGenerate.GenerateFilesFromExcelInDirectory(mFolder)
+        Finally
+            RemoveHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
+        End Try
+
+        Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
+        Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
+        Assert.Equal({"Ship goods", "Take order"}, Reloaded(strMap).Activities.Cast(Of Activity)().Select(Function(a) a.Name).OrderBy(Function(n) n))
+    End Sub
+
+End Class
