@@ -68,6 +68,20 @@ Friend Module MapFixture
         Return strFile
     End Function
 
+    ''' <summary>A workbook of process elements as Generate from Excel reads it, one row a shape after the headings.</summary>
+    Friend Sub MakeWorkbook(ByVal strFile As String, ParamArray strRows As String()())
+        Dim wbk As New Aspose.Cells.Workbook()
+        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
+        wks.Name = "Process Elements"
+        strRows = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"}}.Concat(strRows).ToArray()
+        For intRow As Integer = 0 To strRows.Length - 1
+            For intColumn As Integer = 0 To 3
+                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
+            Next
+        Next
+        wbk.Save(strFile)
+    End Sub
+
     ''' <summary>
     ''' Behind the licence check, as Main goes on: the main form (one for the whole run, as in the
     ''' program) on the folder as multi-map root, then the maps loaded into gProcessObjects as a task

@@ -129,18 +129,7 @@ Public Class PublishAndImportJobsTests
     <Fact>
     Public Sub GenerateFromExcelTaskBuildsTheMapOfTheWorkbook()
         Directory.CreateDirectory(mFolder)
-        Dim wbk As New Aspose.Cells.Workbook()
-        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
-        wks.Name = "Process Elements"
-        Dim strRows As String()() = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"},
-                                     New String() {"Activity", "A1", "Take order", ""},
-                                     New String() {"Activity", "A2", "Ship goods", "A1"}}
-        For intRow As Integer = 0 To strRows.Length - 1
-            For intColumn As Integer = 0 To 3
-                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
-            Next
-        Next
-        wbk.Save(Path.Combine(mFolder, "sales.xlsx"))
+        MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""}, New String() {"Activity", "A2", "Ship goods", "A1"})
         LoadMaps(mFolder)
 
         RunTask("<Task Type=""GENERATEFROMEXCEL"" Target=""" & mFolder & """/>")

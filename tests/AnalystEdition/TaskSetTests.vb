@@ -265,17 +265,7 @@ Public Class TaskSetTests
     Public Sub ImportFromExcelTaskBuildsTheMapsOfTheFolderTheMultiMapRootTaskSet()
         Directory.CreateDirectory(mFolder)
         LoadMaps(mOut)
-        Dim wbk As New Aspose.Cells.Workbook()
-        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
-        wks.Name = "Process Elements"
-        Dim strRows As String()() = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"},
-                                     New String() {"Activity", "A1", "Take order", ""}}
-        For intRow As Integer = 0 To strRows.Length - 1
-            For intColumn As Integer = 0 To 3
-                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
-            Next
-        Next
-        wbk.Save(Path.Combine(mFolder, "sales.xlsx"))
+        MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""})
 
         ' IMPORTFROMEXCEL (code 15) reads no Target: it imports the folder the set made its multi-map root.
         RunTaskSet("<Task Type=""SETMULTIMAPROOT"" NewFolder=""" & mFolder & """/><Task Type=""15"" Target=""" & mOut & """/>")

@@ -57,19 +57,10 @@ Public Class FormsAndLayoutTests
         Return docMap
     End Function
 
-    Private Function AddInModel() As ProcessModel
-        Return GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-    End Function
-
     ''' <summary>A shape of the given type dropped on the page: the map sink adds it to the model.</summary>
     Private Function DropShape(ByVal pagTarget As Visio.Page, ByVal strShapeType As String, ByVal dblX As Double) As Visio.Shape
-        mappVisio.EventsEnabled = 0
-        Dim shpNew As Visio.Shape = pagTarget.DrawRectangle(dblX, 4, dblX + 1, 4.5)
-        VisioSupport.GetOrMakeCustomProperty(shpNew, "ShapeType", True, False).Formula = """" & strShapeType & """"
-        mappVisio.EventsEnabled = -1
-        Dim encDocEvents As Encyclopaedia = GetType(clsAppEventSink).GetField("mcolDocEvents", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim objSink As Object = encDocEvents.Item(pagTarget.Document.FullName)
-        GetType(clsMapEventSink).GetMethod("pagObj_ShapeAdded", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSink, New Object() {pagTarget, shpNew})
+        Dim shpNew As Visio.Shape = MappingEditionTests.AddShape(pagTarget, strShapeType, dblX)
+        MappingEditionTests.CallSink(pagTarget.Document, "pagObj_ShapeAdded", pagTarget, shpNew)
         Return shpNew
     End Function
 
@@ -79,7 +70,7 @@ Public Class FormsAndLayoutTests
         mappVisio.EventsEnabled = 0
         Dim shpNew As Visio.Shape = pagTarget.Drop(docStencil.Masters(strMaster), 4, 4)
         mappVisio.EventsEnabled = -1
-        AddInModel().Maps.Item(pagTarget.Document.FullName).MapPages(1).Add(shpNew)
+        MappingEditionTests.AddInModel().Maps.Item(pagTarget.Document.FullName).MapPages(1).Add(shpNew)
         Return shpNew
     End Function
 
@@ -141,7 +132,7 @@ Public Class FormsAndLayoutTests
                                                                    Ctl(Of TextBox)(frm, "txtXPos").Text = "25"
                                                                    Ctl(Of Button)(frm, "cmdOK").PerformClick()
                                                                End Sub)
-            Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(AddInModel())
+            Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(MappingEditionTests.AddInModel())
                 objTr.ShowPositionalOverride()
             End Using
         End Using
@@ -166,7 +157,7 @@ Public Class FormsAndLayoutTests
         Using prcVisio As Diagnostics.Process = StartVisioProcess(mstrFolder)
             Try
                 Using tmr As Timer = Answer(strForm, act)
-                    Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Properties.trInterface(AddInModel())
+                    Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Properties.trInterface(MappingEditionTests.AddInModel())
                         Watch(objTr.EventProgress)
                         objTr.Properties(Nothing)
                     End Using
@@ -233,7 +224,7 @@ Public Class FormsAndLayoutTests
                                                             Ctl(Of TextBox)(frm, "txtProperties").Text = strProperties
                                                             Ctl(Of Button)(frm, "cmdOK").PerformClick()
                                                         End Sub)
-                Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(AddInModel())
+                Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(MappingEditionTests.AddInModel())
                     Watch(objTr.EventProgress)
                     objTr.ShowConfigure()
                 End Using
@@ -268,7 +259,7 @@ Public Class FormsAndLayoutTests
                                                     strVersion = Ctl(Of Label)(frm, "lblVersion").Text
                                                     Ctl(Of Button)(frm, "cmdOK").PerformClick()
                                                 End Sub)
-            Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(AddInModel())
+            Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(MappingEditionTests.AddInModel())
                 objTr.ShowAbout()
             End Using
         End Using

@@ -98,22 +98,22 @@ Public Class MappingEditionTests
     End Function
 
     ''' <summary>A shape of the given Process Navigator type, added while Visio's events are off.</summary>
-    Private Function AddShape(ByVal pagTarget As Visio.Page, ByVal strShapeType As String, ByVal dblX As Double) As Visio.Shape
-        mappVisio.EventsEnabled = 0
+    Friend Shared Function AddShape(ByVal pagTarget As Visio.Page, ByVal strShapeType As String, ByVal dblX As Double) As Visio.Shape
+        pagTarget.Application.EventsEnabled = 0
         Dim shpNew As Visio.Shape = pagTarget.DrawRectangle(dblX, 4, dblX + 1, 4.5)
         VisioSupport.GetOrMakeCustomProperty(shpNew, "ShapeType", True, False).Formula = """" & strShapeType & """"
-        mappVisio.EventsEnabled = -1
+        pagTarget.Application.EventsEnabled = -1
         Return shpNew
     End Function
 
     ''' <summary>Calls a handler of the document's map sink, as VisEventProc does once the licence check has passed.</summary>
-    Private Sub CallSink(ByVal docMap As Visio.Document, ByVal strHandler As String, ParamArray objArgs As Object())
+    Friend Shared Sub CallSink(ByVal docMap As Visio.Document, ByVal strHandler As String, ParamArray objArgs As Object())
         Dim encDocEvents As Encyclopaedia = GetType(clsAppEventSink).GetField("mcolDocEvents", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         Dim objSink As Object = encDocEvents.Item(docMap.FullName)
         GetType(clsMapEventSink).GetMethod(strHandler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSink, objArgs)
     End Sub
 
-    Private Function AddInModel() As ProcessModel
+    Friend Shared Function AddInModel() As ProcessModel
         Return GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
     End Function
 
