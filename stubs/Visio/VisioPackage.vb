@@ -520,7 +520,7 @@ Friend NotInheritable Class VisioPackage
         End Using
     End Sub
 
-    Private Shared Function MaxID(ByVal shapes As Shapes) As Integer
+    Friend Shared Function MaxID(ByVal shapes As Shapes) As Integer
         Dim n As Integer = 0
         For Each shp As Shape In shapes.mList
             n = Math.Max(n, shp.mID)
@@ -529,7 +529,7 @@ Friend NotInheritable Class VisioPackage
         Return n
     End Function
 
-    Private Shared Function IntAttr(ByVal e As XmlElement, ByVal name As String, ByVal defaultValue As Integer) As Integer
+    Friend Shared Function IntAttr(ByVal e As XmlElement, ByVal name As String, ByVal defaultValue As Integer) As Integer
         Dim n As Integer
         If Integer.TryParse(e.GetAttribute(name), n) Then Return n
         Return defaultValue
@@ -574,13 +574,18 @@ Friend NotInheritable Class VisioPackage
         Dim xShapes As XmlElement = CType(x.DocumentElement.SelectSingleNode("v:Shapes", ns), XmlElement)
         If xShapes IsNot Nothing Then ReadShapes(xShapes, ns, shapes, Nothing, sheet, masterIds)
         For Each e As XmlElement In x.DocumentElement.SelectNodes("v:Connects/v:Connect", ns)
-            Dim shpFrom As Shape = FindByID(shapes, IntAttr(e, "FromSheet", -1))
-            Dim shpTo As Shape = FindByID(shapes, IntAttr(e, "ToSheet", -1))
-            If shpFrom Is Nothing OrElse shpTo Is Nothing Then Continue For
-            Dim cellFrom As Cell = If(e.HasAttribute("FromCell"), shpFrom.FindCell(e.GetAttribute("FromCell"), False), Nothing)
-            Dim cellTo As Cell = If(e.HasAttribute("ToCell"), shpTo.FindCell(e.GetAttribute("ToCell"), False), Nothing)
-            connects.Add(New Connect(shpFrom, IntAttr(e, "FromPart", 0), cellFrom, shpTo, IntAttr(e, "ToPart", 0), cellTo))
+            ReadConnect(e, shapes, connects)
         Next
+    End Sub
+
+    ''' <summary>A Connect element (the same attributes in the package and in .vdx), kept when both its shapes exist.</summary>
+    Friend Shared Sub ReadConnect(ByVal e As XmlElement, ByVal shapes As Shapes, ByVal connects As List(Of Connect))
+        Dim shpFrom As Shape = FindByID(shapes, IntAttr(e, "FromSheet", -1))
+        Dim shpTo As Shape = FindByID(shapes, IntAttr(e, "ToSheet", -1))
+        If shpFrom Is Nothing OrElse shpTo Is Nothing Then Return
+        Dim cellFrom As Cell = If(e.HasAttribute("FromCell"), shpFrom.FindCell(e.GetAttribute("FromCell"), False), Nothing)
+        Dim cellTo As Cell = If(e.HasAttribute("ToCell"), shpTo.FindCell(e.GetAttribute("ToCell"), False), Nothing)
+        connects.Add(New Connect(shpFrom, IntAttr(e, "FromPart", 0), cellFrom, shpTo, IntAttr(e, "ToPart", 0), cellTo))
     End Sub
 
     Private Shared Function FindByID(ByVal shapes As Shapes, ByVal id As Integer) As Shape

@@ -248,7 +248,7 @@ Friend NotInheritable Class VisioXml
         Dim masterIds As New Dictionary(Of Integer, Master)
         For Each e As XmlElement In Children(root, "Masters", "Master")
             Dim m As New Master(doc)
-            m.mID = IntAttr(e, "ID", doc.mNextMasterID + 1)
+            m.mID = VisioPackage.IntAttr(e, "ID", doc.mNextMasterID + 1)
             doc.mNextMasterID = Math.Max(doc.mNextMasterID, m.mID)
             m.mName = e.GetAttribute("Name")
             m.mNameU = e.GetAttribute("NameU")
@@ -264,25 +264,25 @@ Friend NotInheritable Class VisioXml
             doc.mMasters.mList.Add(m)
             masterIds(m.mID) = m
             ReadContents(e, m.mShapes, m.mConnects, m.mSheet, masterIds)
-            m.mNextID = MaxID(m.mShapes)
+            m.mNextID = VisioPackage.MaxID(m.mShapes)
         Next
         Dim backPages As New Dictionary(Of Page, Integer)
         For Each e As XmlElement In Children(root, "Pages", "Page")
             Dim p As New Page(doc)
-            p.mID = IntAttr(e, "ID", doc.mNextPageID)
+            p.mID = VisioPackage.IntAttr(e, "ID", doc.mNextPageID)
             doc.mNextPageID = Math.Max(doc.mNextPageID, p.mID + 1)
             p.mName = e.GetAttribute("Name")
             p.mNameU = e.GetAttribute("NameU")
             If p.mName.Length = 0 Then p.mName = p.mNameU
             p.mBackground = e.GetAttribute("Background") = "1"
-            If e.HasAttribute("BackPage") Then backPages(p) = IntAttr(e, "BackPage", -1)
+            If e.HasAttribute("BackPage") Then backPages(p) = VisioPackage.IntAttr(e, "BackPage", -1)
             For Each xs As XmlElement In Children(e, "PageSheet")
                 p.mSheet.mUniqueID = xs.GetAttribute("UniqueID")
                 ReadSheet(xs, p.mSheet, Nothing)
             Next
             doc.mPages.mList.Add(p)
             ReadContents(e, p.mShapes, p.mConnects, p.mSheet, masterIds)
-            p.mNextID = MaxID(p.mShapes)
+            p.mNextID = VisioPackage.MaxID(p.mShapes)
         Next
         For Each kv As KeyValuePair(Of Page, Integer) In backPages
             kv.Key.mBackPage = doc.mPages.mList.Find(Function(q) q.mID = kv.Value)
@@ -303,54 +303,26 @@ Friend NotInheritable Class VisioXml
         Next
     End Function
 
-    Private Shared Function IntAttr(ByVal e As XmlElement, ByVal name As String, ByVal defaultValue As Integer) As Integer
-        Dim n As Integer
-        If Integer.TryParse(e.GetAttribute(name), n) Then Return n
-        Return defaultValue
-    End Function
-
-    Private Shared Function MaxID(ByVal shapes As Shapes) As Integer
-        Dim n As Integer = 0
-        For Each shp As Shape In shapes.mList
-            n = Math.Max(n, Math.Max(shp.mID, MaxID(shp.mShapes)))
-        Next
-        Return n
-    End Function
-
     Private Shared Sub ReadContents(ByVal e As XmlElement, ByVal shapes As Shapes, ByVal connects As List(Of Connect), ByVal sheet As Shape, ByVal masterIds As Dictionary(Of Integer, Master))
         For Each xShapes As XmlElement In Children(e, "Shapes")
             ReadShapes(xShapes, shapes, Nothing, sheet, masterIds)
         Next
         For Each xc As XmlElement In Children(e, "Connects", "Connect")
-            Dim shpFrom As Shape = FindByID(shapes, IntAttr(xc, "FromSheet", -1))
-            Dim shpTo As Shape = FindByID(shapes, IntAttr(xc, "ToSheet", -1))
-            If shpFrom Is Nothing OrElse shpTo Is Nothing Then Continue For
-            Dim cellFrom As Cell = If(xc.HasAttribute("FromCell"), shpFrom.FindCell(xc.GetAttribute("FromCell"), False), Nothing)
-            Dim cellTo As Cell = If(xc.HasAttribute("ToCell"), shpTo.FindCell(xc.GetAttribute("ToCell"), False), Nothing)
-            connects.Add(New Connect(shpFrom, IntAttr(xc, "FromPart", 0), cellFrom, shpTo, IntAttr(xc, "ToPart", 0), cellTo))
+            VisioPackage.ReadConnect(xc, shapes, connects)
         Next
     End Sub
-
-    Private Shared Function FindByID(ByVal shapes As Shapes, ByVal id As Integer) As Shape
-        For Each shp As Shape In shapes.mList
-            If shp.mID = id Then Return shp
-            Dim inner As Shape = FindByID(shp.mShapes, id)
-            If inner IsNot Nothing Then Return inner
-        Next
-        Return Nothing
-    End Function
 
     Private Shared Sub ReadShapes(ByVal xShapes As XmlElement, ByVal shapes As Shapes, ByVal parent As Shape, ByVal sheet As Shape, ByVal masterIds As Dictionary(Of Integer, Master))
         For Each e As XmlElement In Children(xShapes, "Shape")
             Dim shp As Shape = shapes.NewShape()
             shp.mParent = parent
-            shp.mID = IntAttr(e, "ID", 0)
+            shp.mID = VisioPackage.IntAttr(e, "ID", 0)
             shp.mName = e.GetAttribute("Name")
             shp.mNameU = e.GetAttribute("NameU")
             If shp.mName.Length = 0 Then shp.mName = shp.mNameU
             If e.GetAttribute("Type") = "Guide" Then shp.mType = VisShapeTypes.visTypeGuide
             Dim m As Master = Nothing
-            If e.HasAttribute("Master") AndAlso masterIds.TryGetValue(IntAttr(e, "Master", -1), m) Then shp.mInstanceOf = m
+            If e.HasAttribute("Master") AndAlso masterIds.TryGetValue(VisioPackage.IntAttr(e, "Master", -1), m) Then shp.mInstanceOf = m
             shp.mUniqueID = e.GetAttribute("UniqueID")
             shp.mLineStyle = e.GetAttribute("LineStyle")
             shp.mFillStyle = e.GetAttribute("FillStyle")
@@ -386,7 +358,7 @@ Friend NotInheritable Class VisioXml
                 Continue For
             End If
             If xr.LocalName = "Geom" Then
-                Dim s As Section = shp.GetSection(VisSectionIndices.visSectionFirstComponent + IntAttr(xr, "IX", 0), True)
+                Dim s As Section = shp.GetSection(VisSectionIndices.visSectionFirstComponent + VisioPackage.IntAttr(xr, "IX", 0), True)
                 Dim rComponent As New Row(s)
                 s.mRows.Add(rComponent)
                 For Each xc As XmlNode In xr.ChildNodes
