@@ -15,14 +15,15 @@ hostbin="$here/stubs/VisioHost/bin/Debug/net48"
 afbin="$here/stubs/AzureFiles/bin/Debug/net48"
 [ -f "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" ] && [ -f "$hostbin/VISIO.exe" ] && [ -f "$afbin/AzureFilesServer.exe" ] || dotnet build build.proj -nologo -v:q -clp:ErrorsOnly
 # The installation folder (templates and stencils below it) and Visio 2013 or later registered for drawings.
-csharp -e "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Renvarex\\Process Navigator\").SetValue(\"Installation Folder\", \"$aebin\"); Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(\".vsd\").SetValue(\"\", \"Visio.Drawing.15\"); Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(@\"Visio.Drawing\\CurVer\").SetValue(\"\", \"Visio.Drawing.15\");"
+# Each key is closed (written at once): csharp can crash at exit while a registry write is still pending.
+csharp -e "using (var k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Renvarex\\Process Navigator\")) k.SetValue(\"Installation Folder\", \"$aebin\"); using (var k = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(\".vsd\")) k.SetValue(\"\", \"Visio.Drawing.15\"); using (var k = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(@\"Visio.Drawing\\CurVer\")) k.SetValue(\"\", \"Visio.Drawing.15\");"
 run() { if [ -n "$DISPLAY" ]; then mono "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" mono "$@"; fi; }
 what="$1"; shift || true
 case "$what" in
   analyst) run "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" "$@" ;;
   visio-host)
     # Trust access to the VBA project model, as a Visio user does for the add-in (Visio 15.0 is what the stand-in reports).
-    csharp -e "Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@\"Software\\Microsoft\\Office\\15.0\\Visio\\Security\").SetValue(\"AccessVBOM\", 1);"
+    csharp -e "using (var k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@\"Software\\Microsoft\\Office\\15.0\\Visio\\Security\")) k.SetValue(\"AccessVBOM\", 1);"
     run "$hostbin/VISIO.exe" "$@" ;;
   service|deadletter-service)
     name=VisioOffloadingService; switch=/VISIOOFFLOADINGSERVICE
