@@ -10,6 +10,7 @@ set -e
 cd "$(dirname "$0")"
 here="$(pwd)"
 export MONO_IOMAP=all
+export PATH="$here/stubs/Opener:$PATH"   # the desktop opener stand-in (xdg-open)
 aebin="$here/001_RenvarexProcessNavigatorAnalystE/src/bin/Debug/net48"
 hostbin="$here/stubs/VisioHost/bin/Debug/net48"
 afbin="$here/stubs/AzureFiles/bin/Debug/net48"

@@ -5,6 +5,7 @@
 set -e
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+export PATH="$PWD/stubs/Opener:$PATH"
 if [ -n "$TEST_PARTS" ]; then
   dotnet build tests/Renvarex.Tests.vbproj -nologo -v:q -clp:ErrorsOnly "-p:TestParts=${TEST_PARTS//;/%3B}"
 else

@@ -71,24 +71,39 @@ Public Class ApprovalAndHelpJobsTests
                                            End If
                                        Next
                                    End Sub
-        Dim exReported As Exception = Nothing
-        Dim onException As HelperEventProgress.ProgressExceptionEventHandler = Sub(strInfo, ex) exReported = ex
         LoadMaps(mFolder)
-        AddHandler gEventProgress.ProgressException, onException
         tmrCloser.Start()
         Try
             mdlMain.gfrmMainMDI.mnuHelpAbout.PerformClick()
             mdlMain.gfrmMainMDI.mnuActivationStatus.PerformClick()
-            ' No program here opens a page: the shell's failure is reported, naming the help page.
-            mdlMain.gfrmMainMDI.mnuSupportHome.PerformClick()
         Finally
-            RemoveHandler gEventProgress.ProgressException, onException
             tmrCloser.Stop()
             CloseMainForm()
         End Try
         Assert.EndsWith(GetType(frmAbout).Assembly.GetName().Version.ToString(3), strVersion)
         Assert.True(blnActivationSeen)
-        Assert.Contains("Help\Context Sensitive PN\WebSupportHome.htm", exReported.Message)
+    End Sub
+
+    <Fact>
+    Public Sub GettingStartedAndFeedbackHandTheirPagesToTheOpener()
+        ' The desktop's opener is the stand-in stubs/Opener/xdg-open (on the PATH of tests/run.sh): one line a page.
+        Dim strOpened As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
+        File.Delete(strOpened)
+        LoadMaps(mFolder)
+        Try
+            mdlMain.gfrmMainMDI.mnuHelpGettingStarted.PerformClick()
+            mdlMain.gfrmMainMDI.mnuFeedback.PerformClick()
+        Finally
+            CloseMainForm()
+        End Try
+        Dim dteEnd As Date = Now.AddSeconds(10)
+        Do Until (File.Exists(strOpened) AndAlso File.ReadAllLines(strOpened).Length >= 2) OrElse Now > dteEnd
+            Threading.Thread.Sleep(100)
+        Loop
+        Dim strPage As String = ProcessNavigatorSupport.ProcessNavigatorCSHFolder() & "\GettingStarted.htm"
+        Assert.Contains(strPage, File.ReadAllLines(strOpened))
+        Assert.Contains("https://support.example/submit/18/feedback", File.ReadAllLines(strOpened))
+        Assert.True(File.Exists(strPage.Replace("\"c, "/"c)), strPage)
     End Sub
 
 End Class

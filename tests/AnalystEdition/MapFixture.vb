@@ -68,15 +68,13 @@ Friend Module MapFixture
         Return strFile
     End Function
 
-    ''' <summary>A workbook of process elements as Generate from Excel reads it, one row a shape after the headings.</summary>
+    ''' <summary>A copy of the shipped Excel template, filled as Generate from Excel reads it: one row a shape below its headings.</summary>
     Friend Sub MakeWorkbook(ByVal strFile As String, ParamArray strRows As String()())
-        Dim wbk As New Aspose.Cells.Workbook()
-        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets(0)
-        wks.Name = "Process Elements"
-        strRows = {New String() {"Shape Master", "Reference", "Text", "Predecessors (comma delimited list)"}}.Concat(strRows).ToArray()
+        Dim wbk As New Aspose.Cells.Workbook(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex Minimum Template.xlt"))
+        Dim wks As Aspose.Cells.Worksheet = wbk.Worksheets("Process Elements")
         For intRow As Integer = 0 To strRows.Length - 1
             For intColumn As Integer = 0 To 3
-                wks.Cells(intRow, intColumn).PutValue(strRows(intRow)(intColumn))
+                wks.Cells(intRow + 1, intColumn).PutValue(strRows(intRow)(intColumn))
             Next
         Next
         wbk.Save(strFile)

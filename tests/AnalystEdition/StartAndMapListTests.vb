@@ -156,17 +156,17 @@ Public Class StartAndMapListTests
         Assert.Contains(Visio.Application.ActiveObject.Documents.Cast(Of Visio.Document)(), Function(d) Path.GetFileName(d.Template) = Path.GetFileName(ProcessNavigatorSupport.TemplateFileName))
         gProcessObjects.CloseVisio()
 
-        ' No Excel template is installed: the user is asked for one, it is kept, and it is opened
-        ' with the program registered for it (none here: that is reported).
+        ' The registered Excel template is gone: the user is asked for one, it is kept, and it is handed
+        ' to the desktop's opener (the stand-in here) with nothing reported.
         Dim strTemplate As String = Path.Combine(mFolder, "Process.xlt")
         File.WriteAllText(strTemplate, "")
-        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").DeleteValue("Excel Template File", False)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Excel Template File", Path.Combine(mFolder, "Gone.xlt"))
         Try
             Using tmr As Timer = AnswerFileDialog(strTemplate)
                 frm.mnuNewExcel.PerformClick()
             End Using
             Assert.Equal(strTemplate, ProcessNavigatorSupport.ExcelTemplateFileName)
-            Assert.All(mcolProblems, Sub(p) Assert.StartsWith("Cannot open Excel Template file " & strTemplate, p))
+            Assert.Empty(mcolProblems)
         Finally
             Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").DeleteValue("Excel Template File", False)
         End Try
