@@ -250,11 +250,11 @@ Partial Public Class SimulateAndAggregate
                 Dim strPTRWordArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.Year & dtmNow.Month & dtmNow.Day & " " & dtmNow.Hour & dtmNow.Minute & dtmNow.Second & ".docx"
                 Dim strPTRPDFArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.Year & dtmNow.Month & dtmNow.Day & " " & dtmNow.Hour & dtmNow.Minute & dtmNow.Second & ".pdf"
 
-                gEventProgress.RaiseDisplayProgressMessage("Writing Process Transformation Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.trMedium)
+                gEventProgress.RaiseDisplayProgressMessage("Writing Process Transformation Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.trHigh)
                 ' Existing reports are copied aside before they are overwritten below. A failed
                 ' copy is reported but does not stop the new save.
                 If FileSupport.FileExists(strPTRPDF) Then
-                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPTRPDF & " to " & strPTRPDFArchive, ProcessNavigatorConstants.MessageStatus.trMedium)
+                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPTRPDF & " to " & strPTRPDFArchive, ProcessNavigatorConstants.MessageStatus.trHigh)
                     Try 'Try 600
                         FileSupport.CopyFile(strPTRPDF, strPTRPDFArchive)
                     Catch objException As System.Exception 'Catch 600
@@ -262,7 +262,7 @@ Partial Public Class SimulateAndAggregate
                     End Try 'Catch 600
                 End If
                 If FileSupport.FileExists(strPTRWord) Then
-                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPTRWord & " to " & strPTRWordArchive, ProcessNavigatorConstants.MessageStatus.trMedium)
+                    gEventProgress.RaiseDisplayProgressMessage("Archiving " & strPTRWord & " to " & strPTRWordArchive, ProcessNavigatorConstants.MessageStatus.trHigh)
                     Try 'Try 650
                         FileSupport.CopyFile(strPTRWord, strPTRWordArchive)
                     Catch objException As System.Exception 'Catch 650
@@ -272,14 +272,14 @@ Partial Public Class SimulateAndAggregate
                 ' This updates the fields, including the table of contents inserted above, so that
                 ' both saved files carry its entries.
                 mobjPTR.UpdateFields()
-                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPTRWord, ProcessNavigatorConstants.MessageStatus.trMedium)
+                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPTRWord, ProcessNavigatorConstants.MessageStatus.trHigh)
                 ' Each save has its own Try, so a failed Word save still lets the PDF save run.
                 Try 'Try 700
                     mobjPTR.Save(strPTRWord, SaveFormat.Docx)
                 Catch objException As System.Exception 'Catch 700
                     gEventProgress.RaiseUnanticipatedException("Cannot save Process Transformation Report", objException)
                 End Try 'Catch 700
-                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPTRPDF, ProcessNavigatorConstants.MessageStatus.trMedium)
+                gEventProgress.RaiseDisplayProgressMessage("Saving " & strPTRPDF, ProcessNavigatorConstants.MessageStatus.trHigh)
                 Try 'Try 750
                     mobjPTR.Save(strPTRPDF, SaveFormat.Pdf)
                 Catch objException As System.Exception 'Catch 750
@@ -425,14 +425,14 @@ Partial Public Class SimulateAndAggregate
     End Sub
 #End Region
     Private Sub Persist()
-        gEventProgress.RaiseDisplayProgressMessage("Applying Rounding Factor", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gEventProgress.RaiseDisplayProgressMessage("Applying Rounding Factor", ProcessNavigatorConstants.MessageStatus.trHigh)
         ' Rounding always changes the in-memory values. Writing them back to the maps needs the
         ' registry flag (True when absent), WriteToMaps, and no cancellation.
         ApplyRoundingAndDecimalPlaces()
         If CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Simulation Write to Map", True)) Then
             If WriteToMaps Then
                 If Not gEventProgress.Cancelled Then
-                    gEventProgress.RaiseDisplayProgressMessage("Saving Changed Values to File", ProcessNavigatorConstants.MessageStatus.trMedium)
+                    gEventProgress.RaiseDisplayProgressMessage("Saving Changed Values to File", ProcessNavigatorConstants.MessageStatus.trHigh)
                     mdlMain.PersistProperties()
                 End If
             End If

@@ -75,9 +75,9 @@ Partial Friend Class frmOptions
                             gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.tridfrmOptionFileNotFoundMsg), "%s", "'" & strSelectedFolder & "'", 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                             blnExitFunction = True
                             With Me.tabControlOptions
-                                ' The task definition file is on the fifth tab (index 4). This
+                                ' The task definition file is on the eighth tab (index 7). This
                                 ' index must follow the tab order.
-                                .SelectedTab = .TabPages.Item(4)
+                                .SelectedTab = .TabPages.Item(7)
                             End With
                             Me.txtTaskDefinitionFile.Focus()
                         End If

@@ -1,4 +1,5 @@
 Imports Microsoft.Office.Interop
+Imports Renvarex.ProcessNavigator.Common.Helper
 
 ''' <summary>
 ''' The progress display of one Visio document: every IProgress call is shown in a frmProgress
@@ -18,14 +19,16 @@ Friend Class Display
     End Sub
 
     ''' <summary>
-    ''' Shows the window, making it again if it was closed by the user.
+    ''' Shows the window, making it again if it was closed by the user, unless Mapping Options'
+    ''' Show Progress is off.
     ''' </summary>
     Private Function ProgressForm() As frmProgress
         If mfrmProgress Is Nothing OrElse mfrmProgress.IsDisposed Then
             mfrmProgress = New frmProgress
             mfrmProgress.Text = "Process Navigator Progress - " & mstrDocumentName
         End If
-        If Not mfrmProgress.Visible Then mfrmProgress.Show()
+        If Not mfrmProgress.Visible AndAlso CBool(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, ProcessNavigatorConstants.c_gstrPOGeneralKey, _
+            ProcessNavigatorConstants.c_strShowProgressKey, ProcessNavigatorConstants.c_blnShowProgressDefault)) Then mfrmProgress.Show()
         Return mfrmProgress
     End Function
 

@@ -373,7 +373,7 @@ Public MustInherit Class DocumentsBase
 
                             If docDoc.SourceType = ProcessNavigatorConstants.enumObjMode.trSolutionXML Then
 
-                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing from XML scope", ProcessNavigatorConstants.MessageStatus.trMedium)
+                                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Removing from XML scope", ProcessNavigatorConstants.MessageStatus.trHigh)
 
                                 Delete(strFullPathAndFileName)
 
@@ -384,7 +384,7 @@ Public MustInherit Class DocumentsBase
 
 
                         ' Adds the new Visio document to the PN Object Collection
-                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding to ProcessObjects", ProcessNavigatorConstants.MessageStatus.trMedium)
+                        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Adding to ProcessObjects", ProcessNavigatorConstants.MessageStatus.trHigh)
 
                         If Not IsLoaded(strFullPathAndFileName) Then
 
@@ -681,7 +681,7 @@ Public MustInherit Class DocumentsBase
                 ' 20130916 - ISSUE #59: Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
                 If Not objDoc.Document.Saved Then
 
-                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving ...", ProcessNavigatorConstants.MessageStatus.trMedium)
+                    gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving ...", ProcessNavigatorConstants.MessageStatus.trHigh)
 
                     Try
 
@@ -701,7 +701,7 @@ Public MustInherit Class DocumentsBase
 
 
             ' Removes the document from the VisioDocumentCollection instance
-            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing file in Visio session", ProcessNavigatorConstants.MessageStatus.trMedium)
+            gProcessModel.EventProgress.RaiseDisplayProgressMessage("Closing file in Visio session", ProcessNavigatorConstants.MessageStatus.trHigh)
 
             Dim appEndObjectVisio As Visio.Application
 
@@ -731,7 +731,7 @@ Public MustInherit Class DocumentsBase
             If blnReload Then
 
                 ' Re-adds the model to ProcessObjects
-                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading from Xml", ProcessNavigatorConstants.MessageStatus.trMedium)
+                gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading from Xml", ProcessNavigatorConstants.MessageStatus.trHigh)
                 Add(strFullPathAndFilename)
             End If
 
@@ -789,12 +789,12 @@ Public MustInherit Class DocumentsBase
         Dim objPOBJCollectionWrapper As Short
 
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.trHigh)
 
         ' BEGIN ISSUE #65: Use error proofed process for accessor to the Visio object
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trHigh)
 
         If objPOBJCollectionWrapper = 7 Then
 

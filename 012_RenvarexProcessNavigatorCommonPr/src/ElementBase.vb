@@ -922,7 +922,7 @@ Partial Public MustInherit Class ElementBase
                 ' Reached once SimPassCountThisRun exceeds 3, so an element on a loop passes
                 ' at most four times in one run.
                 gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " has occurred 3 times on this run so will not pass its token.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
+                                                    ProcessNavigatorConstants.MessageStatus.trHigh)
                 Return False
             End If
 
@@ -935,7 +935,7 @@ Partial Public MustInherit Class ElementBase
                 If SimIncomingBranchesCovered.Contains(objRelationship) = False Then
                     bolReturn = False
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " is an And Gate and is waiting to receive a token from " & objRelationship.ConnectName & " before passing its token.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
+                                                    ProcessNavigatorConstants.MessageStatus.trHigh)
                 Else
                     SimCountdownToFire -= 1
                 End If
@@ -944,7 +944,7 @@ Partial Public MustInherit Class ElementBase
                 If SimMandatoryInputs().Count > 0 Then
                     SimCountdownToFire = CType(0, Integer)
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " is an And Gate and has received all " & SimMandatoryInputs().Count & " tokens.",
-                                                    ProcessNavigatorConstants.MessageStatus.trMedium)
+                                                    ProcessNavigatorConstants.MessageStatus.trHigh)
                 End If
             End If
 
@@ -1132,7 +1132,7 @@ Partial Public MustInherit Class ElementBase
                                                                 ": " &
                                                                 Me.ConnectName &
                                                                 " passing token to: ",
-                                                                ProcessNavigatorConstants.MessageStatus.trMedium)
+                                                                ProcessNavigatorConstants.MessageStatus.trHigh)
 
         Dim objElement As ElementBase
         'If a relationship, it passes to the connected element.
@@ -1574,7 +1574,7 @@ Partial Public MustInherit Class ElementBase
         ' Dereferences the picked connector's target element, so a connector whose target is
         ' not set throws here.
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("  Picking " & CType(objBranch.TargetConnectedElement.Element, ElementBase).Name & " from one of " & colRelationships.Count & " mutually exclusive branches",
-                    ProcessNavigatorConstants.MessageStatus.trMedium)
+                    ProcessNavigatorConstants.MessageStatus.trHigh)
         Return objBranch
 
     End Function
@@ -1598,7 +1598,7 @@ Partial Public MustInherit Class ElementBase
                 Me.ConnectName &
                 " : " &
                 objToken.TokenID,
-                ProcessNavigatorConstants.MessageStatus.trMedium)
+                ProcessNavigatorConstants.MessageStatus.trHigh)
 
             '------------
             'Register that something is going on @ the element level

@@ -250,7 +250,7 @@ Public Class HyperlinkCircle
 #Region " Private Methods "
 
     Private Function UpgradeHyperlinkCircleTo2_4_1() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.0", ProcessNavigatorConstants.MessageStatus.trHigh)
         Dim blnStatus As Boolean = False
 
         '  Add Type tag
@@ -265,7 +265,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_5_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version //TTP8313
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.4.1", ProcessNavigatorConstants.MessageStatus.trHigh) '  Modified to match version //TTP8313
         Dim blnStatus As Boolean = False
 
         '  No changes required as Version 2.4 just had changes to trigger the process model
@@ -282,7 +282,7 @@ Public Class HyperlinkCircle
         Dim blnStatus As Boolean = False
 
         '  Version 2.5.1 can now create Height and Width cells if missing //TTP8356
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version //TTP8313 // Remove _FL 8228
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.0", ProcessNavigatorConstants.MessageStatus.trHigh) '  Modified to match version //TTP8313 // Remove _FL 8228
 
         '  Update the version property
         Properties("ShapeVersion").Value = c_mstrHyperlinkCircleVersion2_5_1
@@ -293,7 +293,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_6_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trHigh)
         Dim blnStatus As Boolean = False
 
         '  Update the version property
@@ -308,7 +308,7 @@ Public Class HyperlinkCircle
         Dim blnStatus As Boolean = False
 
         '  Version 2.5.2 now stores Icon Type for HLC //TTP8352
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trMedium) '  Modified to match version // Remove _FL 8228
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.5.1", ProcessNavigatorConstants.MessageStatus.trHigh) '  Modified to match version // Remove _FL 8228
 
         '  Update the version property
         Properties("ShapeVersion").Value = c_mstrHyperlinkCircleVersion2_5_2
@@ -319,7 +319,7 @@ Public Class HyperlinkCircle
     End Function
 
     Private Function UpgradeHyperlinkCircleTo2_7_0() As Boolean
-        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.0", ProcessNavigatorConstants.MessageStatus.trMedium)
+        gProcessModel.EventProgress.RaiseDisplayProgressMessage("Upgrading " & Name & " From v2.6.0", ProcessNavigatorConstants.MessageStatus.trHigh)
         Dim blnStatus As Boolean = False
 
         '  Update the version property

@@ -2158,10 +2158,11 @@ Public MustInherit Class PageBase
             'If it is to go into a sub-folder, then every relative link must be
             '  prefixed with the extra ../
             If (blnUseSubFolders) Then
-                ' Only Visio 2002 and 2003 output gets the extra level. E.g. "./a.htm" becomes
+                ' Only Visio 2002 and 2003 output gets the extra level; the Aspose engine (exported
+                ' as 2003) adds its own in AsposePage. E.g. "./a.htm" becomes
                 ' "../a.htm", "../a.htm" becomes "../../a.htm" and "a/b.htm" becomes "../a/b.htm".
                 ' Addresses starting with "/" or "\" are kept.
-                If (lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2002 OrElse lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2003) Then
+                If (lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2002 OrElse lngVisioVersion = VisioSupport.enumVisioVersion.trVisio2003) AndAlso Me.ParentDocumentBase.EngineName <> "Aspose" Then
                     Dim strTest = Mid(strProcAddress, 1, 1)
                     Select Case strTest
 

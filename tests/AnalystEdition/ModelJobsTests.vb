@@ -213,4 +213,19 @@ Public Class ModelJobsTests
         UnloadMaps()
     End Sub
 
+    <Fact>
+    Public Sub OptionsWithAMissingTaskFileReturnsToTheCommandLineAutomationTab()
+        LoadMaps(mFolder)
+        Dim strTab As String = Nothing
+        Using tmrOptions As Timer = Answer(Of frmOptions)(Sub(frm)
+                                                              frm.txtTaskDefinitionFile.Text = Path.Combine(mFolder, "missing.xml")
+                                                              frm.cmdOK.PerformClick()
+                                                              strTab = frm.tabControlOptions.SelectedTab.Name
+                                                              frm.cmdCancel.PerformClick()
+                                                          End Sub)
+            gfrmMainMDI.mnuToolsOption.PerformClick()
+        End Using
+        Assert.Equal("tabCommandLineAutomation", strTab)
+    End Sub
+
 End Class

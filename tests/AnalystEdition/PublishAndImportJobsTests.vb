@@ -49,8 +49,13 @@ Public Class PublishAndImportJobsTests
 
     <Fact>
     Public Sub ExportToHtmlTaskWritesAPagePerMapPageWithWorkingLinks()
+        ' A shape of order links to another map of the library: its link in the page's picture opens that map's page.
+        MakeMap(mFolder, "purchasing.vsdx", {"Buy goods"}, {"Goods"})
         MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, {"Order>Approve order"}, "Sell",
-                Sub(objPage) objPage.ParentMap.CreatePage("Detail"))
+                Sub(objPage)
+                    objPage.ParentMap.CreatePage("Detail")
+                    objPage.Source.Shapes(1).AddHyperlink().Address = Path.Combine(mFolder, "purchasing.vsdx")
+                End Sub)
         Dim strSite As String = Path.Combine(mOut, "site")
         Directory.CreateDirectory(strSite)
         LoadMaps(mFolder)

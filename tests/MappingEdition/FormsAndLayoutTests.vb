@@ -251,6 +251,19 @@ Public Class FormsAndLayoutTests
     End Sub
 
     <Fact>
+    Public Sub Options_ShowProgressOffKeepsTheProgressWindowClosed()
+        ' Written as frmConfigure writes it when "Show Process Navigator Progress windows" is cleared.
+        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Show Progress", False)
+        Try
+            NewMap("quiet.vsdx")
+            mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnPNHelp"))
+        Finally
+            Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").DeleteValue("Show Progress", False)
+        End Try
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.GetType().Name = "frmProgress" AndAlso f.Visible)
+    End Sub
+
+    <Fact>
     Public Sub About_ShowsTheVersionOfTheAddIn()
         Dim strVersion As String = Nothing
         NewMap("about.vsdx")
