@@ -313,13 +313,15 @@ Friend NotInheritable Class VisioPackage
                     If c.mFormula.Length = 0 Then Continue For
                     xParent.AppendChild(CellXml(x, VisioFile.ColumnName(kv.Key, r.Index, c.mColumn), c))
                 Next
-                ' Visio writes every cell of a data row; an unset Type or Invisible is written as 0.
+                ' Visio writes every cell of a data row; an unset Value is written as empty text, an
+                ' unset Type or Invisible as 0.
                 If kv.Key = VisSectionIndices.visSectionProp Then
-                    For Each strCell As String In {"Type", "Invisible"}
+                    For Each strCell As String In {"Value", "Type", "Invisible"}
                         If xParent.SelectSingleNode("*[@N='" & strCell & "']") Is Nothing Then
                             Dim xc As XmlElement = x.CreateElement("Cell", NS_MAIN)
                             xc.SetAttribute("N", strCell)
-                            xc.SetAttribute("V", "0")
+                            xc.SetAttribute("V", If(strCell = "Value", "", "0"))
+                            If strCell = "Value" Then xc.SetAttribute("U", "STR")
                             xParent.AppendChild(xc)
                         End If
                     Next

@@ -99,7 +99,9 @@ Public Class ModelJobsTests
     <Fact>
     Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
-        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        ' The node has a Cost with no value yet.
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell",
+                Sub(objPage) CType(objPage.ParentMap.Nodes(1), Node).Properties("Cost", True, True).Visible = True)
         LoadMaps(strRoot)
         Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
 
@@ -110,6 +112,7 @@ Public Class ModelJobsTests
         Using tmrDM As Timer = Answer(Of frmDataManager)(Sub(frm)
                                                              frm.tvFolders.Nodes(0).Checked = True
                                                              frm.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
+                                                             frm.tvwProperties.Nodes("Loaded Properties").Nodes("Node").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("Cost")).Checked = True
                                                              frm.cmdOK.PerformClick()
                                                          End Sub)
             frmDM.ShowDialog(gfrmMainMDI)
