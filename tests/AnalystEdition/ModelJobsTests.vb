@@ -77,7 +77,14 @@ Public Class ModelJobsTests
     Public Sub RefreshProcessMetricsWritesTheStatusComparisonAndTransformationReports()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         For Each strSite As String In {"Maps for As-Is", "Maps for To-Be"}
-            MakeMap(Path.Combine(strRoot, strSite), "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+            MakeMap(Path.Combine(strRoot, strSite), "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell",
+                    Sub(objPage)
+                        ' The add-in's part as connectors are drawn: each becomes a relationship of the page.
+                        For Each shp As Microsoft.Office.Interop.Visio.Shape In objPage.Source.Shapes
+                            If shp.OneD Then objPage.Add(shp)
+                        Next
+                        CType(objPage.Activities(1), Activity).Properties("Cost", True, True).Value = "80"
+                    End Sub)
         Next
         Dim strOut As String = Path.Combine(mFolder, "Metrics")
         Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", strOut)
@@ -92,6 +99,8 @@ Public Class ModelJobsTests
                     strNames & Environment.NewLine & String.Join(Environment.NewLine, mcolProblems))
         Using objPSR As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strReports.First(Function(f) f.EndsWith(Path.Combine("To-Be", "PSR.docx"))), False)
             Assert.Contains("Process Status Report for 'Library\To-Be'", objPSR.MainDocumentPart.Document.Body.InnerText)
+            ' The end-to-end total of the activity costs.
+            Assert.Contains("Cost" & (80).ToString("c") & "Effort", objPSR.MainDocumentPart.Document.Body.InnerText)
         End Using
         UnloadMaps()
     End Sub
