@@ -74,7 +74,7 @@ Public Class PublishAndImportJobsTests
         Finally
             ProcessNavigatorSupport.Intranet(True) = strIntranet
         End Try
-        Dim colPages As List(Of String) = Directory.GetFiles(strSite, "*.htm*", SearchOption.AllDirectories).ToList()
+        Dim colPages As List(Of String) = Directory.GetFiles(strSite, "*.htm*", SearchOption.AllDirectories).Concat(Directory.GetFiles(strSite, "*.svg", SearchOption.AllDirectories)).ToList()
         ' Every relative link of every page leads to a file of the site.
         For Each strPage As String In colPages
             For Each objMatch As Match In Regex.Matches(File.ReadAllText(strPage), "(?:href|src)=""([^""#:?]+)")
