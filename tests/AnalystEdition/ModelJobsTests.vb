@@ -89,6 +89,8 @@ Public Class ModelJobsTests
         Dim strOut As String = Path.Combine(mFolder, "Metrics")
         Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", strOut)
         Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Simulation Runs", 20)
+        ' No metrics file named in Options: the shipped default metrics apply.
+        Registry.CurrentUser.CreateSubKey(c_strAE).DeleteValue("Process Metrics File", False)
         LoadMaps(strRoot)
 
         RunTaskSet("<Task Type=""REFRESHPROCESSMETRICS""/>")
