@@ -77,11 +77,20 @@ Public Class ModelJobsTests
     Public Sub RefreshProcessMetricsWritesTheStatusComparisonAndTransformationReports()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         For Each strSite As String In {"Maps for As-Is", "Maps for To-Be"}
-            MakeMap(Path.Combine(strRoot, strSite), "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+            MakeMap(Path.Combine(strRoot, strSite), "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell",
+                    Sub(objPage)
+                        ' The add-in's part as connectors are drawn: each becomes a relationship of the page.
+                        For Each shp As Microsoft.Office.Interop.Visio.Shape In objPage.Source.Shapes
+                            If shp.OneD Then objPage.Add(shp)
+                        Next
+                        CType(objPage.Activities(1), Activity).Properties("Cost", True, True).Value = "80"
+                    End Sub)
         Next
         Dim strOut As String = Path.Combine(mFolder, "Metrics")
         Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", strOut)
         Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Simulation Runs", 20)
+        ' No metrics file named in Options: the shipped default metrics apply.
+        Registry.CurrentUser.CreateSubKey(c_strAE).DeleteValue("Process Metrics File", False)
         LoadMaps(strRoot)
 
         RunTaskSet("<Task Type=""REFRESHPROCESSMETRICS""/>")
@@ -92,6 +101,8 @@ Public Class ModelJobsTests
                     strNames & Environment.NewLine & String.Join(Environment.NewLine, mcolProblems))
         Using objPSR As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strReports.First(Function(f) f.EndsWith(Path.Combine("To-Be", "PSR.docx"))), False)
             Assert.Contains("Process Status Report for 'Library\To-Be'", objPSR.MainDocumentPart.Document.Body.InnerText)
+            ' The end-to-end total of the activity costs.
+            Assert.Contains("Cost" & (80).ToString("c") & "Effort", objPSR.MainDocumentPart.Document.Body.InnerText)
         End Using
         UnloadMaps()
     End Sub
@@ -99,7 +110,9 @@ Public Class ModelJobsTests
     <Fact>
     Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
-        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
+        ' The node has a Cost with no value yet.
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell",
+                Sub(objPage) CType(objPage.ParentMap.Nodes(1), Node).Properties("Cost", True, True).Visible = True)
         LoadMaps(strRoot)
         Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
 
@@ -110,6 +123,7 @@ Public Class ModelJobsTests
         Using tmrDM As Timer = Answer(Of frmDataManager)(Sub(frm)
                                                              frm.tvFolders.Nodes(0).Checked = True
                                                              frm.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
+                                                             frm.tvwProperties.Nodes("Loaded Properties").Nodes("Node").Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("Cost")).Checked = True
                                                              frm.cmdOK.PerformClick()
                                                          End Sub)
             frmDM.ShowDialog(gfrmMainMDI)
@@ -211,6 +225,21 @@ Public Class ModelJobsTests
             Registry.CurrentUser.CreateSubKey(c_strME).DeleteValue("Properties XML File", False)
         End Try
         UnloadMaps()
+    End Sub
+
+    <Fact>
+    Public Sub OptionsWithAMissingTaskFileReturnsToTheCommandLineAutomationTab()
+        LoadMaps(mFolder)
+        Dim strTab As String = Nothing
+        Using tmrOptions As Timer = Answer(Of frmOptions)(Sub(frm)
+                                                              frm.txtTaskDefinitionFile.Text = Path.Combine(mFolder, "missing.xml")
+                                                              frm.cmdOK.PerformClick()
+                                                              strTab = frm.tabControlOptions.SelectedTab.Name
+                                                              frm.cmdCancel.PerformClick()
+                                                          End Sub)
+            gfrmMainMDI.mnuToolsOption.PerformClick()
+        End Using
+        Assert.Equal("tabCommandLineAutomation", strTab)
     End Sub
 
 End Class

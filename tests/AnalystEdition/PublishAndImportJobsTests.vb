@@ -49,8 +49,13 @@ Public Class PublishAndImportJobsTests
 
     <Fact>
     Public Sub ExportToHtmlTaskWritesAPagePerMapPageWithWorkingLinks()
+        ' A shape of order links to another map of the library: its link in the page's picture opens that map's page.
+        MakeMap(mFolder, "purchasing.vsdx", {"Buy goods"}, {"Goods"})
         MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, {"Order>Approve order"}, "Sell",
-                Sub(objPage) objPage.ParentMap.CreatePage("Detail"))
+                Sub(objPage)
+                    objPage.ParentMap.CreatePage("Detail")
+                    objPage.Source.Shapes(1).AddHyperlink().Address = Path.Combine(mFolder, "purchasing.vsdx")
+                End Sub)
         Dim strSite As String = Path.Combine(mOut, "site")
         Directory.CreateDirectory(strSite)
         LoadMaps(mFolder)
@@ -69,7 +74,7 @@ Public Class PublishAndImportJobsTests
         Finally
             ProcessNavigatorSupport.Intranet(True) = strIntranet
         End Try
-        Dim colPages As List(Of String) = Directory.GetFiles(strSite, "*.htm*", SearchOption.AllDirectories).ToList()
+        Dim colPages As List(Of String) = Directory.GetFiles(strSite, "*.htm*", SearchOption.AllDirectories).Concat(Directory.GetFiles(strSite, "*.svg", SearchOption.AllDirectories)).ToList()
         ' Every relative link of every page leads to a file of the site.
         For Each strPage As String In colPages
             For Each objMatch As Match In Regex.Matches(File.ReadAllText(strPage), "(?:href|src)=""([^""#:?]+)")
