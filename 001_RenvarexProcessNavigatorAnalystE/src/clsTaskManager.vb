@@ -975,7 +975,7 @@ Friend Class clsTaskManager
 
     ''' <summary>
     ''' Filenames holds map paths separated by "|", for example "C:\a.vsd|C:\b.vsd". Each path
-    ''' is lower-cased and added to Maps, then gets a lock-for-approval load-time action that is
+    ''' is added to Maps, then gets a lock-for-approval load-time action that is
     ''' saved straight away. Paths that are not of map document type are ignored.
     ''' </summary>
     Private Sub ProcessLockForApproval(ByRef encTaskAttributes As Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia)
@@ -994,12 +994,12 @@ Friend Class clsTaskManager
             listOfNodeUniqueIDs = encTaskAttributes(c_mstrLockForApprovalTaskArgumentFilenames).ToString.Split(MULTIPLE_FILENAMES_SPLIT_CHAR)
             Dim smCount As Integer
             For smCount = 0 To listOfNodeUniqueIDs.GetUpperBound(0)
-                ' The same lower-cased string is used for the type check, the Add and the Item
+                ' The same string is used for the type check, the Add and the Item
                 ' lookup, so the key used to fetch the map matches the key it was added under.
-                Select Case gProcessObjects.GetPNDocumentType(listOfNodeUniqueIDs(smCount).ToLower)
+                Select Case gProcessObjects.GetPNDocumentType(listOfNodeUniqueIDs(smCount))
                     Case ProcessNavigatorConstants.enumPNDocumentType.trMap
-                        gProcessObjects.Maps.Add(listOfNodeUniqueIDs(smCount).ToLower)
-                        Dim smap As Map = gProcessObjects.Maps.Item(listOfNodeUniqueIDs(smCount).ToLower)
+                        gProcessObjects.Maps.Add(listOfNodeUniqueIDs(smCount))
+                        Dim smap As Map = gProcessObjects.Maps.Item(listOfNodeUniqueIDs(smCount))
                         smap.AddLockForApprovalLoadTimeAction()
                         smap.SaveLoadTimeActions()
                 End Select

@@ -406,12 +406,12 @@ Public Class frmDataManager
         'Get the Vdxs in each folder
         Dim objParentFolder As TreeNode = tvFolders.Nodes.Add(ProcessNavigatorSupport.MultiMapRoot(True), "Multi-Map Root")
         'Get Document Extension in use for Process Navigator
-        Dim arrFiles() As String = Directory.GetFiles(ProcessNavigatorSupport.MultiMapRoot(True), String.Format("*.{0}", VisioSupport.GetRegisteredVisioDocExtension(False, "")))
+        Dim arrFiles() As String = Directory.GetFiles(ProcessNavigatorSupport.MultiMapRoot(True)).Where(Function(f) f.EndsWith(VisioSupport.GetRegisteredVisioDocExtension(True, ""), StringComparison.OrdinalIgnoreCase)).ToArray
         Dim intFirstNewLength As Integer = arrFiles.Length
         'If the selected doc extension is .vsdm we need to include vsdx files in the rootfolder
         If VisioSupport.GetRegisteredVisioDocExtension(False, "") = "VSDM" Then
             Dim arrFilesVsdx() As String
-            arrFilesVsdx = Directory.GetFiles(ProcessNavigatorSupport.MultiMapRoot(True), String.Format("*.{0}", "VSDX"))
+            arrFilesVsdx = Directory.GetFiles(ProcessNavigatorSupport.MultiMapRoot(True)).Where(Function(f) f.EndsWith(".VSDX", StringComparison.OrdinalIgnoreCase)).ToArray
             'Redimension the original array
             Array.Resize(arrFiles, intFirstNewLength + arrFilesVsdx.Length)
             arrFilesVsdx.CopyTo(arrFiles, intFirstNewLength)
@@ -445,7 +445,7 @@ Public Class frmDataManager
             Dim arrSubFolders() As String = Directory.GetDirectories(strRootFolder)
             Dim strName As String = strRootFolder.Split("\"c)(strRootFolder.Split("\"c).GetUpperBound(0))
             Dim objTreeNode As TreeNode = objTreeViewParent.Nodes.Add(strRootFolder, strName)
-            Dim arrFiles() As String = Directory.GetFiles(strRootFolder, String.Format("*.{0}", VisioSupport.GetRegisteredVisioDocExtension(False, "")))
+            Dim arrFiles() As String = Directory.GetFiles(strRootFolder).Where(Function(f) f.EndsWith(VisioSupport.GetRegisteredVisioDocExtension(True, ""), StringComparison.OrdinalIgnoreCase)).ToArray
             Array.Sort(arrFiles)
             For Each drawing As String In arrFiles
                 Dim objChildNode As TreeNode = objTreeNode.Nodes.Add(drawing, FileSupport.GetFileName(drawing))

@@ -30,7 +30,13 @@ Partial Friend Class frmMain
             If mblnSafeToProcessFileChanges Then
                 Select Case e.ChangeType
                     Case WatcherChangeTypes.Changed
-                        RespondToChangedEvent(e.FullPath)
+                        ' inotify (Mono) raises Changed for every write of a save, where Windows raises one
+                        ' or two: a map is reloaded once for each new last-write time.
+                        Static strLastChange As String
+                        If strLastChange <> e.FullPath & File.GetLastWriteTimeUtc(e.FullPath).Ticks Then
+                            strLastChange = e.FullPath & File.GetLastWriteTimeUtc(e.FullPath).Ticks
+                            RespondToChangedEvent(e.FullPath)
+                        End If
                     Case WatcherChangeTypes.Created
                         ' A file has been Copied or written to the Multi-Map Root folder. If it is a supported file type, add its details in 
                         ' the Multi-Map.

@@ -854,10 +854,9 @@ Public Class ProcessNavigatorSupport
         strTargetMapPath = FileSupport.GetPath(strTargetMapFullPathAndFileName)
         strTargetMapPath = FileSupport.EnsurePathWithTrailingSlash(strTargetMapPath)
 
-        ' Every part is lower-cased before matching, so the folder returned is always lower case.
-        strTargetMapPath = strTargetMapPath.ToLower
-        strSourceMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strSourceMultiMapRoot).ToLower
-        strTargetRoot = FileSupport.EnsurePathWithTrailingSlash(strTargetRoot).ToLower
+        ' The roots are matched ignoring case; the folder returned keeps the letter case given.
+        strSourceMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strSourceMultiMapRoot)
+        strTargetRoot = FileSupport.EnsurePathWithTrailingSlash(strTargetRoot)
 
         Dim strTargetStorageAtRoot As String
 

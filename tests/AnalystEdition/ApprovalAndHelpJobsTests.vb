@@ -14,7 +14,8 @@ Public Class ApprovalAndHelpJobsTests
 
     <Fact>
     Public Sub LockForApprovalTaskHoldsTheMapAndToolsUnlockReleasesIt()
-        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"})
+        ' Capitals in the path: the task finds the file as it is spelt.
+        Dim strMap As String = MakeMap(Path.Combine(mFolder, "Approval"), "Order.vsdx", {"Approve order"}, {"Order"})
         Dim strTasks As String = Path.Combine(mFolder, "tasks.xml")
         File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Approve"">" &
                           "<Task Type=""LOCKFORAPPROVAL"" Filenames=""" & strMap & """/></TaskSet></TaskSets></ProcessNavigator>")

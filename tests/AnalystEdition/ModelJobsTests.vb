@@ -115,6 +115,8 @@ Public Class ModelJobsTests
             frmDM.ShowDialog(gfrmMainMDI)
         End Using
         Assert.True(frmDM.bolOK, String.Join(Environment.NewLine, mcolProblems))
+        ' The file tree lists the map whatever the letter case of its extension.
+        Assert.True(frmDM.tvFolders.Nodes(0).Nodes.ContainsKey(Path.Combine(strRoot, "order.vsdx")))
         Dim objDM As New DataManager(strFile)
         objDM.ChosenFiles = frmDM.ChosenFoldersAndFiles(False, True)
         objDM.ChosenFolders = frmDM.ChosenFoldersAndFiles(True, False)

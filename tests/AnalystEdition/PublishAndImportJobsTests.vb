@@ -147,6 +147,33 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub GenerateFromExcelTaskMapIsListedInTheMapControlConsole()
+        Directory.CreateDirectory(mFolder)
+        MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""})
+        LoadMaps(mFolder)
+        RunTask("<Task Type=""GENERATEFROMEXCEL"" Target=""" & mFolder & """/>")
+
+        ' The map is named with the registered extension in capitals (sales.VSDM); View > Refresh lists it.
+        mdlMain.gfrmMainMDI.mnuViewRefresh.PerformClick()
+        Assert.Contains(mdlMain.gfrmMainMDI.lvwMaps.Items.Cast(Of ListViewItem)(), Function(lvi) lvi.SubItems(7).Text = Path.Combine(mFolder, "sales.VSDM"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportToHtmlTaskToAFolderWithCapitalsKeepsThePicturesBesideThePages()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
+        Dim strSite As String = Path.Combine(mOut, "Out", "Html")
+        Directory.CreateDirectory(strSite)
+        LoadMaps(mFolder)
+        RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
+
+        ' The page's picture is in its _files folder beside it, and listofhtml.xml names the intranet's pages as spelt.
+        Dim strPicture As String = Regex.Match(File.ReadAllText(Path.Combine(strSite, "order.page-1.html")), "src=""([^""]+)").Groups(1).Value
+        Assert.True(File.Exists(Path.Combine(strSite, strPicture)), strPicture)
+        Assert.Contains(Path.Combine(ProcessNavigatorSupport.Intranet(True), "order.page-1.html").Replace("\", "/"), File.ReadAllText(Path.Combine(strSite, "listofhtml.xml")))
+    End Sub
+
+    <Fact>
     Public Sub ImportPropertiesTaskWritesTheWorkbooksChangedValueIntoTheMap()
         Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
         LoadMaps(mFolder)

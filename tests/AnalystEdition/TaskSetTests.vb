@@ -221,6 +221,21 @@ Public Class TaskSetTests
     End Sub
 
     <Fact>
+    Public Sub ATaskSavingALoadedMapHasTheMapListReloadItOnce()
+        Dim strMap As String = MakeOrderMap(mFolder)
+        LoadMaps(mFolder)
+        mdlMain.gfrmMainMDI.ProcessFileChanges = True
+        RunTaskSet("<Task Type=""LOCKFORAPPROVAL"" Filenames=""" & strMap & """/>")
+
+        ' The map list's watcher reloads the saved map once, not once per write of the save.
+        Dim dteEnd As Date = Now.AddSeconds(5)
+        Do While Now < dteEnd
+            Application.DoEvents()
+        Loop
+        Assert.Equal(1, mcolMessages.Where(Function(m) m.StartsWith(strMap & " has been modified. Reloading from disk.")).Count())
+    End Sub
+
+    <Fact>
     Public Sub ImportFromVisioSavesEachVsdDrawingAsAMap()
         Dim strMap As String = MakeOrderMap(mOut)
         Dim strOld As String = Path.Combine(mFolder, "Legacy", "legacy.vsd")
