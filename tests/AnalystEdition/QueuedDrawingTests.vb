@@ -39,7 +39,7 @@ Public Class QueuedDrawingTests
     ''' runs in a Visio process of its own on Windows; here it shares part 012's globals, so the Analyst Edition's
     ''' model is put back after.
     ''' </summary>
-    Private Sub OpenInVisio(ByVal strMap As String)
+    Friend Shared Sub OpenInVisio(ByVal strMap As String, ByVal colProblems As List(Of String))
         Dim appVisio As New Visio.Application
         Dim objAddIn As Object = Activator.CreateInstance(Assembly.Load("Renvarex.ProcessNavigator.MappingEdition.Wrapper").GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect"))
         Dim custom As Array = New Object() {}
@@ -47,8 +47,8 @@ Public Class QueuedDrawingTests
             objAddIn.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
             objAddIn.OnStartupComplete(custom)
             Dim objME As ProcessModel = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            AddHandler objME.EventProgress.ProgressException, Sub(s, ex) mcolProblems.Add("ME " & s & ": " & ex.ToString())
-            AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add("ME " & s & ": " & d)
+            AddHandler objME.EventProgress.ProgressException, Sub(s, ex) colProblems.Add("ME " & s & ": " & ex.ToString())
+            AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) colProblems.Add("ME " & s & ": " & d)
             Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
             docMap.Save()
             docMap.Close()
@@ -81,7 +81,7 @@ Public Class QueuedDrawingTests
         objUpdate.ReplaceShapes(colJobs, strStencil, False, "")
         Assert.True(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
 
-        OpenInVisio(strMap)
+        OpenInVisio(strMap, mcolProblems)
 
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Dim appVisio As New Visio.Application
@@ -98,7 +98,7 @@ Public Class QueuedDrawingTests
         ' temporary catalogue before the job deletes it; here Visio opens the map with the add-in at that point.
         Dim DrawBeforeTheCatalogueGoes As HelperEventProgress.ProgressDisplayMessageEventHandler =
             Sub(strMessage, enmStrength)
-                If strMessage = "Deleting temporary XML catalogue" Then OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM")))
+                If strMessage = "Deleting temporary XML catalogue" Then OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM")), mcolProblems)
             End Sub
         AddHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
 

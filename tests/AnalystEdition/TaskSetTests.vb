@@ -282,8 +282,13 @@ Public Class TaskSetTests
         LoadMaps(mOut)
         MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""})
 
-        ' IMPORTFROMEXCEL (code 15) reads no Target: it imports the folder the set made its multi-map root.
+        ' IMPORTFROMEXCEL (code 15) reads no Target: it imports the folder the set made its multi-map root. On Windows
+        ' the Visio the job starts runs the add-in, which draws the listed map before the catalogue goes.
+        Dim DrawBeforeTheCatalogueGoes As HelperEventProgress.ProgressDisplayMessageEventHandler =
+            Sub(strMessage, enmStrength) If strMessage = "Deleting temporary XML catalogue" Then QueuedDrawingTests.OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.EndsWith(".VSDM")), mcolMessages)
+        AddHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
         RunTaskSet("<Task Type=""SETMULTIMAPROOT"" NewFolder=""" & mFolder & """/><Task Type=""15"" Target=""" & mOut & """/>")
+        RemoveHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
 
         Assert.Equal("sales", Path.GetFileNameWithoutExtension(Directory.GetFiles(mFolder).Single(Function(f) Not f.EndsWith(".xlsx"))))
     End Sub
