@@ -854,8 +854,10 @@ Public Class ProcessNavigatorSupport
         strTargetMapPath = FileSupport.GetPath(strTargetMapFullPathAndFileName)
         strTargetMapPath = FileSupport.EnsurePathWithTrailingSlash(strTargetMapPath)
 
-        ' The roots are matched ignoring case; the folder returned keeps the letter case given.
-        strSourceMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strSourceMultiMapRoot)
+        ' The map's path and the source root are lower-cased before matching, so the folder returned
+        ' is the target root as given followed by the rest in lower case.
+        strTargetMapPath = strTargetMapPath.ToLower
+        strSourceMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strSourceMultiMapRoot).ToLower
         strTargetRoot = FileSupport.EnsurePathWithTrailingSlash(strTargetRoot)
 
         Dim strTargetStorageAtRoot As String
