@@ -854,10 +854,11 @@ Public Class ProcessNavigatorSupport
         strTargetMapPath = FileSupport.GetPath(strTargetMapFullPathAndFileName)
         strTargetMapPath = FileSupport.EnsurePathWithTrailingSlash(strTargetMapPath)
 
-        ' Every part is lower-cased before matching, so the folder returned is always lower case.
+        ' The map's path and the source root are lower-cased before matching, so the folder returned
+        ' is the target root as given followed by the rest in lower case.
         strTargetMapPath = strTargetMapPath.ToLower
         strSourceMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strSourceMultiMapRoot).ToLower
-        strTargetRoot = FileSupport.EnsurePathWithTrailingSlash(strTargetRoot).ToLower
+        strTargetRoot = FileSupport.EnsurePathWithTrailingSlash(strTargetRoot)
 
         Dim strTargetStorageAtRoot As String
 
