@@ -15,7 +15,8 @@ Public Class IVApplication
     Friend mClipboard As List(Of Shape)
     Friend mSeq As Integer
     Private mDispatchDepth As Integer
-    Private ReadOnly mMarkers As New Queue(Of String)
+    Private mUserAction As Integer
+    Private ReadOnly mMarkers As New Queue(Of Object())
     Private ReadOnly mEventInfo As New Stack(Of String)
     Private mBuiltInMenus As UIObject
 
@@ -183,10 +184,10 @@ Public Class IVApplication
     End Sub
 
     ''' <summary>Queues a marker event: it reaches the sinks advised on visEvtApp + visEvtMarker once the events
-    ''' being handled now are done (at once when none are).</summary>
+    ''' being handled now and those queued before it are done (at once when none are).</summary>
     Public Function QueueMarkerEvent(ByVal ContextString As String) As Integer
-        mMarkers.Enqueue(ContextString)
-        If mDispatchDepth = 0 Then DrainMarkers()
+        mMarkers.Enqueue(New Object() {VisEventCodes.visEvtApp + VisEventCodes.visEvtMarker, Nothing, Me, ContextString})
+        If mDispatchDepth = 0 AndAlso mUserAction = 0 Then DrainMarkers()
         Return mSeq + mMarkers.Count
     End Function
 
@@ -201,6 +202,11 @@ Public Class IVApplication
     ''' <summary>Sends an event to the sinks advised on the document's list and on the application's list.</summary>
     Friend Function FireEvent(ByVal code As Integer, ByVal doc As Document, ByVal subject As Object, ByVal moreInfo As Object) As Boolean
         If EventsEnabled = 0 Then Return False
+        ' An added event (shape, page, master, connection) raised by a user's action waits in the queue until the action is done.
+        If mUserAction > 0 AndAlso code < 0 Then
+            mMarkers.Enqueue(New Object() {code, doc, subject, moreInfo})
+            Return False
+        End If
         Dim blnCancel As Boolean = False
         mDispatchDepth += 1
         mEventInfo.Push(If(TryCast(moreInfo, String), ""))
@@ -215,13 +221,27 @@ Public Class IVApplication
         Return blnCancel
     End Function
 
+    ''' <summary>Runs one action of a Visio user (the host's commands): as with Visio's event queue, the handlers hear of
+    ''' the shapes and connections it adds once it is done, e.g. of a connector drawn between two shapes once it is glued.</summary>
+    Friend Sub RunUserAction(ByVal act As Action)
+        mUserAction += 1
+        Try
+            act()
+        Finally
+            mUserAction -= 1
+        End Try
+        If mDispatchDepth = 0 AndAlso mUserAction = 0 Then DrainMarkers()
+    End Sub
+
     Private Sub DrainMarkers()
         While mMarkers.Count > 0
-            Dim strContext As String = mMarkers.Dequeue()
+            Dim objQueued As Object() = mMarkers.Dequeue()
+            Dim doc As Document = CType(objQueued(1), Document)
             mDispatchDepth += 1
-            mEventInfo.Push(strContext)
+            mEventInfo.Push(If(TryCast(objQueued(3), String), ""))
             Try
-                mEventList.Fire(VisEventCodes.visEvtApp + VisEventCodes.visEvtMarker, CType(Me, Application), Me, strContext)
+                If doc IsNot Nothing Then doc.mEventList.Fire(CInt(objQueued(0)), doc, objQueued(2), objQueued(3))
+                mEventList.Fire(CInt(objQueued(0)), CType(Me, Application), objQueued(2), objQueued(3))
             Finally
                 mEventInfo.Pop()
                 mDispatchDepth -= 1
@@ -394,6 +414,7 @@ Public Class IVWindow
         ElseIf SelectAction = VisSelectArgs.visDeselectAll Then
             mSelected.Clear()
         Else
+            If (SelectAction And VisSelectArgs.visDeselectAll) <> 0 Then mSelected.Clear()
             If Not mSelected.Contains(SheetObject) Then mSelected.Add(SheetObject)
         End If
     End Sub

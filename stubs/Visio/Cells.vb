@@ -128,6 +128,8 @@ Public Class IVCell
         Dim shp As Shape = Shape
         shp.MarkDirty()
         shp.RaiseCellChanged(CType(Me, Cell))
+        ' A glued end given a formula that refers to no other shape comes unglued, as in Visio.
+        If value.IndexOf("!"c) < 0 Then shp.Unglue(CType(Me, Cell))
     End Sub
 
     ''' <summary>The unit code of the formula's literal (visNumber when it has none).</summary>

@@ -480,6 +480,21 @@ Public Class IVShape
         mApp?.FireEvent(VisEventCodes.visEvtAdd + VisEventCodes.visEvtConnect, mDoc, New Connects(New List(Of Connect) From {cnx}), Nothing)
     End Sub
 
+    ''' <summary>Removes the connection of the end whose cell is given (BeginX/Y, EndX/Y), telling the advised sinks.</summary>
+    Friend Sub Unglue(ByVal fromCell As Cell)
+        Dim intFromPart As Integer
+        Select Case fromCell.Name.ToUpperInvariant()
+            Case "BEGINX", "BEGINY" : intFromPart = VisFromParts.visBegin
+            Case "ENDX", "ENDY" : intFromPart = VisFromParts.visEnd
+            Case Else : Return
+        End Select
+        Dim list As List(Of Connect) = RootConnects()
+        Dim old As Connect = list.Find(Function(c) c.mFromSheet Is Me AndAlso c.mFromPart = intFromPart)
+        If old Is Nothing Then Return
+        list.Remove(old)
+        mApp?.FireEvent(VisEventCodes.visEvtDel + VisEventCodes.visEvtConnect, mDoc, New Connects(New List(Of Connect) From {old}), Nothing)
+    End Sub
+
     Friend Function PinOnPage(ByVal x As Boolean) As Double
         Dim dbl As Double = Cells(If(x, "PinX", "PinY")).ResultIU
         Dim p As Shape = mParent

@@ -164,10 +164,13 @@ Module Program
                 Console.WriteLine("  selected " & strArgs(0))
 
             Case "connect"
-                ' As with Visio's connector tool: a connector is dropped and its ends glued to the two shapes.
-                Dim shpConnector As Visio.Shape = mappVisio.ActivePage.Drop(FindMaster(If(strArgs.Length > 2, strArgs(2), "Dynamic connector")), 0, 0)
-                shpConnector.Cells("BeginX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(0)), 0.5, 0.5)
-                shpConnector.Cells("EndX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(1)), 0.5, 0.5)
+                ' As with Visio's connector tool, in one action: a connector is dropped and its ends glued to the two shapes.
+                Dim shpConnector As Visio.Shape = Nothing
+                mappVisio.RunUserAction(Sub()
+                                            shpConnector = mappVisio.ActivePage.Drop(FindMaster(If(strArgs.Length > 2, strArgs(2), "Dynamic connector")), 0, 0)
+                                            shpConnector.Cells("BeginX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(0)), 0.5, 0.5)
+                                            shpConnector.Cells("EndX").GlueToPos(mappVisio.ActivePage.Shapes.Item(strArgs(1)), 0.5, 0.5)
+                                        End Sub)
                 Console.WriteLine("  connected " & strArgs(0) & " to " & strArgs(1) & " with " & shpConnector.Name)
 
             Case "dblclick"

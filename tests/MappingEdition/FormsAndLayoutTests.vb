@@ -152,8 +152,8 @@ Public Class FormsAndLayoutTests
     End Function
 
     Private Sub ShowProperties(ByVal shpSelected As Visio.Shape, ByVal strForm As String, ByVal act As Action(Of Form))
-        mappVisio.ActiveWindow.DeselectAll()
-        mappVisio.ActiveWindow.Select(shpSelected, 2)
+        ' As a user's click (the host's select:) selects it.
+        mappVisio.ActiveWindow.Select(shpSelected, Visio.VisSelectArgs.visDeselectAll + Visio.VisSelectArgs.visSelect)
         Using prcVisio As Diagnostics.Process = StartVisioProcess(mstrFolder)
             Try
                 Using tmr As Timer = Answer(strForm, act)
@@ -182,6 +182,79 @@ Public Class FormsAndLayoutTests
 
         Assert.Equal("Approve order", shpActivity.Text)
         Assert.Equal("Sales", shpActivity.Cells("Prop.Owner").ResultStr(""))
+    End Sub
+
+    <Fact>
+    Public Sub ShapeProperties_OpensTheFormOfTheShapeSelectedLast()
+        Dim docMap As Visio.Document = NewMap("selection.vsdx")
+        Dim pagMap As Visio.Page = docMap.Pages(1)
+        Dim colOpened As New List(Of String)
+        mappVisio.ActiveWindow.Select(DropShape(pagMap, "Activity", 1), Visio.VisSelectArgs.visSelect)
+
+        For Each objCase As Object() In {New Object() {DropShape(pagMap, "Deliverable", 3), "frmDeliverableProperties"}, New Object() {DropShape(pagMap, "Node", 5), "frmNodeProperties"},
+                                          New Object() {DropMaster(pagMap, "Swimlane"), "frmFlexilane"}, New Object() {DropMaster(pagMap, "Hyperlink circle 1"), "frmHyperlinkCircleProperties"}}
+            Using tmrActivity As Timer = Answer("frmActivityProperties", Sub(frm) frm.Close())
+                ShowProperties(CType(objCase(0), Visio.Shape), CStr(objCase(1)), Sub(frm)
+                                                                                    colOpened.Add(frm.GetType().Name)
+                                                                                    frm.Close()
+                                                                                End Sub)
+            End Using
+        Next
+
+        Assert.Equal({"frmDeliverableProperties", "frmNodeProperties", "frmFlexilane", "frmHyperlinkCircleProperties"}, colOpened)
+    End Sub
+
+    ''' <summary>Draws a connector from a shape to a cell of another as the host does: in one user action, as with Visio's connector tool.</summary>
+    Private Function ConnectShapes(ByVal shpFrom As Visio.Shape, ByVal celTo As Visio.Cell) As Visio.Shape
+        Dim docStencil As Visio.Document = mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+        Dim shpConnector As Visio.Shape = Nothing
+        mappVisio.RunUserAction(Sub()
+                                    shpConnector = shpFrom.ContainingPage.Drop(docStencil.Masters("Dynamic Connector"), 0, 0)
+                                    shpConnector.Cells("BeginX").GlueToPos(shpFrom, 0.5, 0.5)
+                                    shpConnector.Cells("EndX").GlueTo(celTo)
+                                End Sub)
+        Return shpConnector
+    End Function
+
+    <Fact>
+    Public Sub ConnectionRules_AConnectorDeletedWithYesIsGoneFromTheSavedMap()
+        Dim docMap As Visio.Document = NewMap("rules.vsdx")
+        Dim shpSecond As Visio.Shape = DropShape(docMap.Pages(1), "Deliverable", 4)
+        Dim strConnector As String
+        MappingEditionTests.PassedLicenceCheck(True)
+        Try
+            Using tmr As Timer = Answer("frmValidConnection", Sub(frm) Ctl(Of Button)(frm, "cmdDelete").PerformClick())
+                strConnector = ConnectShapes(DropShape(docMap.Pages(1), "Deliverable", 1), shpSecond.Cells("PinX")).UniqueID(Visio.VisUniqueIDArgs.visGetGUID)
+            End Using
+            docMap.Save()
+        Finally
+            MappingEditionTests.PassedLicenceCheck(False)
+        End Try
+
+        Assert.DoesNotContain(strConnector, docMap.SolutionXMLElement("Process Navigator"))
+    End Sub
+
+    <Fact>
+    Public Sub MultipleConnections_ARefusedSecondSideIsNotAnInputOfTheActivity()
+        Dim docMap As Visio.Document = NewMap("multiple.vsdx")
+        Dim shpActivity As Visio.Shape = DropMaster(docMap.Pages(1), "Activity")
+        Dim shpDeliverable As Visio.Shape = DropShape(docMap.Pages(1), "Deliverable", 1)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").SetValue("ShowIDEFTab", "True")
+        MappingEditionTests.PassedLicenceCheck(True)
+        Try
+            ' The top side first, then the left side, which frmMultiple refuses.
+            ConnectShapes(shpDeliverable, shpActivity.CellsSRC(Visio.VisSectionIndices.visSectionConnectionPts, 0, 0))
+            Using tmr As Timer = Answer("frmMultiple", Sub(frm) Ctl(Of Button)(frm, "cmdOK").PerformClick())
+                ConnectShapes(shpDeliverable, shpActivity.CellsSRC(Visio.VisSectionIndices.visSectionConnectionPts, 2, 0))
+            End Using
+            docMap.Save()
+        Finally
+            MappingEditionTests.PassedLicenceCheck(False)
+            Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").DeleteValue("ShowIDEFTab", False)
+        End Try
+
+        Assert.Contains("<IDEFInputs/>", docMap.SolutionXMLElement("Process Navigator"))
+        Assert.Contains("<IDEFControls>", docMap.SolutionXMLElement("Process Navigator"))
     End Sub
 
     <Fact>

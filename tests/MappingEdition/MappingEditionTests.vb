@@ -113,6 +113,11 @@ Public Class MappingEditionTests
         GetType(clsMapEventSink).GetMethod(strHandler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSink, objArgs)
     End Sub
 
+    ''' <summary>Sets the state a passing licence check leaves (or clears it), so Visio's events reach the sinks' handlers.</summary>
+    Friend Shared Sub PassedLicenceCheck(ByVal blnPassed As Boolean)
+        GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("mblnCalledRegistration", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, blnPassed)
+    End Sub
+
     Friend Shared Function AddInModel() As ProcessModel
         Return GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
     End Function
