@@ -16,6 +16,8 @@ afbin="$here/stubs/AzureFiles/bin/Debug/net48"
 [ -f "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" ] && [ -f "$hostbin/VISIO.exe" ] && [ -f "$afbin/AzureFilesServer.exe" ] || dotnet build build.proj -nologo -v:q -clp:ErrorsOnly
 # The installation folder (templates and stencils below it) and Visio 2013 or later registered for drawings.
 csharp -e "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Renvarex\\Process Navigator\").SetValue(\"Installation Folder\", \"$aebin\"); Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(\".vsd\").SetValue(\"\", \"Visio.Drawing.15\"); Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(@\"Visio.Drawing\\CurVer\").SetValue(\"\", \"Visio.Drawing.15\");"
+# The Mapping Edition add-in registered for Visio to load at start-up, as its install registers it.
+csharp -e "var k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@\"Software\\Microsoft\\Visio\\Addins\\trMEWrapper_Net.Connect\"); k.SetValue(\"LoadBehavior\", 3); k.SetValue(\"FriendlyName\", \"Process Navigator Mapping Edition\"); k.SetValue(\"Description\", \"Process Navigator Mapping Edition\");"
 run() { if [ -n "$DISPLAY" ]; then mono "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" mono "$@"; fi; }
 what="$1"; shift || true
 case "$what" in

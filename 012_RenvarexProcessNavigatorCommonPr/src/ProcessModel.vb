@@ -466,9 +466,14 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Private mencHierarchyDuffMaps As Encyclopaedia
 
+    ' The model and calling application this instance displaces: the Visio stand-in runs in the Analyst Edition's own
+    ' process, so the add-in it connects builds its model there, and Dispose gives the Analyst Edition's back.
+    Private ReadOnly mobjDisplacedModel As ProcessModel = mdlMain.gProcessModel
+    Private ReadOnly menumDisplacedCallingApplication As ProcessNavigatorConstants.enumCallingApplication = mdlMain.genumCallingApplication
+
     ''' <summary>
     ''' Registers this instance as mdlMain.gProcessModel, so the last instance constructed is the
-    ''' one that global code uses. Dispose clears it again.
+    ''' one that global code uses. Dispose puts back the one it displaced.
     ''' </summary>
     Public Sub New(ByVal CallingApplication As ProcessNavigatorConstants.enumCallingApplication)
         mdlMain.gProcessModel = Me
@@ -1629,7 +1634,8 @@ Public Class ProcessModel : Implements System.IDisposable
         If Not Me.disposedValue Then
             If disposing Then
                 mdlMain.gPropertiesXML = Nothing
-                mdlMain.gProcessModel = Nothing
+                mdlMain.gProcessModel = mobjDisplacedModel
+                mdlMain.genumCallingApplication = menumDisplacedCallingApplication
             End If
 
         End If

@@ -18,13 +18,48 @@ Public Class IVApplication
     Private ReadOnly mMarkers As New Queue(Of String)
     Private ReadOnly mEventInfo As New Stack(Of String)
     Private mBuiltInMenus As UIObject
+    Private ReadOnly mCOMAddIns As New Microsoft.Office.Core.COMAddIns
 
     Public Sub New()
         mDocuments = New Documents(CType(Me, Application))
         mWindows = New Windows(CType(Me, Application))
         mEventList = New EventList(CType(Me, Application), Nothing)
         mActiveObject = CType(Me, Application)
+        ConnectAddIns()
     End Sub
+
+    ''' <summary>
+    ''' As Visio starts, it connects the COM add-ins registered for it to load at start-up (Software\Microsoft\Visio\Addins\
+    ''' &lt;ProgId&gt; with LoadBehavior 3, the current user's before the machine's): each ProgId made as CreateObject makes
+    ''' it, then OnConnection for each and OnStartupComplete once all are connected.
+    ''' </summary>
+    Private Sub ConnectAddIns()
+        Dim custom As Array = New Object() {}
+        For Each keyRoot As Microsoft.Win32.RegistryKey In {Microsoft.Win32.Registry.CurrentUser, Microsoft.Win32.Registry.LocalMachine}
+            Using keyAddIns As Microsoft.Win32.RegistryKey = keyRoot.OpenSubKey("Software\Microsoft\Visio\Addins")
+                If keyAddIns Is Nothing Then Continue For
+                For Each strProgId As String In keyAddIns.GetSubKeyNames()
+                    Using keyAddIn As Microsoft.Win32.RegistryKey = keyAddIns.OpenSubKey(strProgId)
+                        If CInt(keyAddIn.GetValue("LoadBehavior", 0)) <> 3 OrElse mCOMAddIns.mList.Exists(Function(a) String.Compare(a.ProgId, strProgId, True) = 0) Then Continue For
+                        mCOMAddIns.mList.Add(New Microsoft.Office.Core.COMAddIn(strProgId, CreateObject(strProgId)))
+                    End Using
+                Next
+            End Using
+        Next
+        For Each objAddIn As Microsoft.Office.Core.COMAddIn In mCOMAddIns.mList
+            CType(objAddIn.Object, Extensibility.IDTExtensibility2).OnConnection(Me, Extensibility.ext_ConnectMode.ext_cm_Startup, objAddIn, custom)
+        Next
+        For Each objAddIn As Microsoft.Office.Core.COMAddIn In mCOMAddIns.mList
+            CType(objAddIn.Object, Extensibility.IDTExtensibility2).OnStartupComplete(custom)
+        Next
+    End Sub
+
+    ''' <summary>The COM add-ins Visio connected as it started.</summary>
+    Public ReadOnly Property COMAddIns As Microsoft.Office.Core.COMAddIns
+        Get
+            Return mCOMAddIns
+        End Get
+    End Property
 
     Private Shared mActiveObject As Application
 
@@ -195,6 +230,13 @@ Public Class IVApplication
         For Each d As Document In mDocuments.mList.ToArray()
             d.Close()
         Next
+        ' Visio shuts its add-ins down once its documents are closed.
+        Dim custom As Array = New Object() {}
+        For Each objAddIn As Microsoft.Office.Core.COMAddIn In mCOMAddIns.mList
+            CType(objAddIn.Object, Extensibility.IDTExtensibility2).OnBeginShutdown(custom)
+            CType(objAddIn.Object, Extensibility.IDTExtensibility2).OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, custom)
+        Next
+        mCOMAddIns.mList.Clear()
         If mActiveObject Is Me Then mActiveObject = Nothing
     End Sub
 

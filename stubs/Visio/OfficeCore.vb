@@ -1,5 +1,5 @@
 ' Stands in for Microsoft Visio's interop library; this file stands in for the Office shared library
-' (Microsoft.Office.Core ribbon interfaces) and Extensibility (IDTExtensibility2) that a Visio COM add-in implements.
+' (Microsoft.Office.Core ribbon interfaces, the COM add-ins of Application.COMAddIns) and Extensibility (IDTExtensibility2) that a Visio COM add-in implements.
 
 Namespace Global.Microsoft.Office.Core
 
@@ -20,6 +20,31 @@ Namespace Global.Microsoft.Office.Core
     Public Interface IRibbonExtensibility
         Function GetCustomUI(ByVal RibbonID As String) As String
     End Interface
+
+    ''' <summary>The COM add-ins the host has connected.</summary>
+    Public Class COMAddIns
+        Friend ReadOnly mList As New List(Of COMAddIn)
+
+        ''' <summary>An add-in by its ProgId.</summary>
+        Default Public ReadOnly Property Item(ByVal Index As Object) As COMAddIn
+            Get
+                Dim objAddIn As COMAddIn = mList.Find(Function(a) String.Compare(a.ProgId, CStr(Index), True) = 0)
+                If objAddIn Is Nothing Then Throw New System.Runtime.InteropServices.COMException("The COM add-in " & CStr(Index) & " is not connected.")
+                Return objAddIn
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A connected COM add-in: its ProgId and the object the host made.</summary>
+    Public Class COMAddIn
+        Public ReadOnly Property ProgId As String
+        Public ReadOnly Property [Object] As Object
+
+        Friend Sub New(ByVal strProgId As String, ByVal objAddIn As Object)
+            ProgId = strProgId
+            [Object] = objAddIn
+        End Sub
+    End Class
 
 End Namespace
 

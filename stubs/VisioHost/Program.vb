@@ -1,6 +1,6 @@
 ' Stands in for Microsoft Visio itself (VISIO.EXE) in the part a Visio user sees of the Mapping
-' Edition add-in: it makes the Visio Application (the stand-in in stubs/Visio), connects the
-' add-in (Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect, ProgId trMEWrapper_Net.Connect),
+' Edition add-in: it makes the Visio Application (the stand-in in stubs/Visio), which connects the
+' add-in registered for Visio (Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect, ProgId trMEWrapper_Net.Connect),
 ' loads its ribbon, opens a drawing and does what its command line says, then shuts the add-in down.
 '
 '   mono VISIO.exe <drawing> [command ...]      (a drawing that does not exist is made new)
@@ -72,7 +72,6 @@ Module Program
     End Class
 
     Function Main(ByVal args As String()) As Integer
-        Dim custom As Array = New Object() {}
 
         If args.Length < 1 Then
             Console.WriteLine("Usage: mono VISIO.exe <drawing> [ribbon | press:<id> | stencil:<file> | drop:<master>,<x>,<y> | select:<shape> | connect:<from>,<to> | dblclick:<shape> | save | saveas:<file>] ...")
@@ -82,11 +81,9 @@ Module Program
         Application.EnableVisualStyles()
         mappVisio = New Visio.Application
 
-        ' Visio connects its COM add-ins as it starts, then asks for their ribbon.
-        mobjAddIn = New Connect
-        mobjAddIn.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
+        ' Visio connects its COM add-ins as it starts (the stand-in connects those registered for Visio), then asks for their ribbon.
+        mobjAddIn = CType(mappVisio.COMAddIns.Item("trMEWrapper_Net.Connect").Object, Connect)
         Console.WriteLine("Connected trMEWrapper_Net.Connect")
-        mobjAddIn.OnStartupComplete(custom)
 
         mxmlRibbon = New XmlDocument
         mxmlRibbon.LoadXml(mobjAddIn.GetCustomUI("Microsoft.Visio.Drawing"))
@@ -122,8 +119,7 @@ Module Program
             Console.WriteLine("Closing " & mappVisio.Documents(intDoc).Name)
             mappVisio.Documents(intDoc).Close()
         Next
-        mobjAddIn.OnBeginShutdown(custom)
-        mobjAddIn.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, custom)
+        mappVisio.Quit()
         Console.WriteLine("Add-in shut down")
         Return 0
     End Function

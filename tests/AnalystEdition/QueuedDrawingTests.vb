@@ -94,19 +94,15 @@ Public Class QueuedDrawingTests
     Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
         MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""}, New String() {"Activity", "A2", "Ship goods", "A1"})
         LoadMaps(mFolder)
-        ' On Windows the Visio the job starts to save the new map runs the add-in, which draws the map from the
-        ' temporary catalogue before the job deletes it; here Visio opens the map with the add-in at that point.
-        Dim DrawBeforeTheCatalogueGoes As HelperEventProgress.ProgressDisplayMessageEventHandler =
-            Sub(strMessage, enmStrength)
-                If strMessage = "Deleting temporary XML catalogue" Then OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM")))
-            End Sub
-        AddHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
-
+        ' The add-in registered for Visio as its install does: the Visio the job starts to save the new map connects
+        ' it, and it draws the map from the temporary catalogue before the job deletes it.
+        Dim keyAddIn As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
+        keyAddIn.SetValue("LoadBehavior", 3)
         Try
             Dim objGenerate As New GenerateFilesFromExcel
             objGenerate.GenerateFilesFromExcelInDirectory(mFolder)
         Finally
-            RemoveHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
+            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
         End Try
 
         Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
