@@ -934,6 +934,13 @@ Public Class IVShapes
         shp.Cells("LocPinY").mFormula = CellValue.FormatNumber(h / 2) & " in"
         Dim intGeom As Short = shp.AddSection(VisSectionIndices.visSectionFirstComponent)
         shp.AddRow(intGeom, 0, VisRowTags.visTagComponent)
+        ' As Visio draws a rectangle: a MoveTo at its origin (row 1), then four LineTo rows round its corners (rows 2 to 5).
+        Dim dblCorners As Double(,) = {{0, 0}, {w, 0}, {w, h}, {0, h}, {0, 0}}
+        For intCorner As Integer = 0 To 4
+            Dim r As Row = shp.Section(intGeom).Row(shp.AddRow(intGeom, VisRowIndices.visRowLast, If(intCorner = 0, VisRowTags.visTagMoveTo, VisRowTags.visTagLineTo)))
+            r.GetCell(VisCellIndices.visX).mFormula = CellValue.FormatNumber(dblCorners(intCorner, 0)) & " in"
+            r.GetCell(VisCellIndices.visY).mFormula = CellValue.FormatNumber(dblCorners(intCorner, 1)) & " in"
+        Next
         Adopt(shp, True)
         Return shp
     End Function

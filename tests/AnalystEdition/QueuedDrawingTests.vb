@@ -34,31 +34,32 @@ Public Class QueuedDrawingTests
     End Sub
 
     ''' <summary>
-    ''' Visio as a user starts it on the map: the Mapping Edition add-in connected (the test assembly holds it when the
-    ''' MappingEdition folder is built too), the drawing opened, saved and closed, the add-in shut down. The add-in
-    ''' runs in a Visio process of its own on Windows; here it shares part 012's globals, so the Analyst Edition's
-    ''' model is put back after.
+    ''' Visio as a user starts it on the map, with the Mapping Edition add-in registered as its install registers it (the
+    ''' test output holds it when the MappingEdition folder is built too): Visio connects the add-in, opens, saves and
+    ''' closes the drawing, and shuts the add-in down as it quits.
     ''' </summary>
     Private Sub OpenInVisio(ByVal strMap As String)
+        RegisterAddIn(True)
         Dim appVisio As New Visio.Application
-        Dim objAddIn As Object = Activator.CreateInstance(Assembly.Load("Renvarex.ProcessNavigator.MappingEdition.Wrapper").GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect"))
-        Dim custom As Array = New Object() {}
         Try
-            objAddIn.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
-            objAddIn.OnStartupComplete(custom)
             Dim objME As ProcessModel = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
             AddHandler objME.EventProgress.ProgressException, Sub(s, ex) mcolProblems.Add("ME " & s & ": " & ex.ToString())
             AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add("ME " & s & ": " & d)
             Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
             docMap.Save()
             docMap.Close()
-            objAddIn.OnBeginShutdown(custom)
         Finally
             appVisio.Quit()
-            Dim typModule As Type = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain")
-            typModule.GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, gProcessObjects)
-            typModule.GetField("genumCallingApplication", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+            RegisterAddIn(False)
         End Try
+    End Sub
+
+    Private Shared Sub RegisterAddIn(ByVal blnRegister As Boolean)
+        If blnRegister Then
+            Registry.CurrentUser.CreateSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect").SetValue("LoadBehavior", 3)
+        Else
+            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
+        End If
     End Sub
 
     Private Shared Function QueuedActions(ByVal strMap As String) As Boolean
@@ -96,18 +97,35 @@ Public Class QueuedDrawingTests
         LoadMaps(mFolder)
         ' The add-in registered for Visio as its install does: the Visio the job starts to save the new map connects
         ' it, and it draws the map from the temporary catalogue before the job deletes it.
-        Dim keyAddIn As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
-        keyAddIn.SetValue("LoadBehavior", 3)
+        RegisterAddIn(True)
         Try
             Dim objGenerate As New GenerateFilesFromExcel
             objGenerate.GenerateFilesFromExcelInDirectory(mFolder)
         Finally
-            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
+            RegisterAddIn(False)
         End Try
 
         Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Assert.Equal({"Ship goods", "Take order"}, Reloaded(strMap).Activities.Cast(Of Activity)().Select(Function(a) a.Name).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub RefreshOffPageConnectorsDrawsTheConnectorWithItsHyperlinkWhenVisioOpensTheMap()
+        Dim MarkInternal As Action(Of MapPage) = Sub(p) p.Deliverables.Cast(Of Deliverable)().Single().InternalStatus = Deliverable.trInternalStatus.trInternal
+        Dim strSell As String = MakeMap(mFolder, "sell.vsdx", {"Take order"}, {"Order"}, {"Take order>Order"}, onPage:=MarkInternal)
+        MakeMap(mFolder, "ship.vsdx", {"Ship goods"}, {"Order"}, {"Order>Ship goods"}, onPage:=MarkInternal)
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        Dim objOPCs As New clsOpc
+        objOPCs.RefreshOpcLinks2()
+
+        OpenInVisio(strSell)
+
+        Dim appVisio As New Visio.Application
+        Dim shpOPC As Visio.Shape = appVisio.Documents.Open(strSell).Pages(1).Shapes.Cast(Of Visio.Shape)().Single(Function(s) s.CellExists("Prop.ShapeType", 0) <> 0 AndAlso s.Cells("Prop.ShapeType").ResultStr("") = "OffPageConnector2")
+        Assert.EndsWith("ship.vsdx", shpOPC.Hyperlinks(0).Address)
+        appVisio.Quit()
     End Sub
 
 End Class
