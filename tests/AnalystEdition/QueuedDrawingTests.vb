@@ -77,6 +77,7 @@ Public Class QueuedDrawingTests
         Dim strStencil As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx")
         Dim colJobs As New Collection
         colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Activity", "Decision", "True", "False", strStencil})))
+        colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Deliverable", "Decision", "True", "False", strStencil})))
 
         Dim objUpdate As New clsFileUpdate
         objUpdate.ReplaceShapes(colJobs, strStencil, False, "")
@@ -87,8 +88,9 @@ Public Class QueuedDrawingTests
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Dim appVisio As New Visio.Application
         Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
-        Assert.Equal({"ApprovalLock", "Decision", "Deliverable"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
+        Assert.Equal({"ApprovalLock", "Decision", "Decision"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
         appVisio.Quit()
+        Assert.Equal("", String.Join(Environment.NewLine, mcolProblems))
     End Sub
 
     <Fact>
