@@ -179,4 +179,16 @@ Public Class PublishAndImportJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ImportFromVsdConvertsAMapMadeFromTheShippedTemplate()
+        LoadMaps(mOut)
+        Dim appVisio As New Microsoft.Office.Interop.Visio.Application
+        appVisio.Documents.Add(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx")).SaveAs(Path.Combine(mOut, "order.vsd"))
+        appVisio.Quit()
+
+        mdlMain.gfrmMainMDI.mnuRefreshVSDFiles.PerformClick()
+
+        Assert.Contains(Directory.GetFiles(mOut), Function(f) f.ToUpper().EndsWith("ORDER.VSDM"))
+    End Sub
+
 End Class
