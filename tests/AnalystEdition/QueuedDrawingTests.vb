@@ -93,12 +93,14 @@ Public Class QueuedDrawingTests
         Assert.Equal("", String.Join(Environment.NewLine, mcolProblems))
     End Sub
 
-    <Fact>
-    Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
+    ''' <summary>
+    ''' Generate from Excel on a workbook of two activities, the second following the first, in a plain run with the
+    ''' add-in registered: the Visio the job starts to save the new map connects it, and it draws the map from the
+    ''' temporary catalogue before the job deletes it. Returns the map.
+    ''' </summary>
+    Private Function GenerateFromExcelWithTheAddIn() As String
         MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""}, New String() {"Activity", "A2", "Ship goods", "A1"})
         LoadMaps(mFolder)
-        ' The add-in registered for Visio as its install does: the Visio the job starts to save the new map connects
-        ' it, and it draws the map from the temporary catalogue before the job deletes it.
         RegisterAddIn(True)
         Try
             Dim objGenerate As New GenerateFilesFromExcel
@@ -106,10 +108,22 @@ Public Class QueuedDrawingTests
         Finally
             RegisterAddIn(False)
         End Try
+        Return Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
+    End Function
 
-        Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
+    <Fact>
+    Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
+        Dim strMap As String = GenerateFromExcelWithTheAddIn()
+
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Assert.Equal({"Ship goods", "Take order"}, Reloaded(strMap).Activities.Cast(Of Activity)().Select(Function(a) a.Name).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateFromExcelSavesTheRelationshipsOfTheFirstDrawing()
+        Dim strMap As String = GenerateFromExcelWithTheAddIn()
+
+        Assert.Equal(1, Reloaded(strMap).MapPages(1).Relationships.Count)
     End Sub
 
     <Fact>
