@@ -1,5 +1,6 @@
 ' Stands in for Microsoft Visio's interop library (Microsoft.Office.Interop.Visio): the application, its
-' windows and selection, event lists and the legacy menu objects. It runs in the caller's process, without a window.
+' windows and selection, event lists, the COM add-ins registered for it and the legacy menu objects. It runs in the
+' caller's process, without a window.
 
 Imports System.Runtime.InteropServices
 
