@@ -34,31 +34,32 @@ Public Class QueuedDrawingTests
     End Sub
 
     ''' <summary>
-    ''' Visio as a user starts it on the map: the Mapping Edition add-in connected (the test assembly holds it when the
-    ''' MappingEdition folder is built too), the drawing opened, saved and closed, the add-in shut down. The add-in
-    ''' runs in a Visio process of its own on Windows; here it shares part 012's globals, so the Analyst Edition's
-    ''' model is put back after.
+    ''' Visio as a user starts it on the map, with the Mapping Edition add-in registered as its install registers it (the
+    ''' test output holds it when the MappingEdition folder is built too): Visio connects the add-in, opens, saves and
+    ''' closes the drawing, and shuts the add-in down as it quits.
     ''' </summary>
-    Friend Shared Sub OpenInVisio(ByVal strMap As String, ByVal colProblems As List(Of String))
+    Private Sub OpenInVisio(ByVal strMap As String)
+        RegisterAddIn(True)
         Dim appVisio As New Visio.Application
-        Dim objAddIn As Object = Activator.CreateInstance(Assembly.Load("Renvarex.ProcessNavigator.MappingEdition.Wrapper").GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.Connect"))
-        Dim custom As Array = New Object() {}
         Try
-            objAddIn.OnConnection(appVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
-            objAddIn.OnStartupComplete(custom)
             Dim objME As ProcessModel = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            AddHandler objME.EventProgress.ProgressException, Sub(s, ex) colProblems.Add("ME " & s & ": " & ex.ToString())
-            AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) colProblems.Add("ME " & s & ": " & d)
+            AddHandler objME.EventProgress.ProgressException, Sub(s, ex) mcolProblems.Add("ME " & s & ": " & ex.ToString())
+            AddHandler objME.EventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add("ME " & s & ": " & d)
             Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
             docMap.Save()
             docMap.Close()
-            objAddIn.OnBeginShutdown(custom)
         Finally
             appVisio.Quit()
-            Dim typModule As Type = GetType(ProcessModel).Assembly.GetType("Renvarex.ProcessNavigator.Common.ProcessObjects.mdlMain")
-            typModule.GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, gProcessObjects)
-            typModule.GetField("genumCallingApplication", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+            RegisterAddIn(False)
         End Try
+    End Sub
+
+    Friend Shared Sub RegisterAddIn(ByVal blnRegister As Boolean)
+        If blnRegister Then
+            Registry.CurrentUser.CreateSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect").SetValue("LoadBehavior", 3)
+        Else
+            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect")
+        End If
     End Sub
 
     Private Shared Function QueuedActions(ByVal strMap As String) As Boolean
@@ -76,42 +77,71 @@ Public Class QueuedDrawingTests
         Dim strStencil As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx")
         Dim colJobs As New Collection
         colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Activity", "Decision", "True", "False", strStencil})))
+        colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Deliverable", "Decision", "True", "False", strStencil})))
 
         Dim objUpdate As New clsFileUpdate
         objUpdate.ReplaceShapes(colJobs, strStencil, False, "")
         Assert.True(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
 
-        OpenInVisio(strMap, mcolProblems)
+        OpenInVisio(strMap)
 
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Dim appVisio As New Visio.Application
         Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
-        Assert.Equal({"ApprovalLock", "Decision", "Deliverable"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
+        Assert.Equal({"ApprovalLock", "Decision", "Decision"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
         appVisio.Quit()
+        Assert.Equal("", String.Join(Environment.NewLine, mcolProblems))
     End Sub
 
-    <Fact>
-    Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
+    ''' <summary>
+    ''' Generate from Excel on a workbook of two activities, the second following the first, in a plain run with the
+    ''' add-in registered: the Visio the job starts to save the new map connects it, and it draws the map from the
+    ''' temporary catalogue before the job deletes it. Returns the map.
+    ''' </summary>
+    Private Function GenerateFromExcelWithTheAddIn() As String
         MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""}, New String() {"Activity", "A2", "Ship goods", "A1"})
         LoadMaps(mFolder)
-        ' On Windows the Visio the job starts to save the new map runs the add-in, which draws the map from the
-        ' temporary catalogue before the job deletes it; here Visio opens the map with the add-in at that point.
-        Dim DrawBeforeTheCatalogueGoes As HelperEventProgress.ProgressDisplayMessageEventHandler =
-            Sub(strMessage, enmStrength)
-                If strMessage = "Deleting temporary XML catalogue" Then OpenInVisio(Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM")), mcolProblems)
-            End Sub
-        AddHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
-
+        RegisterAddIn(True)
         Try
             Dim objGenerate As New GenerateFilesFromExcel
             objGenerate.GenerateFilesFromExcelInDirectory(mFolder)
         Finally
-            RemoveHandler gEventProgress.ProgressDisplayMessage, DrawBeforeTheCatalogueGoes
+            RegisterAddIn(False)
         End Try
+        Return Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
+    End Function
 
-        Dim strMap As String = Directory.GetFiles(mFolder).Single(Function(f) f.ToUpper().EndsWith(".VSDM"))
+    <Fact>
+    Public Sub GenerateFromExcelDrawsTheActivitiesOfTheWorkbook()
+        Dim strMap As String = GenerateFromExcelWithTheAddIn()
+
         Assert.False(QueuedActions(strMap), String.Join(Environment.NewLine, mcolProblems))
         Assert.Equal({"Ship goods", "Take order"}, Reloaded(strMap).Activities.Cast(Of Activity)().Select(Function(a) a.Name).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateFromExcelSavesTheRelationshipsOfTheFirstDrawing()
+        Dim strMap As String = GenerateFromExcelWithTheAddIn()
+
+        Assert.Equal(1, Reloaded(strMap).MapPages(1).Relationships.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RefreshOffPageConnectorsDrawsTheConnectorWithItsHyperlinkWhenVisioOpensTheMap()
+        Dim MarkInternal As Action(Of MapPage) = Sub(p) p.Deliverables.Cast(Of Deliverable)().Single().InternalStatus = Deliverable.trInternalStatus.trInternal
+        Dim strSell As String = MakeMap(mFolder, "sell.vsdx", {"Take order"}, {"Order"}, {"Take order>Order"}, onPage:=MarkInternal)
+        MakeMap(mFolder, "ship.vsdx", {"Ship goods"}, {"Order"}, {"Order>Ship goods"}, onPage:=MarkInternal)
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        Dim objOPCs As New clsOpc
+        objOPCs.RefreshOpcLinks2()
+
+        OpenInVisio(strSell)
+
+        Dim appVisio As New Visio.Application
+        Dim shpOPC As Visio.Shape = appVisio.Documents.Open(strSell).Pages(1).Shapes.Cast(Of Visio.Shape)().Single(Function(s) s.CellExists("Prop.ShapeType", 0) <> 0 AndAlso s.Cells("Prop.ShapeType").ResultStr("") = "OffPageConnector2")
+        Assert.EndsWith("ship.vsdx", shpOPC.Hyperlinks(0).Address)
+        appVisio.Quit()
     End Sub
 
 End Class
