@@ -310,17 +310,21 @@ Public Class FormsAndLayoutTests
     End Sub
 
     <Fact>
-    Public Sub HelpAndWebButtons_ThePageThatCannotOpenIsShownInTheMapsProgressWindow()
+    Public Sub HelpAndWebButtons_HandTheirPagesToTheOpener()
+        ' The desktop's opener is the stand-in stubs/Opener/xdg-open (on the PATH of tests/run.sh): one line a page.
+        Dim strOpened As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
+        File.Delete(strOpened)
         NewMap("help.vsdx")
 
         mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnPNHelp"))
         mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnWebFAQs"))
 
-        ' No program here opens a page: the failures reach the progress window of the map.
-        Dim frmProgress As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "frmProgress")
-        Assert.Equal("Process Navigator Progress - help.vsdx", frmProgress.Text)
-        Assert.Contains("Web.htm", Ctl(Of TextBox)(frmProgress, "rtxtException").Text)
-        Assert.Contains("WebSupportFAQs.htm", Ctl(Of TextBox)(frmProgress, "rtxtException").Text)
+        Dim dteEnd As Date = Now.AddSeconds(10)
+        Do Until (File.Exists(strOpened) AndAlso File.ReadAllLines(strOpened).Length >= 2) OrElse Now > dteEnd
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.Contains(File.ReadAllLines(strOpened), Function(l) l.EndsWith("\Web.htm"))
+        Assert.Contains(File.ReadAllLines(strOpened), Function(l) l.EndsWith("\WebSupportFAQs.htm"))
     End Sub
 
     <Fact>
