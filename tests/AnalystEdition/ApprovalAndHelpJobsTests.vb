@@ -87,9 +87,7 @@ Public Class ApprovalAndHelpJobsTests
 
     <Fact>
     Public Sub GettingStartedAndFeedbackHandTheirPagesToTheOpener()
-        ' The desktop's opener is the stand-in stubs/Opener/xdg-open (on the PATH of tests/run.sh): one line a page.
-        Dim strOpened As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
-        File.Delete(strOpened)
+        OpenerLog.Clear()
         LoadMaps(mFolder)
         Try
             mdlMain.gfrmMainMDI.mnuHelpGettingStarted.PerformClick()
@@ -97,13 +95,10 @@ Public Class ApprovalAndHelpJobsTests
         Finally
             CloseMainForm()
         End Try
-        Dim dteEnd As Date = Now.AddSeconds(10)
-        Do Until (File.Exists(strOpened) AndAlso File.ReadAllLines(strOpened).Length >= 2) OrElse Now > dteEnd
-            Threading.Thread.Sleep(100)
-        Loop
+        Dim strOpened As String() = OpenerLog.Opened(2)
         Dim strPage As String = ProcessNavigatorSupport.ProcessNavigatorCSHFolder() & "\GettingStarted.htm"
-        Assert.Contains(strPage, File.ReadAllLines(strOpened))
-        Assert.Contains("https://support.example/submit/18/feedback", File.ReadAllLines(strOpened))
+        Assert.Contains(strPage, strOpened)
+        Assert.Contains("https://support.example/submit/18/feedback", strOpened)
         Assert.True(File.Exists(strPage.Replace("\"c, "/"c)), strPage)
     End Sub
 

@@ -311,20 +311,15 @@ Public Class FormsAndLayoutTests
 
     <Fact>
     Public Sub HelpAndWebButtons_HandTheirPagesToTheOpener()
-        ' The desktop's opener is the stand-in stubs/Opener/xdg-open (on the PATH of tests/run.sh): one line a page.
-        Dim strOpened As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
-        File.Delete(strOpened)
+        OpenerLog.Clear()
         NewMap("help.vsdx")
 
         mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnPNHelp"))
         mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnWebFAQs"))
 
-        Dim dteEnd As Date = Now.AddSeconds(10)
-        Do Until (File.Exists(strOpened) AndAlso File.ReadAllLines(strOpened).Length >= 2) OrElse Now > dteEnd
-            Threading.Thread.Sleep(100)
-        Loop
-        Assert.Contains(File.ReadAllLines(strOpened), Function(l) l.EndsWith("\Web.htm"))
-        Assert.Contains(File.ReadAllLines(strOpened), Function(l) l.EndsWith("\WebSupportFAQs.htm"))
+        Dim strOpened As String() = OpenerLog.Opened(2)
+        Assert.Contains(strOpened, Function(l) l.EndsWith("\Web.htm"))
+        Assert.Contains(strOpened, Function(l) l.EndsWith("\WebSupportFAQs.htm"))
     End Sub
 
     <Fact>
