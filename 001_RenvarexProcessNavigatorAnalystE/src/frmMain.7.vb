@@ -347,9 +347,10 @@ Partial Friend Class frmMain
 
 					' The three extensions are merged and sorted so files are added in path order
 					' regardless of type. Extensions match in any letter case, as on Windows.
-					Dim strFiles As String() = Directory.GetFiles(strFolder).Where(Function(f) f.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)).ToArray
-					Dim strVSDMFiles As String() = Directory.GetFiles(strFolder).Where(Function(f) f.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)).ToArray
-					Dim strVSDXFiles As String() = Directory.GetFiles(strFolder).Where(Function(f) f.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)).ToArray
+					Dim strFolderFiles As String() = Directory.GetFiles(strFolder)
+					Dim strFiles As String() = strFolderFiles.Where(Function(f) f.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)).ToArray
+					Dim strVSDMFiles As String() = strFolderFiles.Where(Function(f) f.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)).ToArray
+					Dim strVSDXFiles As String() = strFolderFiles.Where(Function(f) f.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)).ToArray
 
 					If strFiles.Count > 0 Then
 						HasVDXFiles = True

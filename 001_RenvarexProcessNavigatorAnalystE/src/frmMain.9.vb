@@ -33,8 +33,9 @@ Partial Friend Class frmMain
                         ' inotify (Mono) raises Changed for every write of a save, where Windows raises one
                         ' or two: a map is reloaded once for each new last-write time.
                         Static strLastChange As String
-                        If strLastChange <> e.FullPath & File.GetLastWriteTimeUtc(e.FullPath).Ticks Then
-                            strLastChange = e.FullPath & File.GetLastWriteTimeUtc(e.FullPath).Ticks
+                        Dim strChange As String = e.FullPath & File.GetLastWriteTimeUtc(e.FullPath).Ticks
+                        If strLastChange <> strChange Then
+                            strLastChange = strChange
                             RespondToChangedEvent(e.FullPath)
                         End If
                     Case WatcherChangeTypes.Created
