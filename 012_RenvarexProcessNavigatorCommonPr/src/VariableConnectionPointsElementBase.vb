@@ -457,9 +457,6 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
             'on both linked items.
             objConnector.Cells("BeginX").GlueTo(objSourceCell)
             objConnector.Cells("EndX").GlueTo(objTargetCell)
-            ' The glued connector is a relationship of the page, entered in it as the shapes it joins were. (Drawn while the
-            ' map is being loaded, from a catalogue, no page event sink is hooked yet to enter it.)
-            MapPage.Add(objConnector)
 
         End If
 

@@ -245,8 +245,9 @@ Public Class IVApplication
     ''' <summary>Sends an event to the sinks advised on the document's list and on the application's list.</summary>
     Friend Function FireEvent(ByVal code As Integer, ByVal doc As Document, ByVal subject As Object, ByVal moreInfo As Object) As Boolean
         If EventsEnabled = 0 Then Return False
-        ' An added event (shape, page, master, connection) raised by a user's action waits in the queue until the action is done.
-        If mUserAction > 0 AndAlso code < 0 Then
+        ' An added event (shape, page, master, connection) raised by a user's action or inside a handler waits in the queue
+        ' until the action or the handler is done.
+        If (mUserAction > 0 OrElse mDispatchDepth > 0) AndAlso code < 0 Then
             mMarkers.Enqueue(New Object() {code, doc, subject, moreInfo})
             Return False
         End If

@@ -130,6 +130,11 @@ Module Program
         Dim strArgs As String() = If(intColon < 0, New String() {}, strCommand.Substring(intColon + 1).Split(","c))
 
         Console.WriteLine("> " & strCommand)
+        ' With no drawing open (the add-in closes a map it refuses), Visio offers no drawing commands.
+        If mappVisio.ActiveDocument Is Nothing AndAlso strVerb <> "stencil" Then
+            Console.WriteLine("  no drawing is open")
+            Return
+        End If
         Select Case strVerb
             Case "ribbon"
                 For Each xmlControl As XmlElement In mxmlRibbon.SelectNodes("//r:tab|//r:group|//r:button", mnsRibbon)

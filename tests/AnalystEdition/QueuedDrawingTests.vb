@@ -19,10 +19,15 @@ Public Class QueuedDrawingTests
 
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvxltp_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly mcolProblems As New List(Of String)
+    Private ReadOnly mtmrAnswer As New Timer With {.Interval = 300}
 
     Public Sub New()
         Directory.CreateDirectory(mFolder)
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Rollbacks", mFolder & "_Rollbacks")
+        ' What the add-in asks of a user as it draws the queue: the drop tips of the shapes it adds, closed, and its
+        ' connectivity rules on a connector from one activity to the next, answered No (the connector stays).
+        AddHandler mtmrAnswer.Tick, Sub() Array.ForEach(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Name = "frmDrop" OrElse f.Name = "frmValidConnection").ToArray(), Sub(f) f.Close())
+        mtmrAnswer.Start()
         For Each objEventProgress As HelperEventProgress In {gEventProgress, gProcessObjects.EventProgress}
             AddHandler objEventProgress.ProgressException, Sub(s, ex) mcolProblems.Add(s & ": " & ex.ToString())
             AddHandler objEventProgress.ProgressExceptionFromString, Sub(s, d) mcolProblems.Add(s & ": " & d)
@@ -31,6 +36,7 @@ Public Class QueuedDrawingTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         UnloadMaps()
+        mtmrAnswer.Dispose()
     End Sub
 
     ''' <summary>
@@ -55,6 +61,8 @@ Public Class QueuedDrawingTests
     End Sub
 
     Friend Shared Sub RegisterAddIn(ByVal blnRegister As Boolean)
+        ' The add-in's jobs begin behind its own licence check.
+        PassedLicenceCheck(blnRegister)
         If blnRegister Then
             Registry.CurrentUser.CreateSubKey("Software\Microsoft\Visio\Addins\trMEWrapper_Net.Connect").SetValue("LoadBehavior", 3)
         Else

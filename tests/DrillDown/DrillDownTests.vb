@@ -34,6 +34,7 @@ Public Class DrillDownTests
         ProcessNavigatorSupport.TemplateFileName = Shipped("Renvarex Process Map.vstx")
         Directory.CreateDirectory(mstrFolder)
         mobjConnect.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
+        PassedLicenceCheck(True)
         AddHandler mtmrClose.Tick, Sub()
                                        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
                                            mcolShown.Add(frmOpen.GetType().Name & ": " & frmOpen.Text)
@@ -49,6 +50,7 @@ Public Class DrillDownTests
             mappVisio.Documents(intDoc).Close()
         Next
         mobjConnect.OnBeginShutdown(New Object() {})
+        PassedLicenceCheck(False)
         Using keyME As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition", True)
             keyME.DeleteValue("Stencil File", False)
             keyME.DeleteValue("Template File", False)
@@ -67,10 +69,8 @@ Public Class DrillDownTests
 
     ''' <summary>A saved drawing made a map by the Enable marker, with an activity added as the page's sink adds it.</summary>
     Private Function NewActivity(ByVal strName As String) As Activity
-        ' A drawing as the product's template makes it: with the approval lock master.
+        ' A new drawing, as File > New makes it.
         Dim docMap As Visio.Document = mappVisio.Documents.Add("")
-        docMap.Masters.Add().Name = VisioSupport.c_strApprovalLock
-        docMap.Masters(VisioSupport.c_strApprovalLock).DrawRectangle(0, 0, 1, 1)
         docMap.SaveAsEx(Path.Combine(mstrFolder, "parent.vsdx"), 0)
         mappVisio.QueueMarkerEvent("PNENABLEDOC")
 

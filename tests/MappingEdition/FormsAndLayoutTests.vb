@@ -35,6 +35,7 @@ Public Class FormsAndLayoutTests
         Directory.CreateDirectory(mstrFolder)
         mobjConnect.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
         mobjConnect.Ribbon_Load(New MappingEditionTests.TestRibbon)
+        PassedLicenceCheck(True)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -42,6 +43,7 @@ Public Class FormsAndLayoutTests
             mappVisio.Documents(intDoc).Close()
         Next
         mobjConnect.OnBeginShutdown(New Object() {})
+        PassedLicenceCheck(False)
         Directory.Delete(mstrFolder, True)
         If mexAnswer IsNot Nothing Then Throw New Exception("A dialog was not answered", mexAnswer)
         Assert.True(mcolProblems.Count = 0, String.Join(vbLf, mcolProblems))
@@ -221,17 +223,29 @@ Public Class FormsAndLayoutTests
         Dim docMap As Visio.Document = NewMap("rules.vsdx")
         Dim shpSecond As Visio.Shape = DropShape(docMap.Pages(1), "Deliverable", 4)
         Dim strConnector As String
-        MappingEditionTests.PassedLicenceCheck(True)
-        Try
-            Using tmr As Timer = Answer("frmValidConnection", Sub(frm) Ctl(Of Button)(frm, "cmdDelete").PerformClick())
-                strConnector = ConnectShapes(DropShape(docMap.Pages(1), "Deliverable", 1), shpSecond.Cells("PinX")).UniqueID(Visio.VisUniqueIDArgs.visGetGUID)
-            End Using
-            docMap.Save()
-        Finally
-            MappingEditionTests.PassedLicenceCheck(False)
-        End Try
+        Using tmr As Timer = Answer("frmValidConnection", Sub(frm) Ctl(Of Button)(frm, "cmdDelete").PerformClick())
+            strConnector = ConnectShapes(DropShape(docMap.Pages(1), "Deliverable", 1), shpSecond.Cells("PinX")).UniqueID(Visio.VisUniqueIDArgs.visGetGUID)
+        End Using
+        docMap.Save()
 
         Assert.DoesNotContain(strConnector, docMap.SolutionXMLElement("Process Navigator"))
+    End Sub
+
+    <Fact>
+    Public Sub Enable_TheFirstShapeDroppedAfterwardsGetsItsDropTip()
+        Dim docMap As Visio.Document = NewMap("firstdrop.vsdx")
+        Dim docStencil As Visio.Document = mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").SetValue("Show on Activity", "True")
+        Dim colShown As New List(Of String)
+
+        Using tmr As Timer = Answer("frmDrop", Sub(frm)
+                                                   colShown.Add(frm.Name)
+                                                   frm.Close()
+                                               End Sub)
+            docMap.Pages(1).Drop(docStencil.Masters("Activity"), 4, 4)
+        End Using
+
+        Assert.Equal({"frmDrop"}, colShown)
     End Sub
 
     <Fact>
@@ -240,7 +254,6 @@ Public Class FormsAndLayoutTests
         Dim shpActivity As Visio.Shape = DropMaster(docMap.Pages(1), "Activity")
         Dim shpDeliverable As Visio.Shape = DropShape(docMap.Pages(1), "Deliverable", 1)
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").SetValue("ShowIDEFTab", "True")
-        MappingEditionTests.PassedLicenceCheck(True)
         Try
             ' The top side first, then the left side, which frmMultiple refuses.
             ConnectShapes(shpDeliverable, shpActivity.CellsSRC(Visio.VisSectionIndices.visSectionConnectionPts, 0, 0))
@@ -249,7 +262,6 @@ Public Class FormsAndLayoutTests
             End Using
             docMap.Save()
         Finally
-            MappingEditionTests.PassedLicenceCheck(False)
             Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").DeleteValue("ShowIDEFTab", False)
         End Try
 

@@ -62,6 +62,7 @@ Public Class MappingEditionTests
         Directory.CreateDirectory(mstrFolder)
         mobjConnect.OnConnection(mappVisio, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
         mobjConnect.Ribbon_Load(mobjRibbon)
+        PassedLicenceCheck(True)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -69,15 +70,13 @@ Public Class MappingEditionTests
             mappVisio.Documents(intDoc).Close()
         Next
         mobjConnect.OnBeginShutdown(New Object() {})
+        PassedLicenceCheck(False)
         Directory.Delete(mstrFolder, True)
     End Sub
 
-    ''' <summary>A drawing as the product's template makes it: with the approval lock master.</summary>
+    ''' <summary>A new drawing, as File > New makes it, saved.</summary>
     Friend Shared Function NewDrawing(ByVal appVisio As Visio.Application, ByVal strFile As String) As Visio.Document
         Dim docNew As Visio.Document = appVisio.Documents.Add("")
-        Dim mstLock As Visio.Master = docNew.Masters.Add()
-        mstLock.Name = VisioSupport.c_strApprovalLock
-        mstLock.DrawRectangle(0, 0, 1, 1)
         docNew.SaveAsEx(strFile, 0)
         Return docNew
     End Function
@@ -113,11 +112,6 @@ Public Class MappingEditionTests
         GetType(clsMapEventSink).GetMethod(strHandler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objSink, objArgs)
     End Sub
 
-    ''' <summary>Sets the state a passing licence check leaves (or clears it), so Visio's events reach the sinks' handlers.</summary>
-    Friend Shared Sub PassedLicenceCheck(ByVal blnPassed As Boolean)
-        GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("mblnCalledRegistration", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, blnPassed)
-    End Sub
-
     Friend Shared Function AddInModel() As ProcessModel
         Return GetType(Connect).Assembly.GetType("Renvarex.ProcessNavigator.MappingEdition.Wrapper.mdlMain").GetField("gProcessModel", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
     End Function
@@ -147,8 +141,7 @@ Public Class MappingEditionTests
 
     <Fact>
     Public Sub ShapeAdded_WithoutLicenceTheMapIsClosed()
-        Dim docMap As Visio.Document = NewMap("unlicensed.vsdx")
-        Dim strMap As String = docMap.FullName
+        PassedLicenceCheck(False)
         Dim tmrClose As New Timer With {.Interval = 200}
         ' The activation status dialog the refusal shows is closed as a user closes it.
         AddHandler tmrClose.Tick, Sub()
@@ -156,10 +149,10 @@ Public Class MappingEditionTests
                                           frmOpen.Close()
                                       Next
                                   End Sub
-        Assert.True(AddInModel().Maps.IsLoaded(strMap))
         tmrClose.Start()
 
-        docMap.Pages(1).DrawRectangle(1, 1, 2, 2)
+        ' Enable drops the approval lock shape: Visio tells the hooked map of it once the Enable marker is handled.
+        Dim strMap As String = NewMap("unlicensed.vsdx").FullName
 
         tmrClose.Stop()
         Assert.False(AddInModel().Maps.IsLoaded(strMap))
