@@ -251,6 +251,13 @@ Public Class IVApplication
             mMarkers.Enqueue(New Object() {code, doc, subject, moreInfo})
             Return False
         End If
+        Dim blnCancel As Boolean = Dispatch(code, doc, subject, moreInfo)
+        If mDispatchDepth = 0 Then DrainMarkers()
+        Return blnCancel
+    End Function
+
+    ''' <summary>Hands one event to the sinks of the document's list, then of the application's; True when one cancels it.</summary>
+    Private Function Dispatch(ByVal code As Integer, ByVal doc As Document, ByVal subject As Object, ByVal moreInfo As Object) As Boolean
         Dim blnCancel As Boolean = False
         mDispatchDepth += 1
         mEventInfo.Push(If(TryCast(moreInfo, String), ""))
@@ -261,7 +268,6 @@ Public Class IVApplication
             mEventInfo.Pop()
             mDispatchDepth -= 1
         End Try
-        If mDispatchDepth = 0 Then DrainMarkers()
         Return blnCancel
     End Function
 
@@ -280,16 +286,7 @@ Public Class IVApplication
     Private Sub DrainMarkers()
         While mMarkers.Count > 0
             Dim objQueued As Object() = mMarkers.Dequeue()
-            Dim doc As Document = CType(objQueued(1), Document)
-            mDispatchDepth += 1
-            mEventInfo.Push(If(TryCast(objQueued(3), String), ""))
-            Try
-                If doc IsNot Nothing Then doc.mEventList.Fire(CInt(objQueued(0)), doc, objQueued(2), objQueued(3))
-                mEventList.Fire(CInt(objQueued(0)), CType(Me, Application), objQueued(2), objQueued(3))
-            Finally
-                mEventInfo.Pop()
-                mDispatchDepth -= 1
-            End Try
+            Dispatch(CInt(objQueued(0)), CType(objQueued(1), Document), objQueued(2), objQueued(3))
         End While
     End Sub
 
