@@ -66,9 +66,14 @@ Public Class FormsAndLayoutTests
         Return shpNew
     End Function
 
+    ''' <summary>The shipped stencil, opened docked as Visio opens a stencil.</summary>
+    Private Function OpenStencil() As Visio.Document
+        Return mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+    End Function
+
     ''' <summary>A master of the shipped stencil dropped on the page while Visio's events are off, then added to the map as the sink adds it.</summary>
     Private Function DropMaster(ByVal pagTarget As Visio.Page, ByVal strMaster As String) As Visio.Shape
-        Dim docStencil As Visio.Document = mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+        Dim docStencil As Visio.Document = OpenStencil()
         mappVisio.EventsEnabled = 0
         Dim shpNew As Visio.Shape = pagTarget.Drop(docStencil.Masters(strMaster), 4, 4)
         mappVisio.EventsEnabled = -1
@@ -208,7 +213,7 @@ Public Class FormsAndLayoutTests
 
     ''' <summary>Draws a connector from a shape to a cell of another as the host does: in one user action, as with Visio's connector tool.</summary>
     Private Function ConnectShapes(ByVal shpFrom As Visio.Shape, ByVal celTo As Visio.Cell) As Visio.Shape
-        Dim docStencil As Visio.Document = mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+        Dim docStencil As Visio.Document = OpenStencil()
         Dim shpConnector As Visio.Shape = Nothing
         mappVisio.RunUserAction(Sub()
                                     shpConnector = shpFrom.ContainingPage.Drop(docStencil.Masters("Dynamic Connector"), 0, 0)
@@ -234,7 +239,7 @@ Public Class FormsAndLayoutTests
     <Fact>
     Public Sub Enable_TheFirstShapeDroppedAfterwardsGetsItsDropTip()
         Dim docMap As Visio.Document = NewMap("firstdrop.vsdx")
-        Dim docStencil As Visio.Document = mappVisio.Documents.OpenEx(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx"), Visio.VisOpenSaveArgs.visOpenDocked)
+        Dim docStencil As Visio.Document = OpenStencil()
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").SetValue("Show on Activity", "True")
         Dim colShown As New List(Of String)
 
