@@ -65,24 +65,30 @@ Public Class clsExportToHTML
 
         colDocuments = gProcessObjects.AllDocuments
         gEventProgress.RaiseProgressBegin(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineRunningHTML), colDocuments.Count, ProcessNavigatorConstants.MessageStatus.trMedium, True)
-        For Each objDocument As DocumentBase In colDocuments
-            If gEventProgress.Cancelled Then Exit For
-            strHTMLFile = objDocument.HTMLFileName(strTargetRoot)
-            If blnExportModifiedFilesOnly AndAlso File.Exists(strHTMLFile) AndAlso File.GetLastWriteTime(strHTMLFile) >= File.GetLastWriteTime(objDocument.FullPathAndFileName) Then
-                gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName & " is unchanged", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
-            ElseIf objDocument.EngineName = DocumentBase.ENGINENAME_VISIO AndAlso objDocument.Document Is Nothing Then
-                ' Without Aspose, Visio exports the pages: a document read from its file is opened in
-                ' Visio scope for the export, then closed unsaved and read from its file again.
-                Dim objDocuments As DocumentsBase = New DocumentsBase() {gProcessObjects.Maps, gProcessObjects.ProcessHierarchies, gProcessObjects.PlanningCharts, gProcessObjects.E2EDiagrams}.First(Function(d) d.IsLoaded(objDocument.FullPathAndFileName))
-                objDocuments.BeginVisioScope(objDocument.FullPathAndFileName)
-                objDocuments.Item(objDocument.FullPathAndFileName).ExportToHTML(strTargetRoot, blnAddHeaderFooter, strHeaderPage, strFooterPage, lngMetaTagOptions, blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircles)
-                objDocuments.EndVisioScope(objDocument.FullPathAndFileName, False)
-                gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
-            Else
-                objDocument.ExportToHTML(strTargetRoot, blnAddHeaderFooter, strHeaderPage, strFooterPage, lngMetaTagOptions, blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircles)
-                gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
-            End If
-        Next
+        ' As the other exports do, the map list leaves alone the maps that Visio opens (and may save) for the export.
+        If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
+        Try
+            For Each objDocument As DocumentBase In colDocuments
+                If gEventProgress.Cancelled Then Exit For
+                strHTMLFile = objDocument.HTMLFileName(strTargetRoot)
+                If blnExportModifiedFilesOnly AndAlso File.Exists(strHTMLFile) AndAlso File.GetLastWriteTime(strHTMLFile) >= File.GetLastWriteTime(objDocument.FullPathAndFileName) Then
+                    gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName & " is unchanged", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
+                ElseIf objDocument.EngineName = DocumentBase.ENGINENAME_VISIO AndAlso objDocument.Document Is Nothing Then
+                    ' Without Aspose, Visio exports the pages: a document read from its file is opened in
+                    ' Visio scope for the export, then closed unsaved and read from its file again.
+                    Dim objDocuments As DocumentsBase = New DocumentsBase() {gProcessObjects.Maps, gProcessObjects.ProcessHierarchies, gProcessObjects.PlanningCharts, gProcessObjects.E2EDiagrams}.First(Function(d) d.IsLoaded(objDocument.FullPathAndFileName))
+                    objDocuments.BeginVisioScope(objDocument.FullPathAndFileName)
+                    objDocuments.Item(objDocument.FullPathAndFileName).ExportToHTML(strTargetRoot, blnAddHeaderFooter, strHeaderPage, strFooterPage, lngMetaTagOptions, blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircles)
+                    objDocuments.EndVisioScope(objDocument.FullPathAndFileName, False)
+                    gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
+                Else
+                    objDocument.ExportToHTML(strTargetRoot, blnAddHeaderFooter, strHeaderPage, strFooterPage, lngMetaTagOptions, blnUseVisio2002MouseOver, blnUseDescriptionMouseOver, blnConvertHyperlinkCircles)
+                    gEventProgress.RaiseProgressIncrement(objDocument.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
+                End If
+            Next
+        Finally
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
+        End Try
         gProcessObjects.UpdateListOfHTML(strTargetRoot)
 
         If gEventProgress.Cancelled Then

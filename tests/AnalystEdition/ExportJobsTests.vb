@@ -130,4 +130,29 @@ Public Class ExportJobsTests
         doc.Close()
     End Sub
 
+<Fact>
+    Public Sub ExportToHtmlTaskThroughVisioWithTheAddInWritesEveryMap()
+        For Each strName As String In {"buy", "make", "sell"}
+            MakeMap(mFolder, strName & ".vsdx", {strName & " goods"}, {"Goods"})
+        Next
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        mdlMain.gfrmMainMDI.ProcessFileChanges = True
+        Dim strTasks As String = Path.Combine(mOut, "Tasks.xml")
+        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Html""><Task Type=""EXPORTTOHTML"" TargetRoot=""" & mOut & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                          " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/></TaskSet></TaskSets></ProcessNavigator>")
+
+        ' The Visio started for the export connects the add-in, registered as start.sh registers it.
+        QueuedDrawingTests.RegisterAddIn(True)
+        Try
+            Dim objTaskManager As New clsTaskManager With {.CommandLine = "/TaskSet:Html /TaskFile:""" & strTasks & """"}
+            objTaskManager.RunTasks()
+        Finally
+            QueuedDrawingTests.RegisterAddIn(False)
+        End Try
+
+        Assert.True(File.Exists(Path.Combine(mOut, "listofhtml.xml")))
+        Assert.Equal({"buy.page-1.html", "make.page-1.html", "sell.page-1.html"}, Directory.GetFiles(mOut, "*.page-1.html").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+    End Sub
+
 End Class
