@@ -108,6 +108,33 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub SimulateTaskReportsTheEndToEndEffortAsTheSumOfTheActivitiesEffort()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        MakeMap(strRoot, "order.vsdx", {"Take order", "Ship goods"}, {"Order", "Goods", "Invoice"}, {"Order>Take order", "Take order>Goods", "Goods>Ship goods", "Ship goods>Invoice"}, "Sell",
+                Sub(objPage)
+                    ' The add-in's part as connectors are drawn: each becomes a relationship of the page.
+                    For Each shp As Microsoft.Office.Interop.Visio.Shape In objPage.Source.Shapes
+                        If shp.OneD Then objPage.Add(shp)
+                    Next
+                    ' The effort entered on each activity, in the default's time units (hours).
+                    CType(objPage.Activities(1), Activity).Properties("TotalEffort", True, True).Value = "3"
+                    CType(objPage.Activities(2), Activity).Properties("TotalEffort", True, True).Value = "4"
+                End Sub)
+        Dim strOut As String = Path.Combine(mFolder, "Metrics")
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", strOut)
+        Registry.CurrentUser.CreateSubKey(c_strAE).DeleteValue("Process Metrics File", False)
+        LoadMaps(strRoot)
+
+        RunTaskSet("<Task Type=""SIMULATE""/>")
+
+        Dim strPSR As String = Assert.Single(Directory.GetFiles(strOut, "PSR.docx", SearchOption.AllDirectories))
+        Using objPSR As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(strPSR, False)
+            Assert.Contains("Effort (In units of Hours)" & (7).ToString("n"), objPSR.MainDocumentPart.Document.Body.InnerText)
+        End Using
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         ' The node has a Cost with no value yet.
