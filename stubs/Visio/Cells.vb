@@ -1,7 +1,8 @@
 ' Stands in for Microsoft Visio's interop library (Microsoft.Office.Interop.Visio): ShapeSheet cells, rows and
 ' sections. A cell keeps its formula; a literal formula (number, number with a unit, "text", TRUE/FALSE, GUARD(...)
-' round one, or a plain reference to another cell of the same sheet) gives its value. There is no formula engine
-' beyond that. Lengths are kept in inches, Visio's internal unit.
+' round one, or a plain reference to another cell of the same sheet) gives its value, and so do the formulas of
+' Formula.vb (those the code writes and reads back). There is no formula engine beyond that. Lengths are kept in
+' inches, Visio's internal unit.
 
 Imports System.Globalization
 Imports System.Text.RegularExpressions
@@ -311,6 +312,9 @@ Friend Class CellValue
         If shp IsNot Nothing AndAlso mReferencePattern.IsMatch(s) AndAlso shp.CellExists(s, 0) <> 0 Then
             Return shp.Cells(s).Evaluate()
         End If
+        ' A formula of the kinds the code writes and reads back is calculated.
+        Dim vCalculated As CellValue = CellFormula.Calculate(s, shp)
+        If vCalculated IsNot Nothing Then Return vCalculated
         ' Anything else is a formula this stand-in does not calculate: its text stands as its value.
         v.Text = s
         v.IsString = True
