@@ -66,7 +66,7 @@ Public Class FormulaJobsTests
             prcVisio.Kill()
         End Using
 
-        ' Controls.Y1 (6 in) is 75% of the shape's height once sized to the page: 8.5 in wide less 0.5 in.
+        ' Sized to the page in the horizontal layout, its Height is the page's width (8.5 in) less 0.5 in; Controls.Y1 (6 in) is 75% of it.
         Assert.Equal("25", strLabelHeight)
     End Sub
 
