@@ -1243,9 +1243,25 @@ Public Class IVHyperlink
         mRow.Shape.DeleteRow(VisSectionIndices.visSectionHyperlink, mRow.Index)
     End Sub
 
-    ''' <summary>Opens the address with the program the system gives for it.</summary>
+    ''' <summary>As Visio follows a link: a drawing (the shape's own when there is no address; a relative address is
+    ''' taken from the shape's drawing's folder) is opened, or its window activated, on the page the sub-address names
+    ''' ("page" or "page/shape"); any other address goes to the desktop's opener (xdg-open). A file that is not there
+    ''' fails the link.</summary>
     Public Sub Follow()
-        Process.Start(New ProcessStartInfo(Address) With {.UseShellExecute = True})
+        Dim doc As Document = mRow.Shape.Document
+        Dim strAddress As String = Address
+        If strAddress <> "" AndAlso Not strAddress.Contains(":") Then
+            strAddress = System.IO.Path.Combine(doc.Path, strAddress.Replace("\"c, "/"c))
+            If Not System.IO.File.Exists(strAddress) Then Throw New System.Runtime.InteropServices.COMException("The link's target could not be opened.", &H86DB090A)
+        End If
+        If strAddress <> "" AndAlso Array.IndexOf({".vsd", ".vsdx", ".vsdm", ".vdx"}, System.IO.Path.GetExtension(strAddress).ToLowerInvariant()) < 0 Then
+            Process.Start(New ProcessStartInfo("xdg-open", """" & strAddress & """") With {.UseShellExecute = False})
+            Return
+        End If
+        If strAddress <> "" Then doc = doc.Application.Documents.Open(strAddress)
+        Dim win As Window = doc.Application.mWindows.mList.Find(Function(w) w.mDocument Is doc AndAlso w.mType = VisWinTypes.visDrawing)
+        win.Activate()
+        If SubAddress <> "" Then win.Page = SubAddress.Split("/"c)(0)
     End Sub
 
     ''' <summary>The address joined with the sub-address as Visio shows it.</summary>

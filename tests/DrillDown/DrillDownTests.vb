@@ -139,4 +139,19 @@ Public Class DrillDownTests
         Assert.NotNull(objActivity.Node)
     End Sub
 
+    <Fact>
+    Public Sub DrillDown_IntoAnActivityLinkedToItsChildMapGoesToTheChildPage()
+        Dim objActivity As Activity = NewActivity("Bill order")
+        objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
+        DrillDown(objActivity)
+        ' Back on the parent page, the activity now linked to its child map is drilled into from the Drill Down button.
+        mappVisio.ActiveWindow.Page = objActivity.MapPage.Name
+        mappVisio.ActiveWindow.Select(objActivity.Source, Visio.VisSelectArgs.visSelect)
+
+        mappVisio.QueueMarkerEvent("PNDRILLDOWN")
+
+        Assert.Empty(mcolShown)
+        Assert.Equal(objActivity.Node.MapPage.Name, mappVisio.ActivePage.Name)
+    End Sub
+
 End Class
