@@ -23,9 +23,16 @@ Public Class IVApplication
     Private ReadOnly mCOMAddIns As New Microsoft.Office.Core.COMAddIns
 
     Public Sub New()
+        Me.New(True)
+    End Sub
+
+    ''' <summary>Visio started by a user or a program (asHost True), or only its document and file code, as Aspose.Diagram's
+    ''' engine (asHost False): that connects no add-ins and is not the running Visio.</summary>
+    Friend Sub New(ByVal asHost As Boolean)
         mDocuments = New Documents(CType(Me, Application))
         mWindows = New Windows(CType(Me, Application))
         mEventList = New EventList(CType(Me, Application), Nothing)
+        If Not asHost Then Return
         mActiveObject = CType(Me, Application)
         ConnectAddIns()
     End Sub
@@ -334,6 +341,11 @@ End Class
 <ComVisible(True), ProgId("Visio.Application"), Guid("00021A20-0000-0000-C000-000000000046")>
 Public Class Application
     Inherits IVApplication
+    Public Sub New()
+    End Sub
+    Friend Sub New(ByVal asHost As Boolean)
+        MyBase.New(asHost)
+    End Sub
 End Class
 
 ''' <summary>A drawing or stencil window.</summary>

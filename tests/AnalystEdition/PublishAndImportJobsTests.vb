@@ -179,6 +179,25 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub ExportToHtmlTaskThroughAsposeWithTheAddInRegisteredListsTheMapsPages()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
+        Dim strSite As String = Path.Combine(mOut, "site")
+        Directory.CreateDirectory(strSite)
+        LoadMaps(mFolder)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Enable Aspose", True)
+        ' The Mapping Edition registered for Visio, as start.sh registers it.
+        QueuedDrawingTests.RegisterAddIn(True)
+        Try
+            RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                    " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
+        Finally
+            QueuedDrawingTests.RegisterAddIn(False)
+        End Try
+
+        Assert.Contains(Path.Combine(ProcessNavigatorSupport.Intranet(True), "order.page-1.html").Replace("\", "/"), File.ReadAllText(Path.Combine(strSite, "listofhtml.xml")))
+    End Sub
+
+    <Fact>
     Public Sub ImportPropertiesTaskWritesTheWorkbooksChangedValueIntoTheMap()
         Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
         LoadMaps(mFolder)

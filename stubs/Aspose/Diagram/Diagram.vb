@@ -1,8 +1,9 @@
 ' Stand-in for Aspose.Diagram.Diagram, Page, Shape and Master (Aspose is paid and not served). A
-' diagram is opened through the Visio stand-in (a hidden Application of its own, which reads the
-' package or .vdx with its file code); names, IDs, unique IDs, deletions and z-order act on it at
-' once, the rows (shape data, user cells, hyperlinks, geometry) are read when first asked for, and
-' Save writes the changed rows and SolutionXML back into it and has it save the file.
+' diagram is opened through the Visio stand-in's engine (an Application of its own that connects no
+' add-ins, quit once it has read the package or .vdx with its file code); names, IDs, unique IDs,
+' deletions and z-order act on it at once, the rows (shape data, user cells, hyperlinks, geometry)
+' are read when first asked for, and Save writes the changed rows and SolutionXML back into it and
+' has it save the file.
 Imports System.IO
 Imports System.IO.Compression
 Imports V = Microsoft.Office.Interop.Visio
@@ -24,11 +25,12 @@ Public Class Diagram
         Dim folder As String = TemporaryFolder()
         Dim fileName As String = Path.Combine(folder, "Drawing" & ExtensionOf(buffer.ToArray()))
         File.WriteAllBytes(fileName, buffer.ToArray())
-        _application = New V.Application()
+        _application = New V.Application(False)
         _application.Visible = False
         Try
             Document = _application.Documents.OpenEx(fileName, CShort(V.VisOpenSaveArgs.visOpenHidden Or V.VisOpenSaveArgs.visOpenNoWorkspace))
         Finally
+            _application.Quit()
             Directory.Delete(folder, True)
         End Try
         _documentProps.TimeSaved = Document.TimeSaved
