@@ -181,8 +181,10 @@ Partial Friend Class frmMain
                     Dim di As New DirectoryInfo(MultiMapRoot(True))
                     di.Refresh()
                     Dim MapFiles As New List(Of String)
-                    MapFiles.AddRange(di.GetFiles("*.vdx", SearchOption.AllDirectories).Select(Function(fi) fi.FullName))
-                    MapFiles.AddRange(di.GetFiles("*.vsdm", SearchOption.AllDirectories).Select(Function(fi) fi.FullName))
+                    ' Extensions match in any letter case, as on Windows.
+                    Dim fiMapFiles As FileInfo() = di.GetFiles("*", SearchOption.AllDirectories)
+                    MapFiles.AddRange(fiMapFiles.Where(Function(fi) fi.Name.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)).Select(Function(fi) fi.FullName))
+                    MapFiles.AddRange(fiMapFiles.Where(Function(fi) fi.Name.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)).Select(Function(fi) fi.FullName))
 
                     ' Sorting gives a fixed processing order regardless of the order the file
                     ' system lists entries.

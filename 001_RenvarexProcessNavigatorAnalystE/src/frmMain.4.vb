@@ -40,6 +40,7 @@ Partial Friend Class frmMain
 
 #Region " PUBLIC METHODS "
     Private WithEvents mWatcher As System.IO.FileSystemWatcher
+    Private mstrWatcherFilter As String
     Private WithEvents mLockFileWatcher As System.IO.FileSystemWatcher
 #End Region
 

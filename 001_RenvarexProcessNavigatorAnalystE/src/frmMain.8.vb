@@ -491,11 +491,13 @@ Partial Friend Class frmMain
             mWatcher.IncludeSubdirectories = True
             mWatcher.NotifyFilter = NotifyFilters.FileName Or NotifyFilters.DirectoryName Or NotifyFilters.LastWrite
             ' The pattern depends on the registered Visio version: four-letter extensions
-            ' starting with vsd for version 15 or later, and VDX otherwise.
+            ' starting with vsd for version 15 or later, and VDX otherwise. Mono compares a
+            ' watcher's Filter in one letter case only, so the watcher sees every file and the
+            ' handlers match the pattern in any letter case, as Windows does.
             If CInt(VisioSupport.GetRegisteredVisioVersion()) >= 15 Then
-                mWatcher.Filter = "*.vsd?"
+                mstrWatcherFilter = "*.VSD?"
             Else
-                mWatcher.Filter = "*.VDX"
+                mstrWatcherFilter = "*.VDX"
             End If
             ' Events are enabled only after the path, filters and handlers are all in place.
             mWatcher.EnableRaisingEvents = True

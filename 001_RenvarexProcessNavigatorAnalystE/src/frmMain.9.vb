@@ -27,6 +27,7 @@ Partial Friend Class frmMain
         Dim blnVisioDoc As Boolean
         Dim strFilename As String
         Try
+            If Not e.Name.ToUpper Like mstrWatcherFilter Then Exit Sub
             If mblnSafeToProcessFileChanges Then
                 Select Case e.ChangeType
                     Case WatcherChangeTypes.Changed
@@ -177,6 +178,7 @@ Partial Friend Class frmMain
         Dim blnVisioFile As Boolean = False
 
         Try
+            If Not e.Name.ToUpper Like mstrWatcherFilter AndAlso Not e.OldName.ToUpper Like mstrWatcherFilter Then Exit Sub
             If mblnSafeToProcessFileChanges Then
                 Dim strExtension As String = FileSupport.GetExtension(e.FullPath).ToUpper
                 ' A rename counts as a Visio map only when the new extension is VDX, VSDM or VSDX

@@ -1622,10 +1622,11 @@ Module mdlMain
             Try
                 Dim ls As New List(Of String)
                 ' Only the top folder is listed; subfolders are handled by the recursion below.
-                ' The three-letter pattern "*.vdx" also matches extensions that start with vdx.
-                ls.AddRange(di.GetFiles("*.vdx", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
-                ls.AddRange(di.GetFiles("*.vsdm", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
-                ls.AddRange(di.GetFiles("*.vsdx", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
+                ' Extensions match in any letter case, as on Windows.
+                Dim fiFiles As FileInfo() = di.GetFiles("*", SearchOption.TopDirectoryOnly)
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
 
                 ' Sorting gives a repeatable load order within each folder.
                 ls.Sort()

@@ -970,10 +970,11 @@ Public Class FileSupport
       ' it before the failure stay in the list, and an unreadable initial folder gives an empty
       ' list.
       Try
-        ' Add files in current directory
-        result.AddRange(Directory.GetFiles(dir, "*.vsdx"))
-        result.AddRange(Directory.GetFiles(dir, "*.vsdm"))
-        result.AddRange(Directory.GetFiles(dir, "*.vdx"))
+        ' Add files in current directory, their extensions in any letter case, as on Windows
+        Dim strDirFiles As String() = Directory.GetFiles(dir)
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)))
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)))
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)))
         ' Add child directories
         Dim d As String
         For Each d In Directory.GetDirectories(dir)

@@ -502,11 +502,11 @@ Public Class DataManager
 
 
         ' Folders are not searched recursively. A folder that cannot be read adds no files and
-        ' raises no message.
+        ' raises no message. The pattern matches in any letter case, as on Windows.
         For Each strChosenFolder In ChosenFolders
             Try
                 Dim objChosenFolderAsDirInfo As New DirectoryInfo(strChosenFolder)
-                For Each objFileInfo In objChosenFolderAsDirInfo.GetFiles(strVDX)
+                For Each objFileInfo In objChosenFolderAsDirInfo.GetFiles().Where(Function(fi) fi.Name.ToLower Like strVDX)
                     If Not colChosenLoadFiles.Contains(objFileInfo.FullName) Then
                         colChosenLoadFiles.Add(objFileInfo.FullName)
                     End If

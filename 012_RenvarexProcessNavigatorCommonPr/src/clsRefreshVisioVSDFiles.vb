@@ -43,10 +43,9 @@ Friend Class clsRefreshVisioVSDFiles
 
 		Try
 
-			' A three-character extension in the search pattern also matches longer extensions
-			' such as ".vsdx", so the Where clause keeps only exact ".vsd" names, ignoring
-			' case.
-			For Each strFullFileName As String In (From fi As IO.FileInfo In objDirectoryInfo.EnumerateFiles("*.vsd", IO.SearchOption.AllDirectories) Where String.Compare(fi.Extension, ".vsd", True) = 0 Select fi.FullName)
+			' Every file is listed and the Where clause keeps only exact ".vsd" names, ignoring
+			' case, as Windows' "*.vsd" pattern finds them.
+			For Each strFullFileName As String In (From fi As IO.FileInfo In objDirectoryInfo.EnumerateFiles("*", IO.SearchOption.AllDirectories) Where String.Compare(fi.Extension, ".vsd", True) = 0 Select fi.FullName)
 
 				Dim strShortFileName As String = FileSupport.GetFileName(strFullFileName)
 				gProcessModel.EventProgress.RaiseDisplayProgressMessage("Found '" & strShortFileName & "'", ProcessNavigatorConstants.MessageStatus.trLow)

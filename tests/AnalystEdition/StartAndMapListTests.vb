@@ -114,6 +114,27 @@ Public Class StartAndMapListTests
     End Sub
 
     <Fact>
+    Public Sub SavingALoadedVsdmMapHasTheWatcherReloadItOnce()
+        ' Generated maps are named *.VSDM.
+        Dim strMap As String = MakeMap(mFolder, "order.VSDM", {"Approve order"}, {"Order"})
+        LoadMaps(mFolder)
+        Dim intReloads As Integer = 0
+        Dim onMessage As HelperEventProgress.ProgressDisplayMessageEventHandler = Sub(s, l) If s = strMap & " has been modified. Reloading from disk." Then intReloads += 1
+        AddHandler gEventProgress.ProgressDisplayMessage, onMessage
+        Try
+            ' The user saves it in Visio.
+            Dim app As New Visio.Application
+            app.Documents.Open(strMap).Save()
+            app.Quit()
+            WaitFor(Function() False, 5)
+        Finally
+            RemoveHandler gEventProgress.ProgressDisplayMessage, onMessage
+        End Try
+        Assert.Equal(1, intReloads)
+        Assert.Empty(mcolProblems)
+    End Sub
+
+    <Fact>
     Public Sub ContextMenuEditsAndPrintsInVisioAndRemovesFromTheListAndRefreshListsAgain()
         Dim strOrder As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"})
         Dim strInvoice As String = MakeMap(mFolder, "invoice.vsdx", {"Send invoice"}, {"Invoice"})
