@@ -772,8 +772,9 @@ Module mdlMain
                 ' extension. Win32Exception is raised when none is registered or the file cannot
                 ' be opened.
                 ps = New System.Diagnostics.ProcessStartInfo(strTemplateName)
-                ' Mono on Linux finds the desktop's opener (xdg-open) but does not run it: it is named here.
-                If Environment.OSVersion.Platform = PlatformID.Unix Then ps = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & strTemplateName & """")
+                ' Mono on Linux finds the desktop's opener (xdg-open) but does not run it: it is named here,
+                ' given the path as this system names it.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then ps = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & strTemplateName.Replace("\"c, "/"c) & """")
                 aProcess.StartInfo = ps
                 aProcess.Start()
             End If

@@ -2516,8 +2516,9 @@ Public Class FileSupport
   Public Shared Sub OpenFileInAssociatedApp(strFile As String, strParameters As String)
 
     Dim processInfo As New ProcessStartInfo(strFile, strParameters)
-    ' Mono on Linux finds the desktop's opener (xdg-open) for shell execute but does not run it: it is named here.
-    If Environment.OSVersion.Platform = PlatformID.Unix Then processInfo = New ProcessStartInfo("xdg-open", """" & strFile & """ " & strParameters)
+    ' Mono on Linux finds the desktop's opener (xdg-open) for shell execute but does not run it: it is named here,
+    ' given the path as this system names it (MONO_IOMAP maps the program's own file calls, not another program's).
+    If Environment.OSVersion.Platform = PlatformID.Unix Then processInfo = New ProcessStartInfo("xdg-open", """" & strFile.Replace("\"c, "/"c) & """ " & strParameters)
     ' With the error dialog off, failures arrive as Win32Exception instead of a system dialog.
     processInfo.ErrorDialog = False
     ' Shell execute is needed for Windows to find the application registered for the file type.
