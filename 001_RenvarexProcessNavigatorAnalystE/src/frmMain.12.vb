@@ -61,7 +61,7 @@ Partial Friend Class frmMain
                 ' in the temp folder and opened with its associated program.
                 FileSupport.DeleteFile(FileSupport.GetTempFolder() + "\listofhtml.xml")
                 gProcessObjects.UpdateListOfHTML(FileSupport.GetTempFolder())
-                System.Diagnostics.Process.Start(FileSupport.GetTempFolder() + "\listofhtml.xml")
+                FileSupport.OpenFileInAssociatedApp(FileSupport.GetTempFolder() + "\listofhtml.xml", "")
             End If
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Unanticipated Exception Previewing Retained HTML", ex)

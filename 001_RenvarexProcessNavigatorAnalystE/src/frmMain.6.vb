@@ -481,9 +481,8 @@ Partial Friend Class frmMain
         End Try
     End Sub
     Public Sub OpenBrowser(ByVal intHTMLView As enumHTMLView, ByVal strStartingAddress As String)
-        ' The address goes straight to Process.Start, which on .NET Framework uses the shell,
-        ' so the default handler for the address opens it.
-        System.Diagnostics.Process.Start(strStartingAddress)
+        ' The address goes to the program registered for it, as the shell opens it.
+        FileSupport.OpenFileInAssociatedApp(strStartingAddress, "")
     End Sub
     Public Sub OpenBrowser(ByVal intHTMLView As enumHTMLView)
         Call OpenBrowser(intHTMLView, "")

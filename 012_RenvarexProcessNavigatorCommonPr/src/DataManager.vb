@@ -904,7 +904,7 @@ Public Class DataManager
         ' back without reopening the file, because the workbook is already set.
         SettingsWrite()
         If Synchronise() And bolWithOpen Then
-            System.Diagnostics.Process.Start(FullPathAndFileName)
+            FileSupport.OpenFileInAssociatedApp(FullPathAndFileName, "")
         End If
 
     End Sub

@@ -106,6 +106,27 @@ Public Class ProcessModelTests
     End Sub
 
     <Fact>
+    Public Sub DataManagerCreateOnAFolderSyncsItsVsdmMapAndHandsTheWorkbookToTheOpener()
+        ' Visio 2013 or later registered, as an install leaves it; generated maps are named *.VSDM.
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        MakeMapFile("order.VSDM", OrderMap)
+        NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
+        OpenerLog.Clear()
+
+        ' Data Manager > Create with the multi-map root chosen and an activity property ticked, as frmMain.DisplayDM runs it.
+        ProcessNavigatorSupport.MultiMapRoot = mFolder
+        Dim objDM As New DataManager(strFile)
+        objDM.ChosenFolders.Add(mFolder)
+        objDM.AddObject("Activity:Owner:String", False)
+        objDM.Create(True)
+
+        Assert.NotNull(New Aspose.Cells.Workbook(strFile).Worksheets("Activity").Cells.FindString("Approve order", Nothing))
+        Assert.Equal({strFile}, OpenerLog.Opened(1))
+        Assert.Empty(mErrors)
+    End Sub
+
+    <Fact>
     Public Sub VisioStartsAndClosesInsideTheProgramWithoutEndingIt()
         Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
 
