@@ -1515,8 +1515,9 @@ Public Class FileSupport
     ' it: C:\x, C:x and C: all qualify.
     If Strings.Mid(strPath, 2, Len(":")) = ":" Then
       blnReturn = True
-    ElseIf IO.Path.DirectorySeparatorChar = "/"c AndAlso strPath.StartsWith("/") Then
-      ' Where there are no drive letters (Mono on Unix) a rooted local path is the drive path.
+    ElseIf IO.Path.DirectorySeparatorChar = "/"c AndAlso Strings.Left(strPath, 1) = "/" Then
+      ' Where there are no drive letters (Mono on Unix) a rooted local path is the drive path;
+      ' Nothing is none, as Mid gives for it above.
       blnReturn = True
     End If
 

@@ -139,4 +139,17 @@ Public Class DrillDownTests
         Assert.NotNull(objActivity.Node)
     End Sub
 
+    <Fact>
+    Public Sub DrillDown_CancelInTheTargetFileDialogLeavesTheMapAsItWas()
+        ' An activity with no drill-down set and no target file: the user is asked for one and cancels.
+        Dim objActivity As Activity = NewActivity("Return order")
+
+        DrillDown(objActivity)
+
+        ' No exception; the drill-down then reports, as written, that no node was made.
+        Assert.Equal("DialogForm: Select the target file for the drill-down", mcolShown.First())
+        Assert.Equal("", objActivity.HyperlinkAddress)
+        Assert.Equal(1, objActivity.ParentMap.Document.Pages.Count)
+    End Sub
+
 End Class
