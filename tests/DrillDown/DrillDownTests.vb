@@ -55,7 +55,8 @@ Public Class DrillDownTests
             keyME.DeleteValue("Stencil File", False)
             keyME.DeleteValue("Template File", False)
         End Using
-        Directory.Delete(mstrFolder, True)
+        ' The folder stays: Mono's file dialog keeps it as its last folder, and from a deleted one a later dialog
+        ' of the run opens on a Desktop folder that is not there.
     End Sub
 
     ''' <summary>A file of the shipped templates and stencils, found in the source tree beside this test.</summary>
