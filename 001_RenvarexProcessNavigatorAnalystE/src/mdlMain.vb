@@ -772,8 +772,9 @@ Module mdlMain
                 ' extension. Win32Exception is raised when none is registered or the file cannot
                 ' be opened.
                 ps = New System.Diagnostics.ProcessStartInfo(strTemplateName)
-                ' Mono on Linux finds the desktop's opener (xdg-open) but does not run it: it is named here.
-                If Environment.OSVersion.Platform = PlatformID.Unix Then ps = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & strTemplateName & """")
+                ' Mono on Linux finds the desktop's opener (xdg-open) but does not run it: it is named here,
+                ' given the path as this system names it.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then ps = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & strTemplateName.Replace("\"c, "/"c) & """")
                 aProcess.StartInfo = ps
                 aProcess.Start()
             End If
@@ -1622,10 +1623,11 @@ Module mdlMain
             Try
                 Dim ls As New List(Of String)
                 ' Only the top folder is listed; subfolders are handled by the recursion below.
-                ' The three-letter pattern "*.vdx" also matches extensions that start with vdx.
-                ls.AddRange(di.GetFiles("*.vdx", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
-                ls.AddRange(di.GetFiles("*.vsdm", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
-                ls.AddRange(di.GetFiles("*.vsdx", SearchOption.TopDirectoryOnly).Select(Function(fi As FileInfo) fi.FullName))
+                ' Extensions match in any letter case, as on Windows.
+                Dim fiFiles As FileInfo() = di.GetFiles("*", SearchOption.TopDirectoryOnly)
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
+                ls.AddRange(fiFiles.Where(Function(fi) fi.Name.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)).Select(Function(fi As FileInfo) fi.FullName))
 
                 ' Sorting gives a repeatable load order within each folder.
                 ls.Sort()

@@ -970,10 +970,11 @@ Public Class FileSupport
       ' it before the failure stay in the list, and an unreadable initial folder gives an empty
       ' list.
       Try
-        ' Add files in current directory
-        result.AddRange(Directory.GetFiles(dir, "*.vsdx"))
-        result.AddRange(Directory.GetFiles(dir, "*.vsdm"))
-        result.AddRange(Directory.GetFiles(dir, "*.vdx"))
+        ' Add files in current directory, their extensions in any letter case, as on Windows
+        Dim strDirFiles As String() = Directory.GetFiles(dir)
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vsdx", StringComparison.OrdinalIgnoreCase)))
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vsdm", StringComparison.OrdinalIgnoreCase)))
+        result.AddRange(strDirFiles.Where(Function(f) f.EndsWith(".vdx", StringComparison.OrdinalIgnoreCase)))
         ' Add child directories
         Dim d As String
         For Each d In Directory.GetDirectories(dir)
@@ -1514,8 +1515,9 @@ Public Class FileSupport
     ' it: C:\x, C:x and C: all qualify.
     If Strings.Mid(strPath, 2, Len(":")) = ":" Then
       blnReturn = True
-    ElseIf IO.Path.DirectorySeparatorChar = "/"c AndAlso strPath.StartsWith("/") Then
-      ' Where there are no drive letters (Mono on Unix) a rooted local path is the drive path.
+    ElseIf IO.Path.DirectorySeparatorChar = "/"c AndAlso Strings.Left(strPath, 1) = "/" Then
+      ' Where there are no drive letters (Mono on Unix) a rooted local path is the drive path;
+      ' Nothing is none, as Mid gives for it above.
       blnReturn = True
     End If
 
@@ -2515,8 +2517,9 @@ Public Class FileSupport
   Public Shared Sub OpenFileInAssociatedApp(strFile As String, strParameters As String)
 
     Dim processInfo As New ProcessStartInfo(strFile, strParameters)
-    ' Mono on Linux finds the desktop's opener (xdg-open) for shell execute but does not run it: it is named here.
-    If Environment.OSVersion.Platform = PlatformID.Unix Then processInfo = New ProcessStartInfo("xdg-open", """" & strFile & """ " & strParameters)
+    ' Mono on Linux finds the desktop's opener (xdg-open) for shell execute but does not run it: it is named here,
+    ' given the path as this system names it (MONO_IOMAP maps the program's own file calls, not another program's).
+    If Environment.OSVersion.Platform = PlatformID.Unix Then processInfo = New ProcessStartInfo("xdg-open", """" & strFile.Replace("\"c, "/"c) & """ " & strParameters)
     ' With the error dialog off, failures arrive as Win32Exception instead of a system dialog.
     processInfo.ErrorDialog = False
     ' Shell execute is needed for Windows to find the application registered for the file type.

@@ -55,7 +55,8 @@ Public Class DrillDownTests
             keyME.DeleteValue("Stencil File", False)
             keyME.DeleteValue("Template File", False)
         End Using
-        Directory.Delete(mstrFolder, True)
+        ' The folder stays: Mono's file dialog keeps it as its last folder, and from a deleted one a later dialog
+        ' of the run opens on a Desktop folder that is not there.
     End Sub
 
     ''' <summary>A file of the shipped templates and stencils, found in the source tree beside this test.</summary>
@@ -152,6 +153,19 @@ Public Class DrillDownTests
 
         Assert.Empty(mcolShown)
         Assert.Equal(objActivity.Node.MapPage.Name, mappVisio.ActivePage.Name)
+    End Sub
+
+    <Fact>
+    Public Sub DrillDown_CancelInTheTargetFileDialogLeavesTheMapAsItWas()
+        ' An activity with no drill-down set and no target file: the user is asked for one and cancels.
+        Dim objActivity As Activity = NewActivity("Return order")
+
+        DrillDown(objActivity)
+
+        ' No exception; the drill-down then reports, as written, that no node was made.
+        Assert.Equal("DialogForm: Select the target file for the drill-down", mcolShown.First())
+        Assert.Equal("", objActivity.HyperlinkAddress)
+        Assert.Equal(1, objActivity.ParentMap.Document.Pages.Count)
     End Sub
 
 End Class

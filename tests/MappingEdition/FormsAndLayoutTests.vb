@@ -335,8 +335,8 @@ Public Class FormsAndLayoutTests
         mobjConnect.OnAction_WebCall(New MappingEditionTests.TestControl("btnWebFAQs"))
 
         Dim strOpened As String() = OpenerLog.Opened(2)
-        Assert.Contains(strOpened, Function(l) l.EndsWith("\Web.htm"))
-        Assert.Contains(strOpened, Function(l) l.EndsWith("\WebSupportFAQs.htm"))
+        Assert.Contains(strOpened, Function(l) l.EndsWith("/Web.htm"))
+        Assert.Contains(strOpened, Function(l) l.EndsWith("/WebSupportFAQs.htm"))
     End Sub
 
     <Fact>
