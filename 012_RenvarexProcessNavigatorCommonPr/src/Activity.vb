@@ -955,7 +955,7 @@ SearchMapForNode:
                 ' link stays inside the map. The sub-address is always set to the node's page
                 ' name.
                 If blnUsingDifferentMap Then
-                    strParentMapFullFilename = .ParentMap(True)
+                    strParentMapFullFilename = .ParentMap.FullPathAndFileName(True)
                     If blnTargetFileIsRelative Then
                         strParentMapFullFilename = FileSupport.GetRelativePath(Me.ParentMap.Path, strParentMapFullFilename)
                     End If

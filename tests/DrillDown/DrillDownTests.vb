@@ -154,4 +154,20 @@ Public Class DrillDownTests
         Assert.Equal(objActivity.Node.MapPage.Name, mappVisio.ActivePage.Name)
     End Sub
 
+    <Fact>
+    Public Sub DrillDown_AgainIntoAnActivityLinkedToItsChildMapFileGoesToTheChildPage()
+        Dim objActivity As Activity = NewActivity("Invoice order")
+        objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, "child.vsdx")
+        DrillDown(objActivity)
+        ' Back in the parent map's window, the activity now linked to its child map file is drilled into from the Drill Down button.
+        mappVisio.Windows.Cast(Of Visio.Window).First(Function(w) w.Document Is objActivity.ParentMap.Document).Activate()
+        mappVisio.ActiveWindow.Select(objActivity.Source, Visio.VisSelectArgs.visSelect)
+
+        mappVisio.QueueMarkerEvent("PNDRILLDOWN")
+
+        Assert.Empty(mcolShown)
+        Assert.Equal(Path.Combine(mstrFolder, "child.vsdx"), mappVisio.ActiveDocument.FullName, ignoreCase:=True)
+        Assert.Equal(objActivity.Node(False).MapPage.Name, mappVisio.ActivePage.Name)
+    End Sub
+
 End Class
