@@ -32,6 +32,8 @@ Public Class ServicesTests
         For Each strFolder As String In {mServiceBus, mAzureFiles, Path.Combine(Path.GetTempPath(), mGuid)}
             If Directory.Exists(strFolder) Then Directory.Delete(strFolder, True)
         Next
+        ' A job sets the user's stencil to its own (none: ""); later runs' Mapping Options check the install's.
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Mapping Edition").DeleteValue("Stencil File", False)
     End Sub
 
     <Fact>
