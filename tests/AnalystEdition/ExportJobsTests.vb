@@ -130,7 +130,7 @@ Public Class ExportJobsTests
         doc.Close()
     End Sub
 
-<Fact>
+    <Fact>
     Public Sub ExportToHtmlTaskThroughVisioWithTheAddInWritesEveryMap()
         For Each strName As String In {"buy", "make", "sell"}
             MakeMap(mFolder, strName & ".vsdx", {strName & " goods"}, {"Goods"})

@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Microsoft.Win32
 Imports Xunit
+Imports Renvarex.DataAccess.VisioFileInterface
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Renvarex.ProcessNavigator.MappingEdition.Wrapper
@@ -447,6 +448,45 @@ Public Class FormsAndLayoutTests
 
         Assert.Equal(1.0, shpFlexilane.Cells("Prop.CountOfSwimlanes").ResultIU)
         Assert.Equal("Sales", shpFlexilane.Shapes(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub FlexilaneDropped_ItsFormOpensWithTheLabelHeightOfTheShapeSizedToThePage()
+        Dim docMap As Visio.Document = NewMap("lanes.vsdx")
+        Dim strLabelHeight As String = Nothing
+        Using prcVisio As Diagnostics.Process = StartVisioProcess(mstrFolder), tmr As Timer = Answer("frmFlexilane", Sub(frm)
+                                                                                                                        strLabelHeight = Ctl(Of Control)(frm, "txtLabelHeight").Text
+                                                                                                                        frm.Close()
+                                                                                                                    End Sub)
+            docMap.Pages(1).Drop(OpenStencil().Masters("Swimlane"), 3, 4)
+            prcVisio.Kill()
+        End Using
+
+        ' Sized to the page in the horizontal layout, its Height is the page's width (8.5 in) less 0.5 in; Controls.Y1 (6 in) is 75% of it.
+        Assert.Equal("25", strLabelHeight)
+    End Sub
+
+    <Fact>
+    Public Sub ChangeOverallApprovalStatus_AnApprovedNodeGetsItsNextVersionWhenVisioOpensTheMap()
+        Dim docMap As Visio.Document = NewMap("approval.vsdx")
+        Dim shpNode As Visio.Shape = docMap.Pages(1).Drop(OpenStencil().Masters("Node"), 4, 4)
+        shpNode.Cells("Prop.Version").FormulaU = "3"
+        shpNode.AddNamedRow(Visio.VisSectionIndices.visSectionProp, "QA", 0)
+        shpNode.Cells("Prop.QA").FormulaU = """Approved"""
+        Dim strNode As String = MappingEditionTests.AddInModel().Maps.Item(docMap.FullName).Nodes.Cast(Of Node)().Single().UniqueID
+        Dim strMap As String = docMap.FullName
+        docMap.Save()
+        docMap.Close()
+
+        ' The queue Change Overall Approval Status (a task of the Analyst Edition) writes into the map.
+        Using objFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(strMap)
+            Dim objQueue As New LoadTimeProcessingInterface(objFile)
+            objQueue.AddChangeOverallApprovalStatus("QA", "Approved", True, False, strNode)
+            objQueue.Save(objFile)
+        End Using
+        docMap = mappVisio.Documents.Open(strMap)
+
+        Assert.Equal(4.0, docMap.Pages(1).Shapes.Cast(Of Visio.Shape).Single(Function(s) s.Name = shpNode.Name).Cells("Prop.Version").ResultIU)
     End Sub
 
 End Class
