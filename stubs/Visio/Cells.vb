@@ -394,6 +394,8 @@ Friend Class CellValue
             Dim dbl As Double
             If Double.TryParse(Text, NumberStyles.Float, CultureInfo.InvariantCulture, dbl) Then Return dbl
             If Double.TryParse(Text, dbl) Then Return dbl
+            ' The texts TRUE and FALSE read as 1 and 0 where a number is asked, as in Visio.
+            If String.Equals(Text, "TRUE", StringComparison.OrdinalIgnoreCase) Then Return 1
             Return 0
         End If
         Select Case unit

@@ -1,8 +1,9 @@
 ' Stands in for Microsoft Visio's ShapeSheet calculation, for the formulas the code writes into cells whose results it
-' reads back (a flexilane sized to its page, a node's overall approval): numbers with units, "text", TRUE/FALSE,
-' + - * / and parentheses, references to a cell of the same shape (Height, Controls.Y1, Prop.QA …) or of its page
-' (ThePage!PageHeight), and the functions MAX, AND, OR, STRSAME and GUARD. A formula with anything else is not
-' calculated here. It is calculated when the cell is read, so it follows the cells it refers to, as in Visio.
+' reads back (a flexilane sized to its page, a node's overall approval, a positional override): numbers with units,
+' "text", TRUE/FALSE, + - * / and parentheses, references to a cell of the same shape (Height, Controls.Y1, Prop.QA …),
+' of its page (ThePage!PageHeight) or of another shape of its page ('Sheet.5'!PinX), and the functions MAX, AND, OR,
+' STRSAME and GUARD. A formula with anything else is not calculated here. It is calculated when the cell is read, so it
+' follows the cells it refers to, as in Visio.
 
 Imports System.Globalization
 Imports System.Text.RegularExpressions
@@ -110,6 +111,19 @@ Friend NotInheritable Class CellFormula
             Dim strText As String = mText.Substring(mPos + 1, intEnd - mPos - 1).Replace("""""", """")
             mPos = intEnd + 1
             Return New CellValue() With {.IsString = True, .Text = strText, .Unit = VisUnitCodes.visUnitsString}
+        End If
+        If c = "'"c Then
+            ' A cell of another shape of the same page, by its name in quotes ('Sheet.5'!PinX).
+            Dim intEnd As Integer = mText.IndexOf("'"c, mPos + 1)
+            If intEnd < 0 OrElse mShape Is Nothing OrElse mShape.mPage Is Nothing Then Throw New NotCalculated()
+            Dim strShape As String = mText.Substring(mPos + 1, intEnd - mPos - 1)
+            mPos = intEnd + 1
+            Expect("!"c)
+            Dim mCell As Match = mNamePattern.Match(mText, mPos)
+            If Not mCell.Success OrElse mCell.Groups(2).Success Then Throw New NotCalculated()
+            mPos += mCell.Length
+            Dim shpOther As Shape = mShape.mPage.Shapes.mList.Find(Function(shp) String.Equals(shp.Name, strShape, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(shp.NameU, strShape, StringComparison.OrdinalIgnoreCase))
+            Return Reference(shpOther, mCell.Groups(1).Value)
         End If
         Dim m As Match = mNumberPattern.Match(mText, mPos)
         If m.Success Then

@@ -147,6 +147,7 @@ Public Class FormsAndLayoutTests
 
         ' 25 mm from the anchor, in inches.
         Assert.Equal("='" & shpAnchor.Name & "'!PinX+0.9842519685", shpMoved.Cells("PinX").Formula)
+        Assert.Equal(shpAnchor.Cells("PinX").Result("") + 0.9842519685, shpMoved.Cells("PinX").Result(""), 6)
     End Sub
 
     ''' <summary>
@@ -433,6 +434,22 @@ Public Class FormsAndLayoutTests
                                                                    End Sub)
 
         Assert.Equal("FALSE", shpDeliverable.Cells("Prop.Internal").ResultStr("").ToUpper())
+    End Sub
+
+    <Fact>
+    Public Sub DeliverableDropped_IsInternalInItsFormAndInTheSavedMap()
+        Dim docMap As Visio.Document = NewMap("internal.vsdx")
+        Dim shpDeliverable As Visio.Shape = DropShape(docMap.Pages(1), "Deliverable", 1)
+        Dim blnInternalShown As Boolean
+
+        ShowProperties(shpDeliverable, "frmDeliverableProperties", Sub(frm)
+                                                                       blnInternalShown = Ctl(Of RadioButton)(frm, "optInternal").Checked
+                                                                       Ctl(Of Button)(frm, "cmdOK").PerformClick()
+                                                                   End Sub)
+        docMap.Save()
+
+        Assert.True(blnInternalShown)
+        Assert.Contains("<InternalStatus>1</InternalStatus>", docMap.SolutionXMLElement("Process Navigator"))
     End Sub
 
     <Fact>
