@@ -122,7 +122,12 @@ Friend NotInheritable Class CellFormula
             Dim mCell As Match = mNamePattern.Match(mText, mPos)
             If Not mCell.Success OrElse mCell.Groups(2).Success Then Throw New NotCalculated()
             mPos += mCell.Length
-            Dim shpOther As Shape = mShape.mPage.Shapes.mList.Find(Function(shp) String.Equals(shp.Name, strShape, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(shp.NameU, strShape, StringComparison.OrdinalIgnoreCase))
+            Dim shpOther As Shape
+            Try
+                shpOther = mShape.mPage.Shapes.Item(strShape)
+            Catch ex As System.Runtime.InteropServices.COMException
+                Throw New NotCalculated()
+            End Try
             Return Reference(shpOther, mCell.Groups(1).Value)
         End If
         Dim m As Match = mNumberPattern.Match(mText, mPos)
