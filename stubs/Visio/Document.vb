@@ -476,7 +476,7 @@ Public Class IVDocuments
 
     ''' <summary>As Visio does on opening a file: its drawing window shows the page the windows part names and
     ''' docks the stencils listed for it. A stencil is looked for by file name beside the file first (a template ships
-    ''' with its stencils), then at the path written.</summary>
+    ''' with its stencils), then at the path written, then in the folders of StencilPaths and below them.</summary>
     Private Sub RestoreWindows(ByVal doc As Document, ByVal fileName As String)
         If doc.mWindowsXml Is Nothing Then Return
         Dim win As Window = mApp.mWindows.mList.Find(Function(w) w.mDocument Is doc AndAlso w.mType = VisWinTypes.visDrawing)
@@ -488,8 +488,10 @@ Public Class IVDocuments
         Dim p As Page = doc.mPages.mList.Find(Function(q) CStr(q.mID) = xDrawing.GetAttribute("Page"))
         If p IsNot Nothing Then win.mPage = p
         For Each xStencil As System.Xml.XmlElement In doc.mWindowsXml.SelectNodes("/v:Windows/v:Window[@WindowType='Stencil'][@ParentWindow='" & xDrawing.GetAttribute("ID") & "']", ns)
-            Dim strPath As String = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileName(xStencil.GetAttribute("Document").Replace("\"c, "/"c)))
+            Dim strName As String = Path.GetFileName(xStencil.GetAttribute("Document").Replace("\"c, "/"c))
+            Dim strPath As String = Path.Combine(Path.GetDirectoryName(fileName), strName)
             If Not File.Exists(strPath) Then strPath = xStencil.GetAttribute("Document")
+            If Not File.Exists(strPath) Then strPath = mApp.StencilPaths.Split(";"c).Where(Function(d) d <> "" AndAlso Directory.Exists(d)).SelectMany(Function(d) Directory.GetFiles(d, strName, SearchOption.AllDirectories)).FirstOrDefault()
             If Not File.Exists(strPath) Then Continue For
             Dim st As Document = OpenEx(strPath, VisOpenSaveArgs.visOpenDocked Or VisOpenSaveArgs.visOpenRO)
             If Not win.mDocked.Contains(st) Then win.mDocked.Add(st)

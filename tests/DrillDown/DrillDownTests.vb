@@ -28,6 +28,11 @@ Public Class DrillDownTests
                 keyME.SetValue(strTip, "False")
             Next
         End Using
+        ' The install's folder and Visio 2013 or later, as start.sh registers them (the add-in adds the install's
+        ' templates and stencils folder to Visio's StencilPaths).
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Renvarex\Process Navigator").SetValue("Installation Folder", AppDomain.CurrentDomain.BaseDirectory)
+        Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
         ' As the options dialog records them: the shipped stencil the node is dropped from and the
         ' template a new map is made from.
         ProcessNavigatorSupport.StencilFileName = Shipped("Renvarex Process Map.vssx")
@@ -111,6 +116,9 @@ Public Class DrillDownTests
     Public Sub DrillDown_ExternalMakesTheChildMapFileWithItsNode()
         ' An activity with no drill-down set drills to an external file; the target is named as the
         ' properties form names it.
+        ' The child map is a copy of the installed template; opened, it docks the stencil installed beside it.
+        Dim strInstalled As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex")
+        ProcessNavigatorSupport.TemplateFileName = Path.Combine(strInstalled, "Renvarex Process Map.vstx")
         Dim objActivity As Activity = NewActivity("Ship order")
         Assert.Equal(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, objActivity.DrillDownBehaviour)
         objActivity.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, "child.vsdx")
@@ -124,6 +132,9 @@ Public Class DrillDownTests
         Assert.True(File.Exists(Path.Combine(mstrFolder, "child.vsdx")))
         Assert.Equal("child.vsdx", objActivity.HyperlinkAddress)
         Assert.Equal(objNode.MapPage.Name, objActivity.HyperlinkSubAddress)
+        Dim strDocked As String() = Nothing
+        mappVisio.Windows.Cast(Of Visio.Window).First(Function(w) w.Document Is objNode.ParentMap.Document).DockedStencils(strDocked)
+        Assert.Equal({Path.Combine(strInstalled, "Renvarex Process Map.vssx")}, strDocked)
     End Sub
 
     <Fact>

@@ -109,6 +109,7 @@ Public Class ProcessModelTests
     Public Sub DataManagerCreateOnAFolderSyncsItsVsdmMapAndHandsTheWorkbookToTheOpener()
         ' Visio 2013 or later registered, as an install leaves it; generated maps are named *.VSDM.
         Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
         MakeMapFile("order.VSDM", OrderMap)
         NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
         Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
