@@ -185,6 +185,8 @@ Public Class E2EGenerator
                 Else
                     If objE2EDiagram IsNot Nothing Then
                         gProcessObjects.E2EDiagrams.EndVisioScope(objE2EDiagram.FullPathAndFileName, False, True, True)
+                    ElseIf gProcessObjects.E2EDiagrams.IsLoaded(FullPathAndFileName) Then
+                        gProcessObjects.E2EDiagrams.EndVisioScope(FullPathAndFileName, False, True, True)
                     End If
                 End If
             End If
