@@ -53,7 +53,7 @@ Public NotInheritable Class FixStencils
                     ' The attribute is a node of the template document, so setting it changes what
                     ' UpdateWindowsSection writes for this file. Each file therefore gets its own
                     ' first foreground page ID.
-                    drawingWindowPageAttribute.Value = CStr([file].GetFirstForegroundPageId())
+                    If drawingWindowPageAttribute IsNot Nothing Then drawingWindowPageAttribute.Value = CStr([file].GetFirstForegroundPageId())
                     [file].UpdateWindowsSection(templateWindowsXmlDocument)
                 End Using
                 gEventProgress.RaiseProgressIncrement(String.Format("Processed '{0}'", fullFileName), ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
@@ -417,14 +417,24 @@ Public NotInheritable Class FixStencils
                     End Using
                 End Using
             Catch ex As DataAccessException 'for the above throw...
+                File.Delete(tempFileName)
                 Throw
             Catch ex As Exception
+                File.Delete(tempFileName)
                 Throw New FileDataAccessException(FileName, ex, FileDataAccessException.Operation.Read)
             End Try
             Try
-                ' File.Move fails if the target exists, so the original is deleted first.
-                File.Delete(FileName)
-                File.Move(tempFileName, FileName)
+                ' File.Move fails if the target exists, so the original is first moved aside and
+                ' only deleted once the new file is in place.
+                Dim backupFileName As String = Path.Combine(Path.GetDirectoryName(FileName), Path.GetRandomFileName())
+                File.Move(FileName, backupFileName)
+                Try
+                    File.Move(tempFileName, FileName)
+                Catch
+                    File.Move(backupFileName, FileName)
+                    Throw
+                End Try
+                File.Delete(backupFileName)
             Catch ex As Exception
                 Throw New SourceTargetFileDataAccessException(tempFileName, FileName, ex, SourceTargetFileDataAccessException.Operation.Move)
             End Try
@@ -454,6 +464,8 @@ Public NotInheritable Class FixStencils
                         ' Closing the subtree reader moves containerReader past this element, so
                         ' the next ReadToFollowing finds the next one.
                         elementReader.Close()
+                    Else
+                        containerReader.Read()
                     End If
                 Loop
                 containerReader.Close()
