@@ -210,11 +210,10 @@ Partial Public Class SimulateAndAggregate
                 Dim datNow As DateTime = Now
                 Dim strPCRFileName As String = ProcessComparisonReportFolder() & "\PCR.docx"
                 Dim strPDFFileName As String = ProcessComparisonReportFolder() & "\PCR.pdf"
-                ' Date and time parts are joined without zero padding; for example, 9:05:07
-                ' becomes "957". Different moments can therefore produce the same name, and the
-                ' names do not sort in time order.
-                Dim strPCRFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.Year & datNow.Month & datNow.Day & " " & datNow.Hour & datNow.Minute & datNow.Second & ".docx"
-                Dim strPDFFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.Year & datNow.Month & datNow.Day & " " & datNow.Hour & datNow.Minute & datNow.Second & ".pdf"
+                ' Date and time parts are zero padded; for example, 9:05:07 becomes "090507",
+                ' so each second gives a distinct name and the names sort in time order.
+                Dim strPCRFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.ToString("yyyyMMdd HHmmss", Globalization.CultureInfo.InvariantCulture) & ".docx"
+                Dim strPDFFileNameWithDate As String = ProcessComparisonReportFolder() & "\PCR " & datNow.ToString("yyyyMMdd HHmmss", Globalization.CultureInfo.InvariantCulture) & ".pdf"
 
                 gEventProgress.RaiseDisplayProgressMessage("Writing Process Comparison Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.trLow)
 
