@@ -29,7 +29,7 @@ Partial Public Class SimulateAndAggregate
                 objProcessObject.E2EPsInWhichToDecommission.Clear()
             Next
             For Each objSimulate In colSimulates
-                For Each objE2EP In colSimulates(0).SimulatedE2EPs.Values
+                For Each objE2EP In objSimulate.SimulatedE2EPs.Values
                     objE2EP.AddedObjectsComparedToAsIs.Clear()
                 Next
             Next
@@ -238,6 +238,7 @@ Partial Public Class SimulateAndAggregate
                                 End If
                             Else
                                 mobjPTRBuilder.Writeln("No corresponding process.")
+                                Exit For
                             End If
                         Next
                     Next
@@ -246,9 +247,9 @@ Partial Public Class SimulateAndAggregate
                 Dim strPTRWord As String = ProcessComparisonReportFolder() & "\PTR.docx"
                 Dim strPTRPDF As String = ProcessComparisonReportFolder() & "\PTR.pdf"
                 ' The archive names append the year, month, day, hour, minute and second of this
-                ' run, each written without zero padding.
-                Dim strPTRWordArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.Year & dtmNow.Month & dtmNow.Day & " " & dtmNow.Hour & dtmNow.Minute & dtmNow.Second & ".docx"
-                Dim strPTRPDFArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.Year & dtmNow.Month & dtmNow.Day & " " & dtmNow.Hour & dtmNow.Minute & dtmNow.Second & ".pdf"
+                ' run, each zero padded, so each second gives a distinct name.
+                Dim strPTRWordArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.ToString("yyyyMMdd HHmmss", Globalization.CultureInfo.InvariantCulture) & ".docx"
+                Dim strPTRPDFArchive As String = ProcessComparisonReportFolder() & "\PTR " & dtmNow.ToString("yyyyMMdd HHmmss", Globalization.CultureInfo.InvariantCulture) & ".pdf"
 
                 gEventProgress.RaiseDisplayProgressMessage("Writing Process Transformation Reports to " & ProcessComparisonReportFolder(), ProcessNavigatorConstants.MessageStatus.trHigh)
                 ' Existing reports are copied aside before they are overwritten below. A failed
