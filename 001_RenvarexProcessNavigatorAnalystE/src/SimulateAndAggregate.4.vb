@@ -240,13 +240,14 @@ Partial Public Class SimulateAndAggregate
                                                 & ") And it may Not therefore be a terminating process.", "Possible Infinite Loop")
                         blnReturn = False
                     End If
-                    If gEventProgress.Cancelled Then blnReturn = False
                 End If
+                If gEventProgress.Cancelled Then blnReturn = False
                 intRun += 1
 
                 ' This closes the path opened by OpenNewPath at the start of the run.
                 mobjE2EP.ClosePath()
             Else
+                blnReturn = False
                 Exit While
             End If
 
