@@ -213,7 +213,7 @@ Partial Public Class SimulateAndAggregate
                                 ' columns, so C[2] reaches back. R is the absolute one-based
                                 ' row of the total. Example: detail column 4 fills summary
                                 ' column 2; a total at zero-based row 6 is read from R7.
-                                objSummaryWorksheet.Cells(lngCounter, lngCounter2 - 2).R1C1Formula = "'Pathway " & lngCounter & " detail'!R" & lngRowNumber + 1 & "C[2]"
+                                objSummaryWorksheet.Cells(lngCounter, lngCounter2 - 2).R1C1Formula = "='Pathway " & lngCounter & " detail'!R" & lngRowNumber + 1 & "C[2]"
                             Next
                             ' Add the summary row
                             Dim intFirstMetricColumn As Integer = lngColCounter + 1
@@ -238,7 +238,7 @@ Partial Public Class SimulateAndAggregate
                                 ' Rewrites the same summary cells as the loop above, now
                                 ' pointing at the total row after its aggregation formula is
                                 ' set.
-                                objSummaryWorksheet.Cells(lngCounter, intCounter3 - 2).R1C1Formula = "'Pathway " & lngCounter & " detail'!R" & lngRowNumber + 1 & "C[2]"
+                                objSummaryWorksheet.Cells(lngCounter, intCounter3 - 2).R1C1Formula = "='Pathway " & lngCounter & " detail'!R" & lngRowNumber + 1 & "C[2]"
                             Next
 
                             ' Set the autofilter
@@ -366,7 +366,7 @@ Partial Public Class SimulateAndAggregate
                 gEventProgress.RaiseUnanticipatedException("Error writing to report file. Simulation will continue to next object.", ex)
             End Try
         End If
-        If objE2EP.ExecutionPaths.Count > 5000 Then
+        If objE2EP.ExecutionPaths.Count >= 5000 Then
             gEventProgress.RaiseAnticipatedExceptionFromString("Pathways exceed 5000 so the Excel detail has not been written.", "Too Many Pathways")
         End If
     End Sub
