@@ -6,6 +6,8 @@ Imports System.IO
 
 Partial Public Class SimulateAndAggregate
 
+  Private mcolSimOnPathElements As New Collections.Generic.List(Of ElementBase)
+
   Private Function LibraryHomePage() As String
 
     Dim strMMRRoot As String
@@ -58,7 +60,7 @@ Partial Public Class SimulateAndAggregate
       If DirectCast(objDecision, ShapeBase).SimIsDecision Then
         dblTotalProbability = 0
         For Each objRelationship As Relationship In objDecision.SimRelationshipsOut
-          dblTotalProbability = dblTotalProbability + objRelationship.SimProbability
+          dblTotalProbability = CDbl(CDec(dblTotalProbability) + CDec(objRelationship.SimProbability))
         Next
         ' Any total other than exactly 1 is reported. Above 1 fails validation. Below 1 is
         ' apportioned. A decision with no outgoing branches sums to 0, and both apportion loops do
@@ -153,9 +155,9 @@ Partial Public Class SimulateAndAggregate
       Dim dblAggregate As Double
       Dim lngObjectCount As Integer
 
-      ' MIN is seeded with 100000, so that is written when no element qualifies, and larger values
-      ' never become the minimum.
-      If objProperty.AggregationMethod.ToUpper = "MIN" Then dblAggregate = 100000 Else dblAggregate = 0
+      ' MIN is seeded with the largest Double, so any qualifying value becomes the minimum, and an
+      ' empty value is written when no element qualifies.
+      If objProperty.AggregationMethod.ToUpper = "MIN" Then dblAggregate = Double.MaxValue Else dblAggregate = 0
       lngObjectCount = 0
 
       For Each objElement As ElementBase In gProcessObjects.AllElements(True, False)
@@ -189,6 +191,12 @@ Partial Public Class SimulateAndAggregate
             ' written instead of a number.
             DirectCast(mobjE2EP, ShapeBase).Properties(objProperty.Name).ValueForce = "#DIV/0!"
           End If
+        Case "MIN"
+          If dblAggregate = Double.MaxValue Then
+            DirectCast(mobjE2EP, ShapeBase).Properties(objProperty.Name).ValueForce = ""
+          Else
+            DirectCast(mobjE2EP, ShapeBase).Properties(objProperty.Name).ValueForce = dblAggregate.ToString
+          End If
         Case Else
           DirectCast(mobjE2EP, ShapeBase).Properties(objProperty.Name).ValueForce = dblAggregate.ToString
       End Select
@@ -216,6 +224,7 @@ Partial Public Class SimulateAndAggregate
     For Each objStartDeliverable As ElementBase In colE2EStartDeliverables
       gEventProgress.RaiseDisplayProgressMessage("Applying Path Rank", ProcessNavigatorConstants.MessageStatus.trLow)
       objStartDeliverable.SimPathRank = 1
+      objStartDeliverable.SimRecursed = True
       SimRecursePaths(objStartDeliverable, objStartDeliverable)
     Next
 
@@ -301,15 +310,17 @@ Partial Public Class SimulateAndAggregate
   ''' <summary>
   ''' Depth-first walk that returns one property's aggregate over the shapes below objRootShape that
   ''' lead to an accepted end point. SimRecursed is never reset here, so a shape reached by a second
-  ''' route returns an empty result (OnPath False) and is counted only once.
+  ''' route returns an empty result carrying the OnPath of its first visit, and is counted only once.
   ''' </summary>
   Private Function SimRecurseAndAggregate(ByVal objRootShape As ElementBase, ByVal objAggregableProperty As PropertiesXMLProperty) As HorizontalRecursionResult
 
     SimRecurseAndAggregate = New HorizontalRecursionResult
     If objRootShape.SimRecursed Then
+      SimRecurseAndAggregate.OnPath = mcolSimOnPathElements.Contains(objRootShape)
       Exit Function
     Else
       objRootShape.SimRecursed = True
+      mcolSimOnPathElements.Remove(objRootShape)
       Dim colOutputs As Collection
       colOutputs = objRootShape.OutputsAll(True)
       Dim colEndPoints As Collections.ObjectModel.Collection(Of ElementBase)
@@ -391,6 +402,7 @@ Partial Public Class SimulateAndAggregate
       Catch ex As Exception
 
       End Try
+      If SimRecurseAndAggregate.OnPath Then mcolSimOnPathElements.Add(objRootShape)
 
     End If
 
