@@ -48,6 +48,10 @@ Partial Public Class SimulateAndAggregate
                 End If
             Next
 
+            If gEventProgress.Cancelled Then
+                Exit Sub
+            End If
+
             'In case there are additional properties to aggregate, process each in turn
             For Each objProperty As PropertiesXMLProperty In mcolAggregateProperties.Values
 
@@ -55,13 +59,13 @@ Partial Public Class SimulateAndAggregate
                 Dim strAggregatedText As String = Nothing
 
                 'Start at the largest value if minimum aggregation is sought so first value aggregated is automatically the minimum found
-                If objProperty.AggregationMethod = "MIN" Then
-                    ' If no shape supplies a number, this starting value is what gets written for
-                    ' MIN. The same holds for MAX below.
+                If objProperty.AggregationMethod.ToUpper = "MIN" Then
+                    ' If no shape supplies a number, this starting value stays and an empty value
+                    ' is written for MIN. The same holds for MAX below.
                     dblAggregatedValue = Double.MaxValue
                 End If
 
-                If objProperty.AggregationMethod = "MAX" Then
+                If objProperty.AggregationMethod.ToUpper = "MAX" Then
                     dblAggregatedValue = Double.MinValue
                 End If
 
@@ -163,6 +167,8 @@ Partial Public Class SimulateAndAggregate
 
                 If objProperty.AggregationMethod.ToUpper = "CONCATENATE" Then
                     objRootNode.Properties(objProperty.Name, True).ValueForce = strAggregatedText
+                ElseIf dblAggregatedValue = Double.MaxValue Or dblAggregatedValue = Double.MinValue Then
+                    objRootNode.Properties(objProperty.Name, True).ValueForce = ""
                 Else
                     objRootNode.Properties(objProperty.Name, True).ValueForce = CStr(dblAggregatedValue)
                 End If
@@ -186,9 +192,6 @@ Partial Public Class SimulateAndAggregate
         'set when the node is aggregated although the labels on the node shape are not always updated. Now we are
         'using the time units stored on the Activity (net create a new node so all nodes in the diagram get handled)
         Try
-
-            objRootNode.Activity.Properties("TimeUnitsEffort", True).ValueForce = "Hours"
-            objRootNode.Activity.Properties("TimeUnitsWaitTime", True).ValueForce = "Hours"
 
             If objRootNode.Activity IsNot Nothing Then
                 objRootNode.Activity.Properties("TimeUnitsEffort", True).ValueForce = "Hours"
