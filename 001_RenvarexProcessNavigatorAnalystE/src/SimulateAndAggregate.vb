@@ -106,11 +106,15 @@ Partial Public Class SimulateAndAggregate
 
     ''' <summary>
     ''' Nothing runs while any map is pending approval. The cancel check and the termination
-    ''' below run on every path, so the rollback session ends however the work finished.
+    ''' below run on every path, so the rollback session ends however the work finished. A
+    ''' failure restores the rollback set, as a cancel does, before the exception goes on.
     ''' </summary>
     Public Sub SimEntryPoint(ByVal bolAggregateOnly As Boolean)
 
         Dim mobjRollback As New clsRollback
+        Dim bolFailed As Boolean = False
+
+        Try
 
         If mapsPendingApproval.Count = 0 Then
 
@@ -140,14 +144,21 @@ Partial Public Class SimulateAndAggregate
 
         End If
 
+        Catch
+            bolFailed = True
+            Throw
+        Finally
         ' Restore comes before CancelCompleted so the user is told the cancel is done only
         ' after the maps are back as they were.
         If gEventProgress.Cancelled Then
             mobjRollback.RestoreRollback()
             gEventProgress.CancelCompleted()
+        ElseIf bolFailed Then
+            mobjRollback.RestoreRollback()
         End If
 
         mobjRollback.TerminateRollbackSession()
+        End Try
 
     End Sub
 
