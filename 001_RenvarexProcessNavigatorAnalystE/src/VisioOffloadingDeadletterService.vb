@@ -46,7 +46,7 @@ Public Class VisioOffloadingDeadletterService
         _closeManualResetEvent = New ManualResetEvent(False)
         _cancellationTokenSource = New CancellationTokenSource()
 
-        _workerTask = Task.Run(Sub() DoWorkAsync(_cancellationTokenSource.Token))
+        _workerTask = Task.Run(Function() DoWorkAsync(_cancellationTokenSource.Token))
 
     End Sub
 
@@ -61,8 +61,8 @@ Public Class VisioOffloadingDeadletterService
                 Tracing.VisioOffloadingDeadletterServiceEventSource.Log.Exception(_workerTask.Exception.ToString())
             End If
 
-            ' The Task.Run lambda is a Sub, so _workerTask finishes once DoWorkAsync reaches its
-            ' first Await. This event is what shows that the queue connections are closed.
+            ' The Task.Run lambda returns the DoWorkAsync task, so a startup failure surfaces from
+            ' Wait. This event is what shows that the queue connections are closed.
             _closeManualResetEvent.WaitOne()
             _closeManualResetEvent.Dispose()
 
@@ -102,11 +102,15 @@ Public Class VisioOffloadingDeadletterService
         ' Each link is closed before its factory. SetResult then releases the Await below, and
         ' after that the reset event is signalled.
         cancellationToken.Register(Async Sub()
-                                       Await receiver.CloseAsync()
-                                       Await factoryReceive.CloseAsync()
-                                       Await sender.CloseAsync()
-                                       Await factorySender.CloseAsync()
-                                       closeCompletionSource.SetResult(True)
+                                       Try
+                                           Await receiver.CloseAsync()
+                                           Await factoryReceive.CloseAsync()
+                                           Await sender.CloseAsync()
+                                           Await factorySender.CloseAsync()
+                                           closeCompletionSource.SetResult(True)
+                                       Catch ex As Exception
+                                           closeCompletionSource.TrySetException(ex)
+                                       End Try
                                    End Sub)
 
         ' Messages are handled one at a time. With AutoComplete off, the handler completes each
