@@ -56,7 +56,7 @@ Public Class VisioOffloadingService
 
         _closeManualResetEvent = New ManualResetEvent(initialState:=False)
         _cancellationTokenSource = New CancellationTokenSource()
-        _workerTask = Task.Run(Sub() DoWorkAsync(_cancellationTokenSource.Token))
+        _workerTask = Task.Run(Function() DoWorkAsync(_cancellationTokenSource.Token))
     End Sub
 
     ''' <summary>
@@ -140,11 +140,15 @@ Public Class VisioOffloadingService
         ' sender. Completing the source lets DoWorkAsync finish.
         cancellationToken.Register(
             Async Sub()
-                Await receiver.CloseAsync()
-                Await receiverFactory.CloseAsync()
-                Await sender.CloseAsync()
-                Await senderFactory.CloseAsync()
-                completionSource.SetResult(True)
+                Try
+                    Await receiver.CloseAsync()
+                    Await receiverFactory.CloseAsync()
+                    Await sender.CloseAsync()
+                    Await senderFactory.CloseAsync()
+                    completionSource.SetResult(True)
+                Catch ex As Exception
+                    completionSource.TrySetException(ex)
+                End Try
             End Sub)
 
         ' AutoComplete is off, so each message must be completed or abandoned at the end of
@@ -179,7 +183,7 @@ Public Class VisioOffloadingService
             Return String.Empty
         End If
 
-        Dim downloadTask = sourceCloudFile.DownloadToFileAsync(pathFilename, FileMode.OpenOrCreate, cancellationToken)
+        Dim downloadTask = sourceCloudFile.DownloadToFileAsync(pathFilename, FileMode.Create, cancellationToken)
 
         Tracing.VisioOffloadingServiceEventSource.Log.DownloadingFile(sourceCloudFilename)
 
@@ -223,6 +227,24 @@ Public Class VisioOffloadingService
         Return String.Equals(fullCandidate, fullBase, StringComparison.OrdinalIgnoreCase) OrElse
             fullCandidate.StartsWith(fullBase & Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase)
     End Function
+
+    ''' <summary>
+    ''' Removes the job's working folder under the temp path. The temp folder itself and any path
+    ''' outside it are left alone.
+    ''' </summary>
+    Private Shared Sub DeleteWorkingDirectory(ByVal guid As String)
+        Try
+            Dim tempRoot As String = Path.GetFullPath(Path.GetTempPath()).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar)
+            Dim jobDirectory As String = Path.GetFullPath(Path.Combine(Path.GetTempPath(), guid)).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar)
+
+            If Not String.Equals(jobDirectory, tempRoot, StringComparison.OrdinalIgnoreCase) AndAlso
+                IsPathWithinFolder(jobDirectory, tempRoot) AndAlso Directory.Exists(jobDirectory) Then
+                Directory.Delete(jobDirectory, True)
+            End If
+        Catch ex As Exception
+            Tracing.VisioOffloadingServiceEventSource.Log.Exception(ex.ToString())
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Returns False only when a VISIO process is still listed 2 seconds after at least one was
@@ -386,6 +408,7 @@ Public Class VisioOffloadingService
                         ' only while it is busy. Equal times end the loop, and the job then fails
                         ' unless the save has already completed.
                         Do
+                            isVisioBusy = False
                             If Not visioProcess.HasExited Then
                                 Dim cpuTimeBefore As TimeSpan = visioProcess.TotalProcessorTime
 
@@ -443,6 +466,8 @@ Public Class VisioOffloadingService
                             result = False
                         ElseIf uploadTask.Status = TaskStatus.RanToCompletion Then
                             Tracing.VisioOffloadingServiceEventSource.Log.UploadedFile(targetCloudFilename)
+                        Else
+                            result = False
                         End If
                     End If
                 End If
@@ -452,16 +477,18 @@ Public Class VisioOffloadingService
             result = False
         End Try
 
-        ' The reply is sent before the message is completed. A failed send is only logged, and the
-        ' message is still completed.
+        ' The reply is sent before the message is completed. A failed send is logged and the
+        ' message is abandoned so it can be delivered again.
         If result Then
             Dim successMessage As New Microsoft.ServiceBus.Messaging.BrokeredMessage()
             successMessage.Properties.Add("guid", guid)
             successMessage.Properties.Add("serverName", serverName)
             successMessage.Properties.Add("status", "success")
 
+            Dim replySent As Boolean = False
             Try
                 Await sender.SendAsync(successMessage)
+                replySent = True
 
                 Tracing.VisioOffloadingServiceEventSource.Log.ResponseSent(successMessage.MessageId, OutputPropertiesToMessageDetails(successMessage.Properties))
             Catch ex As Exception
@@ -471,14 +498,21 @@ Public Class VisioOffloadingService
             ' Visio is ended before the message is released in both branches, so the next job
             ' starts without it.
             Await KillVisio()
-            Await message.CompleteAsync()
-            Tracing.VisioOffloadingServiceEventSource.Log.MessageCompleted(message.MessageId)
+            If replySent Then
+                Await message.CompleteAsync()
+                Tracing.VisioOffloadingServiceEventSource.Log.MessageCompleted(message.MessageId)
+            Else
+                Await message.AbandonAsync()
+                Tracing.VisioOffloadingServiceEventSource.Log.MessageAbandoned(message.MessageId)
+            End If
         Else
             Await KillVisio()
             ' Abandoning releases the lock so the message can be delivered again.
             Await message.AbandonAsync()
             Tracing.VisioOffloadingServiceEventSource.Log.MessageAbandoned(message.MessageId)
         End If
+
+        DeleteWorkingDirectory(guid)
     End Function
 
 End Class
