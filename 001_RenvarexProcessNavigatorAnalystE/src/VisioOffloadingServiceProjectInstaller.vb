@@ -38,6 +38,10 @@ Public Class VisioOffloadingServiceProjectInstaller
         ' This text must match the switch the process checks at start-up, and must differ from
         ' the dead-letter service's switch.
         key3.SetValue("ImagePath", value & " /VISIOOFFLOADINGSERVICE")
+        key3.Close()
+        key2.Close()
+        key1.Close()
+        registry.Close()
     End Sub
 
 End Class
