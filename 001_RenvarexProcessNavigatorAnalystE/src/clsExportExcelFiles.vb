@@ -53,8 +53,10 @@ Public Class clsExportExcelFiles
                             objStream = gProcessObjects.Maps.ExportToExcel(sfdialog.FileName)
                         Catch ex1 As IOException
                             gEventProgress.RaiseAnticipatedExceptionFromString("The target file " & sfdialog.FileName & " cannot be written to. It may be in use by another application.", ex1.Message)
+                            Exit Sub
                         Catch ex2 As UnauthorizedAccessException
                             gEventProgress.RaiseAnticipatedExceptionFromString("The target file " & sfdialog.FileName & " cannot be written to. It may be read-only.", ex2.Message)
+                            Exit Sub
                         End Try
                     End If
                     ' FilterIndex is passed on so the workbook is saved in the chosen format. A
