@@ -355,15 +355,20 @@ Friend Class clsFileUpdate
            End Try
 
 
+           Dim memmapFile As MemoryMappedFile = Nothing
            Try
-               Dim memmapFile As MemoryMappedFile = MemoryMappedFile.CreateOrOpen("trMEActionLog", 10000)
+               memmapFile = MemoryMappedFile.CreateOrOpen("trMEActionLog", 10000)
            Catch ex As Exception
            End Try
 
-           gProcessObjects.Maps.BeginVisioScope(strFileName)
-           ' The second argument is False when queuing failed, which matches the message above
-           ' saying the file will not be saved.
-           gProcessObjects.Maps.EndVisioScope(strFileName, Not blnWarnings, True, True)
+           Try
+               gProcessObjects.Maps.BeginVisioScope(strFileName)
+               ' The second argument is False when queuing failed, which matches the message above
+               ' saying the file will not be saved.
+               gProcessObjects.Maps.EndVisioScope(strFileName, Not blnWarnings, True, True)
+           Finally
+               If memmapFile IsNot Nothing Then memmapFile.Dispose()
+           End Try
 
        End Sub
        Friend Property Status() As trUpdateStatus
@@ -541,6 +546,8 @@ Friend Class clsFileUpdate
            End Try
 
            If Not objMap Is Nothing Then
+             Dim blnFormatted As Boolean = False
+             Try
                If blnUpdateBorderColour = True Then
                    Call UpdateNodeBorderColour(objMap, objBorderColour, blnUpdateAllShapes)
                End If
@@ -555,8 +562,12 @@ Friend Class clsFileUpdate
                    End If
 
                End If
+               blnFormatted = True
+             Finally
                objMap = Nothing
-               gProcessObjects.Maps.EndVisioScope(strFile)
+               ' A failed update is not saved, but its scope is still ended so the map is closed.
+               gProcessObjects.Maps.EndVisioScope(strFile, blnFormatted)
+             End Try
 
            End If
 
