@@ -174,10 +174,11 @@ Public Class clsOpc
 
                                         gEventProgress.RaiseAnticipatedExceptionFromString(StrExceptionMessage, strMessage)
                                         strResult = "Could not save changes to " & objOutMap.FullPathAndFileName
+                                    Finally
+                                        ' The file is released before the next map is opened.
+                                        objOutVisio.Dispose()
+                                        objOutVisio = Nothing
                                     End Try
-                                    ' The file is released before the next map is opened.
-                                    objOutVisio.Dispose()
-                                    objOutVisio = Nothing
                                     gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                                 End Try
                             End If
@@ -296,6 +297,7 @@ Public Class clsOpc
 
                     Dim strResult As String = objOutMap.FullPathAndFileName
                     blnSkipFile = False
+                    strMessage = "Could not save changes to " & strResult
 
                     ' Skip alert if the file has already been reported.
                     If objSolutionUtility.Contains(objOutMap.FullPathAndFileName) Then blnSkipFile = True
@@ -413,12 +415,13 @@ Public Class clsOpc
 
                                         gEventProgress.RaiseAnticipatedExceptionFromString(StrExceptionMessage, strMessage)
                                         strResult = "Could not save changes to " & objOutMap.FullPathAndFileName
+                                    Finally
+                                        ' The processor reference is dropped before the file interface
+                                        ' is disposed.
+                                        objOutProcessor = Nothing
+                                        objOutVisio.Dispose()
+                                        objOutVisio = Nothing
                                     End Try
-                                    ' The processor reference is dropped before the file interface
-                                    ' is disposed.
-                                    objOutProcessor = Nothing
-                                    objOutVisio.Dispose()
-                                    objOutVisio = Nothing
                                     gEventProgress.RaiseProgressIncrement(strResult, ProcessNavigatorConstants.MessageStatus.trMedium, Nothing)
                                 End Try
                             End If
