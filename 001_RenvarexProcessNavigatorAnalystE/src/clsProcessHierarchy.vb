@@ -54,7 +54,7 @@ Public Class clsProcessHierarchy
 
         ' File.Delete does not throw when the file is absent. The old file is removed before the
         ' cancel check, so cancelling here leaves no file at that path.
-        System.IO.File.Delete(strFileName)
+        If System.IO.File.Exists(strFileName) Then System.IO.File.Delete(strFileName)
         If Not Cancelled Then
             ' Create new Process Hierarchy file.
             Try
