@@ -141,7 +141,7 @@ Friend Class clsReportGenerator
         ' quote in their text would end the literal early.
         strScriptContents = strScriptContents & vbTab & vbTab & vbTab & "MsgBox """ & GetResourceString(AssemblyConstants.enumResourceStringID.trIDReportScriptCannotOpenMap1) & """ & strCrLf & strCrLf & """ & GetResourceString(AssemblyConstants.enumResourceStringID.trIDReportScriptCannotOpenMap2) & """ & strCrLf & strCrLf & """ & GetResourceString(AssemblyConstants.enumResourceStringID.trIDReportScriptCannotOpenMap3) & """, trMBCritical, trDialogTitle" & vbCrLf
         strScriptContents = strScriptContents & vbTab & vbTab & "Else" & vbCrLf
-        strScriptContents = strScriptContents & vbTab & vbTab & vbTab & vbTab & "objMap = objApplication.Documents.Open(varMap)" & vbCrLf
+        strScriptContents = strScriptContents & vbTab & vbTab & vbTab & vbTab & "Set objMap = objApplication.Documents.Open(varMap)" & vbCrLf
         strScriptContents = strScriptContents & vbTab & vbTab & vbTab & vbTab & "objMap.FollowHyperlink varMap, varPage" & vbCrLf
         strScriptContents = strScriptContents & vbTab & vbTab & "End If" & vbCrLf
         strScriptContents = strScriptContents & vbTab & "Else" & vbCrLf
@@ -471,8 +471,8 @@ Friend Class clsReportGenerator
     End Function
 
     Private Function EnsureJavascriptFriendlyArgument(ByVal strFileName As String) As String
-        ' Doubles every single quote, so O'Brien.vsd becomes O''Brien.vsd.
-        Return Replace(strFileName, "'", "''", , , vbTextCompare)
+        ' Doubles every double quote, written as &quot;&quot; so the HTML attribute stays intact.
+        Return Replace(strFileName, """", "&quot;&quot;", , , vbTextCompare)
     End Function
 
     Private Function GetOnClickAttribute(ByRef objElement As Object) As String
@@ -483,10 +483,10 @@ Friend Class clsReportGenerator
 
         Dim strOnClickAttribute As String
 
-        ' Produces, for example, OpenMapAndPage 'C:\Maps\a.vsd','Page-1'. The arguments are
-        ' wrapped in single quotes, so any quote inside them is doubled first.
-        strOnClickAttribute = "OpenMapAndPage '" & EnsureJavascriptFriendlyArgument(objElement.ParentMap.FullPathAndFileName) & _
-                              "','" & EnsureJavascriptFriendlyArgument(objElement.mappage.name) & "'"
+        ' Produces, for example, OpenMapAndPage &quot;C:\Maps\a.vsd&quot;, &quot;Page-1&quot;. The arguments are
+        ' wrapped in double quotes, so any double quote inside them is doubled first.
+        strOnClickAttribute = "OpenMapAndPage &quot;" & EnsureJavascriptFriendlyArgument(objElement.ParentMap.FullPathAndFileName) & _
+                              "&quot;, &quot;" & EnsureJavascriptFriendlyArgument(objElement.mappage.name) & "&quot;"
         GetOnClickAttribute = strOnClickAttribute
 
     End Function
