@@ -45,8 +45,11 @@ Public Class clsRollback
                 AddHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
                 ' The handler is attached only around this copy, so the shared event reports just
                 ' this set.
-                FileSupport.CopyPath(ProcessNavigatorSupport.MultiMapRoot(True), FullPath, True)
-                RemoveHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
+                Try
+                    FileSupport.CopyPath(ProcessNavigatorSupport.MultiMapRoot(True), FullPath, True)
+                Finally
+                    RemoveHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
+                End Try
 
                 ' Store the Description
                 strDescription = "Renvarex Rollback set " & mstrPath & " created prior to " & strLabel
@@ -91,8 +94,11 @@ Public Class clsRollback
 
             'Copy back all files in the rollback to the multi-map root.
             AddHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
-            FileSupport.CopyPath(FullPath, ProcessNavigatorSupport.MultiMapRoot(True), True)
-            RemoveHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
+            Try
+                FileSupport.CopyPath(FullPath, ProcessNavigatorSupport.MultiMapRoot(True), True)
+            Finally
+                RemoveHandler FileSupport.CopyPathCopyingFile, AddressOf HandleCopyFileCopyingFileEvent
+            End Try
 
 
             ' Delete the Rollback Description file from the multi-map root 
