@@ -884,8 +884,9 @@ Friend Class clsTaskManager
         If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
             'Turn Process File Changes off
             gEventProgress.RaiseDisplayProgressMessage("Turn off Process File Changes", ProcessNavigatorConstants.MessageStatus.trLow)
-            ' This is turned back on only at the end of the method. An exception thrown
-            ' outside the per-folder Try, for example from LoadDocuments, leaves it off.
+            ' This is turned back on at the end of the method. An exception thrown outside
+            ' the per-folder Try, for example from LoadDocuments, turns it back on and
+            ' restores the root before it propagates.
             gfrmMainMDI.ProcessFileChanges = False
 
             'Select/Uncheck all Maps
@@ -895,6 +896,7 @@ Friend Class clsTaskManager
             gfrmMainMDI.SyncLoadStatusWithCheckStatus()
         End If
 
+        Try
         For Each subDir As IO.DirectoryInfo In subDirList
             'Set MMR to
             gEventProgress.RaiseDisplayProgressMessage("Set MMR to " & subDir.FullName, ProcessNavigatorConstants.MessageStatus.trLow)
@@ -935,6 +937,13 @@ Friend Class clsTaskManager
 
 
         Next
+        Catch
+            ProcessNavigatorSupport.MultiMapRoot(True) = savedMMR
+            If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
+                gfrmMainMDI.ProcessFileChanges = True
+            End If
+            Throw
+        End Try
         'Loop end
 
         'Set MMR back to
