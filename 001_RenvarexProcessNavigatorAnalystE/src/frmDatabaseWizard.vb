@@ -395,6 +395,9 @@ Friend Class frmDatabaseWizard
 														Dim nextStep As enumStep = CurrentStep + 1
 	                                                    SetStep(nextStep)
 	                                                End If
+	                                            Else
+	                                                Dim nextStep As enumStep = CurrentStep + 1
+	                                                SetStep(nextStep)
 	                                            End If
 	                                        End If
 	                                    Catch error_Renamed As System.Exception
