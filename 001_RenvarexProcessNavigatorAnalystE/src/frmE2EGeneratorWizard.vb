@@ -179,6 +179,10 @@ Public Class frmE2EGeneratorWizard
     End Sub
 
     Private Sub chkLBEndDeliverables_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkLBEndDeliverables.SelectedIndexChanged
+        If Me.EndDeliverable Is Nothing Then
+            Me.lblEndDescription.Text = ""
+            Exit Sub
+        End If
         Me.lblEndDescription.Text = "End Map: " & Me.EndDeliverable.ContainingNode.Name & vbNewLine
 
     End Sub
