@@ -32,10 +32,9 @@ Public Class frmExportToProject
                 sFileName = OpenFileDialog1.FileName
                 If sFileName <> "" Then
                     txtSourceFile.Text = sFileName
-                    ' The source entry keeps the full file name, whereas the target entry below
-                    ' keeps only its folder.
+                    ' The source entry, like the target entry below, keeps only the folder.
                     RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", _
-                                                        "Last Export To Project Source Path", txtSourceFile.Text)
+                                                        "Last Export To Project Source Path", FileSupport.GetPath(sFileName))
                 End If
             End If
         Catch ex As Exception
