@@ -235,6 +235,8 @@ Partial Friend Class frmMain
         ' the loop starts with no maps loaded.
         SyncLoadStatusWithCheckStatus()
 
+        Try
+            Try
         'Now, for each sub directory, we set it as the Root and process it so that we capture all the files
         For Each objDirInfo In objDirs
             'Set the root
@@ -253,8 +255,9 @@ Partial Friend Class frmMain
                 gEventProgress.RaiseUnanticipatedException("Unanticipated Exception in As-Is to To-Be Comparison", axc)
             End Try
         Next
-
-        ProcessNavigatorSupport.MultiMapRoot(True) = strOriginalMapRoot
+            Finally
+                ProcessNavigatorSupport.MultiMapRoot(True) = strOriginalMapRoot
+            End Try
         InitialiseMapsList()
         ListViewSelectAndCheckAll(lvwMaps, False)
         SyncLoadStatusWithCheckStatus()
@@ -262,11 +265,14 @@ Partial Friend Class frmMain
         'OK. All the individual results have been captured. Now we produce some form of aggregation.
         objAggregate = New SimulateAndAggregate()
         objAggregate.SimReportPTR(objReports)
+        Catch exc As Exception
+            gEventProgress.RaiseUnanticipatedException("Unanticipated Exception in As-Is to To-Be Comparison", exc)
+        Finally
+            ' File change processing stays off until every folder has been run and aggregated.
+            ProcessFileChanges = True
 
-        ' File change processing stays off until every folder has been run and aggregated.
-        ProcessFileChanges = True
-
-        EnableInteraction(True)
+            EnableInteraction(True)
+        End Try
 
     End Sub
 
@@ -300,14 +306,17 @@ Partial Friend Class frmMain
             ' Setting DisplayProperties changes each map, so file change handling is held off
             ' until all maps are done.
             Me.ProcessFileChanges = False
-            For Each objDoc In gProcessObjects.Maps
-                objDoc.DisplayProperties = strAction
-            Next
-            Me.ProcessFileChanges = True
-            If blnAllWasSelected Then
-                mblnUserTrigger = True
-                ListViewSelectAndCheckAll(lvwMaps, False)
-            End If
+            Try
+                For Each objDoc In gProcessObjects.Maps
+                    objDoc.DisplayProperties = strAction
+                Next
+            Finally
+                Me.ProcessFileChanges = True
+                If blnAllWasSelected Then
+                    mblnUserTrigger = True
+                    ListViewSelectAndCheckAll(lvwMaps, False)
+                End If
+            End Try
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Unanticipated Exception in Display Properties", ex)
         End Try
