@@ -37,7 +37,11 @@ Partial Friend Class frmMain
                 gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIdO15HSelectMapsMsg), ProcessNavigatorConstants.enumMessageType.trMessage)
             Else
                 Dim frmNextLevelWizard As New frmNLWizard
-                frmNextLevelWizard.ShowDialog()
+                Try
+                    frmNextLevelWizard.ShowDialog()
+                Finally
+                    frmNextLevelWizard.Dispose()
+                End Try
                 frmNextLevelWizard = Nothing
             End If
 
@@ -106,6 +110,7 @@ Partial Friend Class frmMain
 
                 ' Open dialog
                 Dim dlgHTMLWizard As New frmHTMLWizard
+                Try
                 dlgHTMLWizard.ShowDialog()
 
                 ' Do Export
@@ -126,6 +131,9 @@ Partial Friend Class frmMain
                 End If
 
                 dlgHTMLWizard.Close()
+                Finally
+                    dlgHTMLWizard.Dispose()
+                End Try
                 dlgHTMLWizard = Nothing
 
             End If
@@ -213,7 +221,11 @@ Partial Friend Class frmMain
             strRoot = ProcessNavigatorSupport.MultiMapRoot(True)
 
             Dim dlgOptions As New frmOptions
-            dlgOptions.ShowDialog(gfrmMainMDI)
+            Try
+                dlgOptions.ShowDialog(gfrmMainMDI)
+            Finally
+                dlgOptions.Dispose()
+            End Try
             dlgOptions = Nothing
 
             If strRoot <> ProcessNavigatorSupport.MultiMapRoot(True) Then
@@ -261,7 +273,11 @@ Partial Friend Class frmMain
 
         Try
             Dim frmAbout As New frmAbout
-            frmAbout.ShowDialog()
+            Try
+                frmAbout.ShowDialog()
+            Finally
+                frmAbout.Dispose()
+            End Try
             frmAbout = Nothing
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("An error occurred with the Help About dialog.", ex)
@@ -485,7 +501,7 @@ Partial Friend Class frmMain
         FileSupport.OpenFileInAssociatedApp(strStartingAddress, "")
     End Sub
     Public Sub OpenBrowser(ByVal intHTMLView As enumHTMLView)
-        Call OpenBrowser(intHTMLView, "")
+        Call OpenBrowser(intHTMLView, StartingAddress)
     End Sub
 
 
@@ -503,7 +519,11 @@ Partial Friend Class frmMain
     Private Sub mnuReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReports.Click, tbarOtherReport.Click
         Try
             Dim x As New frmXSLTransform
-            x.ShowDialog(Me)
+            Try
+                x.ShowDialog(Me)
+            Finally
+                x.Dispose()
+            End Try
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Error applying XSL Transform.", ex)
         End Try
