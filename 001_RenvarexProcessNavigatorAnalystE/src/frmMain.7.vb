@@ -388,7 +388,7 @@ Partial Friend Class frmMain
 						End Try
 					Loop
 				Catch ex As IO.IOException
-
+					gEventProgress.RaiseAnticipatedExceptionFromString("Cannot list the map files in " & strFolder, ex.Message)
 				End Try
 				strFolders = Directory.GetDirectories(strFolder)
 				System.Array.Sort(strFolders)
@@ -414,6 +414,8 @@ Partial Friend Class frmMain
 				gEventProgress.RaiseAnticipatedExceptionFromString("Cannot access " & strFolder, ex.Message & vbNewLine & "Check that the folder still exists.")
 			End Try
 		Catch ex As UnauthorizedAccessException
+			gEventProgress.RaiseAnticipatedExceptionFromString("Cannot access " & strFolder, ex.Message)
+		Catch ex As IOException
 			gEventProgress.RaiseAnticipatedExceptionFromString("Cannot access " & strFolder, ex.Message)
 		Finally
 			ListViewColumnAutoSize(lvwMaps)
