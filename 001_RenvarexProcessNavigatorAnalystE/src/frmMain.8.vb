@@ -439,11 +439,15 @@ Partial Friend Class frmMain
             ' If the root does not exist, the list is left empty.
             If FileSupport.PathExists(ProcessNavigatorSupport.MultiMapRoot(True)) Then
                 lvwMaps.BeginUpdate()
-                imgLoading.Visible = True
-                AddMaps(ProcessNavigatorSupport.MultiMapRoot(True), strExclude, strInclude)
-                lvwMaps.SelectedItems.Clear()
-                imgLoading.Visible = False
-                lvwMaps.EndUpdate()
+                Try
+                    imgLoading.Visible = True
+                    AddMaps(ProcessNavigatorSupport.MultiMapRoot(True), strExclude, strInclude)
+                    lvwMaps.SelectedItems.Clear()
+                Finally
+                    imgLoading.Visible = False
+                    lvwMaps.EndUpdate()
+                    lvwMaps.ListViewItemSorter = objSorter
+                End Try
                 If HasVDXFiles AndAlso CInt(VisioSupport.GetRegisteredVisioVersion()) >= 15 Then
                     gEventProgress.RaiseAnticipatedExceptionFromString("One or more maps need upgrading.", "The multi-map root contains one or more Visio 2003-2010 VDX files that need upgrading to Visio 2013-2016 VSDM files. You can upgrade these files by selecting Multi-Map > Upgrade maps to Visio 2013-2016 VSDM from the menu with Advanced Mode turned on.")
                 End If
