@@ -146,11 +146,9 @@ Partial Friend Class frmOptions
                     End If
                     RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Rollbacks", CType(strSelectedFolder, Object))
 
-                    ' This reads the Enable Process Metrics value already stored, not
-                    ' chkEnableProcessMetrics. That checkbox is written later in this method, so
-                    ' changing it affects whether the metrics paths are saved only from the next
-                    ' save on.
-                    If CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Process Metrics", False)) = True Then
+                    ' This reads chkEnableProcessMetrics, so the metrics paths are saved in the same
+                    ' save that enables process metrics.
+                    If chkEnableProcessMetrics.Checked = True Then
                         strSelectedFolder = txtProcessMetricsTemplates.Text
                         If strSelectedFolder = "" Then
                             strSelectedFolder = ProcessNavigatorSupport.ProcessNavigatorTemplateAndStencilsFolder
@@ -255,7 +253,7 @@ Partial Friend Class frmOptions
             'Feedback
             RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Allow Only 1 Feedback E-mail", CType(chk1FeedbackEmail.Checked, Object))
 
-            ' The value written here is what the check above reads on the next save.
+            ' The value written here matches the checkbox state used by the check above.
             RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Process Metrics", CType(chkEnableProcessMetrics.Checked, Object))
 
             'enable DFL - if unset then exception kills session + there is no opt-in/out form
@@ -511,7 +509,7 @@ Partial Friend Class frmOptions
                             'do nothing
                         End Try
 
-                        If strVisioDataType <> "" Then
+                        If strVisioDataType <> "" AndAlso objNodes.Item(intNodeIndex).Attributes("rowName") IsNot Nothing Then
 
                             ' Codes are compared as exact strings. Any other code, or one with
                             ' spaces or leading zeros, is still added with an empty type name.
@@ -530,8 +528,7 @@ Partial Friend Class frmOptions
 
                             Dim rowIndex As Integer
                             rowIndex = dgDataTypes.Rows.Add()
-                            ' Every row with a data type needs a rowName attribute. Without one
-                            ' this line throws out of the method.
+                            ' Rows without a rowName attribute are skipped by the check above.
                             dgDataTypes.Rows.Item(rowIndex).Cells(0).Value = objNodes.Item(intNodeIndex).Attributes("rowName").Value
                             dgDataTypes.Rows.Item(rowIndex).Cells(1).Value = strVisioDataType
                             dgDataTypes.Rows.Item(rowIndex).Cells(2).Value = strDataType
