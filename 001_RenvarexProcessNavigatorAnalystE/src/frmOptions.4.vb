@@ -138,6 +138,7 @@ Partial Friend Class frmOptions
                     ' The warning shows the rejected path followed by the resource-string
                     ' messages. Its OK/Cancel answer alone decides whether the loop goes on.
                     If MsgBox("'" & tempPath & "'" & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathFolderNotAccessibleMsg) & vbCrLf & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.tridfrmOptionIntranetNoAccessMsg) & vbCrLf & GetResourceString(AssemblyConstants.enumResourceStringID.trIdPathVerifyFolderOrSelectFolderMsg), MsgBoxStyle.OkCancel + MsgBoxStyle.Critical) = MsgBoxResult.Cancel Then
+                        tempPath = tbToTupdate.Text
                         done = True
                     End If
                 Else
