@@ -174,10 +174,15 @@ Public Class frmReplaceShape
         ' FileName was set to "" before the dialog opened, so it is still empty when the user
         ' cancels and nothing is loaded.
         If dlgOpen.FileName <> "" Then
+            Dim doc As New System.Xml.XmlDocument
+            Try
+                doc.Load(dlgOpen.FileName)
+            Catch ex As Exception
+                gEventProgress.ReportEvent("The job list file could not be opened: " & ex.Message, ProcessNavigatorConstants.enumMessageType.trException)
+                Exit Sub
+            End Try
             ' Loading replaces the current list rather than appending to it.
             lvwJobList.Items.Clear()
-            Dim doc As New System.Xml.XmlDocument
-            doc.Load(dlgOpen.FileName)
             ' get the root element
             Dim root As System.Xml.XmlElement = doc.DocumentElement
             ' The path is relative to the root element, so it matches the
