@@ -148,7 +148,7 @@ Public Class frmXSLTransform
 
             If Me.OpenFileDialog2.ShowDialog(Me) = DialogResult.OK Then
                 Me.txtXMLFile.Text = Me.OpenFileDialog2.FileName
-                RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Other Reports Catalogue Path", Me.txtXMLFile.Text)
+                RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Last Other Reports Catalogue Path", FileSupport.GetPath(Me.txtXMLFile.Text))
             End If
 
         Catch ex As Exception
