@@ -500,8 +500,8 @@ Module mdlMain
             ' Keeps the whitespace in text values read from the catalogue, such as page names.
             xdCatalogue.PreserveWhitespace = True
 
-            ' Load errors are reported and rethrown, so the Visio close and rollback steps after
-            ' the outer Try do not run.
+            ' Load errors are reported and rethrown. The outer Catch closes Visio and ends the
+            ' rollback session before the error leaves this method.
             Try
                 xdCatalogue.Load(strCatalogueFile)
             Catch eUAE As UnauthorizedAccessException
@@ -641,6 +641,13 @@ Module mdlMain
 
             Next 'File
 
+        Catch
+            If Not blnVisioWasAlreadyRunning Then gProcessObjects.CloseVisio()
+            If bolWithRollback Then
+                gEventProgress.RaiseProgressEnd("Generate Maps from XML Catalogue failed.", MessageStatus.trMedium, False)
+                objRollback.TerminateRollbackSession()
+            End If
+            Throw
         Finally
             xdCatalogue = Nothing
         End Try
@@ -1640,7 +1647,7 @@ Module mdlMain
                 Next
 
             Catch ex_IO As IOException
-
+                gEventProgress.RaiseAnticipatedExceptionFromString($"Unable to load files in {strFolder}", ex_IO.Message)
             End Try
 
             'now load in folders and recurse
