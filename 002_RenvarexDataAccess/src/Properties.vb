@@ -104,7 +104,9 @@ Public Class Properties
 
 		If regKey IsNot Nothing Then
 			' The default is also returned when the key exists but the named value does not.
-			Return CType(regKey.GetValue(valueName, defaultValue), T)
+			Using regKey
+				Return CType(regKey.GetValue(valueName, defaultValue), T)
+			End Using
 		Else
 			Return defaultValue
 		End If
