@@ -6,6 +6,8 @@ Partial Class frmProgress
         If disposing Then
             If Not (Me.components Is Nothing) Then
                 Me.components.Dispose()
+            End If
+            If Not (callbackTimer Is Nothing) Then
                 callbackTimer.Stop()
                 callbackTimer.Dispose()
             End If
