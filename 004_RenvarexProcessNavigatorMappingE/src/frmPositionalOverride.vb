@@ -166,9 +166,9 @@ Public Class frmPositionalOverride
                 For intCounter = 2 To mSelObj.Count Step 1
                     objApplyOverride = mSelObj.Item(intCounter)
                     If (optXRelative.Checked = True) Then
-                        ' The typed text goes into the formula, not the parsed number. For
+                        ' The parsed number goes into the formula, not the typed text. For
                         ' example, "25" becomes =25 mm and "-10" becomes =-10 mm.
-                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XRelative", True, False).Formula = "=" & txtXPos.Text & " mm"
+                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XRelative", True, False).Formula = "=" & dblXPos.ToString() & " mm"
                         ' The anchor's name is stored as a quoted string, for example ="Sheet.5".
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XAnchor", True, False).Formula = "=""" & strAnchorName & """" '=Name
                         ' Clearing the absolute cell leaves only the relative override on this
@@ -176,7 +176,7 @@ Public Class frmPositionalOverride
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XAbsolute", True, False).Formula = "="
                     End If
                     If (optYRelative.Checked = True) Then
-                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YRelative", True, False).Formula = "=" & txtYPos.Text & " mm"
+                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YRelative", True, False).Formula = "=" & dblYPos.ToString() & " mm"
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YAnchor", True, False).Formula = "=""" & strAnchorName & """" '=Name
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YAbsolute", True, False).Formula = "="
                     End If
@@ -204,13 +204,13 @@ Public Class frmPositionalOverride
                         'Setting an absolute horizontal override
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XRelative", True, False).Formula = "="
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XAnchor", True, False).Formula = "="
-                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XAbsolute", True, False).Formula = "=" & txtXPos.Text & " mm"
+                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "XAbsolute", True, False).Formula = "=" & dblXPos.ToString() & " mm"
                     End If
                     If optYAbsolute.Checked = True Then
                         'Setting an absolute vertical override
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YRelative", True, False).Formula = "="
                         VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YAnchor", True, False).Formula = "="
-                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YAbsolute", True, False).Formula = "=" & txtYPos.Text & " mm"
+                        VisioSupport.GetOrMakeCustomProperty(objApplyOverride, "YAbsolute", True, False).Formula = "=" & dblYPos.ToString() & " mm"
                     End If
                     Call VisioSupport.ApplyPositionalOverride(objApplyOverride)
                 Next
