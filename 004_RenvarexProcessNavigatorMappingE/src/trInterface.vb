@@ -32,6 +32,7 @@ Public Class trInterface
     Public Sub ShowConfigure()
         Dim frmMyForm As New frmConfigure()
         frmMyForm.ShowDialog()
+        frmMyForm.Dispose()
         frmMyForm = Nothing
     End Sub
 
@@ -84,6 +85,7 @@ Public Class trInterface
         frmMyForm.Connector = shpConnector
         ' Closing this dialog moves the connector's end point.
         frmMyForm.ShowDialog()
+        frmMyForm.Dispose()
     End Sub
 
     Public Sub ShowInvalidConnection(ByVal shpConnector As Visio.Shape)
@@ -91,6 +93,7 @@ Public Class trInterface
         frmMyForm.Connector = shpConnector
         ' Choosing Yes deletes the connector from the page.
         frmMyForm.ShowDialog()
+        frmMyForm.Dispose()
         frmMyForm = Nothing
     End Sub
 
@@ -116,6 +119,7 @@ Public Class trInterface
     Public Sub ShowMultipleConnectors(ByVal lngSide As Integer, ByVal shpConnector As Visio.Shape)
         Dim frmMyForm As New frmMultiple(lngSide, shpConnector)
         frmMyForm.ShowDialog()
+        frmMyForm.Dispose()
     End Sub
 
     Public ReadOnly Property CheckRegistrationValue() As Boolean
