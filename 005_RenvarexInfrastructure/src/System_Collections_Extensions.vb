@@ -12,8 +12,11 @@ Public Module System_Collections_Extensions
 		Dim list As System.Collections.Generic.IList(Of T)
 		list = TryCast(enumerable, System.Collections.Generic.IList(Of T))
 		If list IsNot Nothing Then
-			' An IList answers with its own IndexOf.
-			Return list.IndexOf(item)
+			' Without a comparer, an IList answers with its own IndexOf.
+			If comparer Is Nothing Then Return list.IndexOf(item)
+			For i As Integer = 0 To list.Count - 1
+				If comparer.Equals(list(i), item) Then Return i
+			Next i
 		Else
 			comparer = If(comparer, EqualityComparer(Of T).Default)
 			' Other sequences are counted first and then read by position. They are therefore
