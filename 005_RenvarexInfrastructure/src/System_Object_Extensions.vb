@@ -34,8 +34,8 @@ Public Module System_Object_Extensions
             Dim serializer As New DataContractJsonSerializer(graph.GetType())
             serializer.WriteObject(stream, graph)
 
-            ' ObjectFromJsonAs reads with the same ASCII encoding, so the two must stay paired.
-            Return Encoding.ASCII.GetString(stream.ToArray())
+            ' The serializer writes UTF-8, so the bytes are decoded with the same encoding.
+            Return Encoding.UTF8.GetString(stream.ToArray())
         End Using
     End Function
     ''' <summary>
@@ -52,7 +52,7 @@ Public Module System_Object_Extensions
             Dim serializer As New DataContractJsonSerializer(graphArray.GetType)
             serializer.WriteObject(stream, graphArray)
 
-            Return Encoding.ASCII.GetString(stream.ToArray())
+            Return Encoding.UTF8.GetString(stream.ToArray())
         End Using
     End Function
 
