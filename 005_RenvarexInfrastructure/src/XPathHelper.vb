@@ -24,12 +24,21 @@ Public Class XPathHelper
     Public Shared Function NodeToStringComparison(ByVal nodeName As String, ByVal searchTerm As String, Optional ByVal caseSensitive As Boolean = False, Optional ByVal equalityType As EqualityType = EqualityType.Equal) As String
         'If we are making this query case insensitive make sure the search term is all lowercase.
         If Not caseSensitive Then
-            ' Lower-cases the term to match the translate() call on the node side. ToLower
-            ' follows the current culture, while translate() folds only A to Z, so non-ASCII
-            ' letters in the node keep their case.
-            searchTerm = searchTerm.ToLower()
+            ' Lower-cases the term to match the translate() call on the node side. Only A to Z
+            ' is folded, exactly as translate() does, so other letters keep their case on both sides.
+            searchTerm = ToLowerAsciiOnly(searchTerm)
         End If
         Return WrapNodeInTranslateCaseFunction(nodeName, caseSensitive) & IIf(equalityType = EqualityType.Equal, "=", "!=") & WrapInputAsXPathSafeString(searchTerm)
+    End Function
+
+    Private Shared Function ToLowerAsciiOnly(ByVal value As String) As String
+        Dim chars() As Char = value.ToCharArray()
+        For i As Integer = 0 To chars.Length - 1
+            If chars(i) >= "A"c AndAlso chars(i) <= "Z"c Then
+                chars(i) = ChrW(AscW(chars(i)) + 32)
+            End If
+        Next
+        Return New String(chars)
     End Function
 
     ''' <summary>
@@ -80,7 +89,9 @@ Public Class XPathHelper
             End If
         Loop While (beginLastFind > -1)
 
-        If allStringParts.Count > 0 Then
+        If allStringParts.Count = 1 Then
+            Return CStr(allStringParts(0))
+        ElseIf allStringParts.Count > 0 Then
             Return String.Format("concat({0})", String.Join(",", CType(allStringParts.ToArray(GetType(String)), String())))
         Else
             Return String.Format("'{0}'", input)
