@@ -65,7 +65,7 @@ Public Class CommonDialog
     '''     The currently selected filename. </param>
     ''' ---------------------------------------------------------------------------------------
     ''' 
-    Public Function OpenHTMLFile(Optional ByRef strCaption As String = "Select the log File", _
+    Public Function OpenHTMLFile(Optional ByRef strCaption As String = "Select the HTML File", _
                                  Optional ByRef boolFileMustExist As Boolean = False, _
                                  Optional ByRef strCurrentFilename As String = "") As String
 
