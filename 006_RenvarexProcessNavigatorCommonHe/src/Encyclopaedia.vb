@@ -180,7 +180,7 @@ Public Class Encyclopaedia
         Dim objData As Object = mcolStore(intIndexOfOldKey)
 
         mcolStore.Remove(intIndexOfOldKey)
-        mcolStore.Add(objData, strNewKey)
+        mcolStore.Add(objData, UCase(strNewKey))
 
     End Sub
 
