@@ -188,6 +188,8 @@ End Enum
             mintStatusCode = enumStatusCodes.trOK
         Catch objException As System.InvalidCastException
             mintStatusCode = enumStatusCodes.trNotAnInteger
+        Catch objException As System.OverflowException
+            mintStatusCode = enumStatusCodes.trNotAValidReport
         End Try
         If mintStatusCode = enumStatusCodes.trOK Then
             ' Bounds are inclusive: 2000 through 2010 are accepted, while 1999 and 2011 are not.
