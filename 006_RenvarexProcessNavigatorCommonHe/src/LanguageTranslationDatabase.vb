@@ -93,7 +93,7 @@ Public Class LanguageTranslationDatabase
 		Dim sorter As DataSorter = _workbook.DataSorter
 		sorter.Order1 = SortOrder.Ascending
 		sorter.Key1 = 0
-		sorter.HasHeaders = True
+		sorter.HasHeaders = False
 		Dim objCellArea = New CellArea With {
 		.StartRow = 1,
 		.StartColumn = 0,
@@ -142,13 +142,16 @@ Public Class LanguageTranslationDatabase
 		End Try
 
 		'Check row for column with language
-		Dim colIndex As Integer
+		Dim colIndex As Integer = -1
 		' If several header cells match the language, the last one wins.
 		For Each item As Cell In _worksheet.Cells.Rows(0)
 			If item.Value = language Then
 				colIndex = item.Column
 			End If
 		Next
+		If colIndex < 0 Then
+			Return Nothing
+		End If
 
 		Dim objCell As Cell
 		Try
