@@ -419,9 +419,10 @@ Public Class ProcessNavigatorSupport
             strArrPaths = FileSupport.EnsurePathWithTrailingSlash(strMultiMapRoot).Split("\"c)
             ' The path always ends in a backslash, so the split's last element is empty and upper
             ' bound minus 2 is the parent of the last folder. For C:\Maps\Lib\Site the parts are
-            ' C:, Maps, Lib, Site and "", so this returns Lib. With fewer than two folders the
-            ' index is negative, and the exception leaves the result "".
-            strLibraryDesignator = strArrPaths(strArrPaths.GetUpperBound(0) - 2)
+            ' C:, Maps, Lib, Site and "", so this returns Lib. When that parent is the drive or
+            ' the server share itself, the result stays "".
+            Dim intRootIndex As Integer = If(strArrPaths.Length > 2 AndAlso strArrPaths(0) = "" AndAlso strArrPaths(1) = "", 3, 0)
+            If strArrPaths.GetUpperBound(0) - 2 > intRootIndex Then strLibraryDesignator = strArrPaths(strArrPaths.GetUpperBound(0) - 2)
         Catch ex As Exception
             'Do nothing
         End Try
@@ -548,7 +549,7 @@ Public Class ProcessNavigatorSupport
         Set(ByVal Value As String)
             Value = FileSupport.EnsureProperFullPath(Value)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator", "Rollbacks", Value)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Rollbacks", Value)
         End Set
     End Property
 
@@ -931,7 +932,7 @@ Public Class ProcessNavigatorSupport
         (ResourceBaseName, System.Reflection.Assembly.GetExecutingAssembly()).GetString( _
         "str" & intID)
         'Make CRLF and TAB resource constants 
-        strScrap = Replace(Replace(strScrap, "\n", vbCrLf, 1, -1, CompareMethod.Text), "\t", vbTab, 1, -1, CompareMethod.Text)
+        strScrap = Replace(Replace(strScrap, "\n", vbCrLf, 1, -1, CompareMethod.Binary), "\t", vbTab, 1, -1, CompareMethod.Binary)
         Return strScrap
     End Function
 
