@@ -28,6 +28,7 @@ Public Class RegistryInterface
 			End If
 		End If
 		rkeySubKey.SetValue(strValueName, objValue)
+		rkeySubKey.Close()
 	End Sub 'WriteValue(StringObject)
 
 	''' <summary>
@@ -41,6 +42,7 @@ Public Class RegistryInterface
 		If rkey Is Nothing Then
 			Return False
 		Else
+			rkey.Close()
 			Return True
 		End If
 	End Function
@@ -53,7 +55,9 @@ Public Class RegistryInterface
 			Return False 'No Parent key on the system.'
 		Else
 			' GetValue returns Nothing when the value name is missing.
-			If rkey.GetValue(strValueName) Is Nothing Then
+			Dim objValue As Object = rkey.GetValue(strValueName)
+			rkey.Close()
+			If objValue Is Nothing Then
 				Return False '(Default)'
 			Else
 				Return True
@@ -75,7 +79,9 @@ Public Class RegistryInterface
 		End If
 
 		'Return a value in the new subkey which is a setting '
-		Return rkeySubKey.GetValue(strValueName, objDefaultValue)
+		Dim objValue As Object = rkeySubKey.GetValue(strValueName, objDefaultValue)
+		rkeySubKey.Close()
+		Return objValue
 	End Function
 
 End Class
