@@ -331,6 +331,8 @@ Partial Public Class VisioSupport
                     'System.Runtime.InteropServices.COMException: 'Property name already used for another row'.
                     AddCustomProperty = Nothing
                     boolError = True
+                Case Else
+                    Throw
             End Select
         Catch ex As Exception
             boolError = True
@@ -2329,15 +2331,15 @@ ExitWithValue:
                             'Must handle both +ve and -ve values in this calculation
                             dblXSourceUnits = cellSource.Result(Visio.VisUnitCodes.visPageUnits)
                             ' The sign is removed before dividing and put back afterwards, and
-                            ' a zero source value writes 0 rather than dividing by zero.
+                            ' a zero width writes 0 rather than dividing by zero.
                             If dblXSourceUnits < 0 Then
                                 'Make dblXSourceUnits a +ve value
                                 dblXSourceUnits = dblXSourceUnits * -1
-                                dblXValue = CDbl(IIf(dblXSourceUnits = 0, 0, dblWidth / dblXSourceUnits))
+                                dblXValue = CDbl(IIf(dblWidth = 0, 0, dblXSourceUnits / dblWidth))
                                 'Now make the dblXValue a -ve value
                                 dblXValue = dblXValue * -1
                             Else
-                                dblXValue = CDbl(IIf(dblXSourceUnits = 0, 0, dblWidth / dblXSourceUnits))
+                                dblXValue = CDbl(IIf(dblWidth = 0, 0, dblXSourceUnits / dblWidth))
                             End If
                             cellTarget.FormulaForce = "Width*" & dblXValue
                         Case enumCellType.trY
@@ -2349,11 +2351,11 @@ ExitWithValue:
                             If dblYSourceUnits < 0 Then
                                 'Make dblYSourceUnits a +ve value
                                 dblYSourceUnits = dblYSourceUnits * -1
-                                dblYValue = CDbl(IIf(dblYSourceUnits = 0, 0, dblHeight / dblYSourceUnits))
+                                dblYValue = CDbl(IIf(dblHeight = 0, 0, dblYSourceUnits / dblHeight))
                                 'Now make the dblYValue a -ve value
                                 dblYValue = dblYValue * -1
                             Else
-                                dblYValue = CDbl(IIf(dblYSourceUnits = 0, 0, dblHeight / dblYSourceUnits))
+                                dblYValue = CDbl(IIf(dblHeight = 0, 0, dblYSourceUnits / dblHeight))
                             End If
                             cellTarget.FormulaForce = "Height*" & dblYValue
                         Case Else
