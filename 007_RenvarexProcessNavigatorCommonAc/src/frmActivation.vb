@@ -157,8 +157,9 @@ Public Class frmActivation
 
     Private Sub cmdNewActivation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewActivation.Click
 
-        Dim frmNewAct As New frmNewActivation
-        frmNewAct.ShowDialog()
+        Using frmNewAct As New frmNewActivation
+            frmNewAct.ShowDialog()
+        End Using
         ' Runs after the modal dialog closes, so a newly saved code shows without reopening this
         ' form.
         RefreshActivation()
