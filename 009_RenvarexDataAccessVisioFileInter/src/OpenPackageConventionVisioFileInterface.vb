@@ -122,6 +122,7 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
         SolutionXmlElement = CType(solutionXml.SelectSingleNode(String.Format("/{0}:SolutionXML[@{0}:Name='{1}']", NAMESPACE_DEFAULT, SOLUTIONXML_NAME_PROCESSNAVIGATOR), SolutionXmlNamespaceManager), XmlElement)
 
 
+        Try
         If isNewFileFromCopyingTemplate Then
 
             'process page xml
@@ -131,13 +132,13 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
             Dim contentType As String = GetContentType(IO.Path.GetExtension(fileName))
 
             ' A type is applied directly only when the extension is recognised and its type
-            ' differs from the current one. Every other case sets the macro-enabled drawing
-            ' type.
+            ' differs from the current one. An unrecognised extension sets the macro-enabled
+            ' drawing type.
             If Not String.IsNullOrEmpty(contentType) AndAlso Not (pageContentPart.ContentType = contentType) Then
 
                 pageContentPart.ChangeContentType(contentType)
 
-            Else
+            ElseIf String.IsNullOrEmpty(contentType) Then
 
                 pageContentPart.ChangeContentType(GetContentType(EXTENSION_OPEN_PACKAGE_CONVENTION_DOCUMENT_MACRO_ENABLED))
 
@@ -256,6 +257,12 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
         End If
 
         Initialise()
+        Catch
+            ' close the package and rethrow
+            _package.Close()
+            _package = Nothing
+            Throw
+        End Try
 
     End Sub
 
@@ -740,7 +747,7 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
 
         Dim part As PackagePart = GetSolutionXmlPart()
 
-        Dim baseStream As IO.Stream = part.GetStream(FileMode.Open, FileAccess.Read)
+        Using baseStream As IO.Stream = part.GetStream(FileMode.Open, FileAccess.Read)
 
         ' An xml declaration is always needed to create the XmlDocument object that
         ' will persist the solution node to the Package XmlPart which is why it is
@@ -754,13 +761,19 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
         declarationBytes.CopyTo(contentBytes, 0)
 
         ' Read the contents of the base stream
-        baseStream.Read(contentBytes, 0, contentBytes.Length)
+        Dim totalRead As Integer = 0
+        Do While totalRead < contentBytes.Length
+            Dim bytesRead As Integer = baseStream.Read(contentBytes, totalRead, contentBytes.Length - totalRead)
+            If bytesRead = 0 Then Exit Do
+            totalRead += bytesRead
+        Loop
 
         ' The windows-1252 declaration is put in front of the part's bytes, so the loader
         ' decodes them the same way PersistSolutionXML writes them back.
         Dim solutionXmlStreamBytes = declarationBytes.Concat(contentBytes)
 
         Return New MemoryStream(solutionXmlStreamBytes.ToArray)
+        End Using
 
     End Function
 
