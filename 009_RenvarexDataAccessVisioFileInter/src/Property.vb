@@ -35,7 +35,7 @@ Public Structure PageAndShapeUniqueIdReference
 
     Public Function CompareTo(other As PageAndShapeUniqueIdReference) As Integer Implements IComparable(Of PageAndShapeUniqueIdReference).CompareTo
         ' Ordering looks only at the two ids; MasterId takes no part in it.
-        Return String.Join(PageUniqueId, "!", ShapeUniqueId).CompareTo(String.Join(other.PageUniqueId, "!", other.ShapeUniqueId))
+        Return String.Join("!", PageUniqueId, ShapeUniqueId).CompareTo(String.Join("!", other.PageUniqueId, other.ShapeUniqueId))
     End Function
 
 End Structure
