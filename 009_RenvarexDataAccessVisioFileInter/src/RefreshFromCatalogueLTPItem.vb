@@ -1,3 +1,4 @@
+Imports System.Security
 Imports System.Xml
 
 ''' <summary>
@@ -82,9 +83,9 @@ Public NotInheritable Class RefreshFromCatalogueLTPItem
 #Region " Serialization "
 
     Public Overrides Function Serialize(ByVal solutionXmlInterface As SolutionXmlFileInterface) As String
-        ' Only PropertyName and NewValue pass through XmlEncodeString. ShapeName and UniqueId go
-        ' into the markup exactly as held.
-        Return String.Format("<{0}><ShapeName>{1}</ShapeName><UniqueID>{2}</UniqueID><PropertyName>{3}</PropertyName><NewValue>{4}</NewValue></{0}>", XML_TAG_NAME, Me.ShapeName, Me.UniqueId, solutionXmlInterface.XmlEncodeString(Me.PropertyName), solutionXmlInterface.XmlEncodeString(Me.NewValue))
+        ' Only PropertyName and NewValue pass through XmlEncodeString. ShapeName is escaped as plain
+        ' XML text, and UniqueId goes into the markup exactly as held.
+        Return String.Format("<{0}><ShapeName>{1}</ShapeName><UniqueID>{2}</UniqueID><PropertyName>{3}</PropertyName><NewValue>{4}</NewValue></{0}>", XML_TAG_NAME, SecurityElement.Escape(Me.ShapeName), Me.UniqueId, solutionXmlInterface.XmlEncodeString(Me.PropertyName), solutionXmlInterface.XmlEncodeString(Me.NewValue))
     End Function
 
 #End Region
