@@ -152,7 +152,7 @@ Namespace Diagram.Implementations
             ' FileMode.Create truncates an existing file. _fullName changes only after the write
             ' succeeds, so a failed save leaves the old path in place.
             Using file As New IO.FileStream(fullName, IO.FileMode.Create, IO.FileAccess.Write)
-                _document.Save(file, GetSaveFileFormat(_fullName))
+                _document.Save(file, GetSaveFileFormat(fullName))
                 file.Flush()
                 file.Close()
             End Using
