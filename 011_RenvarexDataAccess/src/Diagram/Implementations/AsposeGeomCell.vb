@@ -72,7 +72,7 @@ Namespace Diagram.Implementations
 			' Otherwise the result is Nothing.
 			Dim colIndex As GeometryIndexTuple = Nothing
 			If nameComponents.Count = 1 AndAlso 0 = String.Compare(nameComponents(0), "NoFill", True) Then
-				colIndex = New GeometryIndexTuple(EI.RowIndices.RowUser, EI.CellIndices.CustPropsValue)
+				colIndex = New GeometryIndexTuple(EI.RowIndices.RowComponent, EI.CellIndices.GeomNoFill)
 			End If
 			Return colIndex
 		End Function
