@@ -139,10 +139,12 @@ Namespace Diagram.Implementations
             ' Account for running under a 32-bit environment.
             If moniker Is Nothing Then
                 ' The Wow6432Node path is tried only when the direct subkey is missing.
-                moniker = hive.OpenSubKey(subKey.Replace("SOFTWARE\", "SOFTWARE\Wow6432Node\"))
+                moniker = hive.OpenSubKey(Strings.Replace(subKey, "SOFTWARE\", "SOFTWARE\Wow6432Node\", Compare:=CompareMethod.Text))
             End If
             If moniker IsNot Nothing Then
-                Return CType(moniker.GetValue(valueName, defaultValue), T)
+                Using moniker
+                    Return CType(moniker.GetValue(valueName, defaultValue), T)
+                End Using
             Else
                 Return defaultValue
             End If
