@@ -249,8 +249,8 @@ Namespace Diagram.Implementations
             ' {"Cost", "Label"} gives CustPropsLabel, {"Cost"} gives CustPropsValue, and three
             ' parts give Nothing.
             If nameComponents.Count() = 2 Then
-                ' ToLower makes the match case-insensitive. The first component is never checked.
-                columnName = nameComponents.ElementAtOrDefault(1).ToLower()
+                ' ToLowerInvariant makes the match case-insensitive in any culture. The first component is never checked.
+                columnName = nameComponents.ElementAtOrDefault(1).ToLowerInvariant()
                 Select Case columnName
                     Case "label"
                         Return CellIndices.CustPropsLabel
