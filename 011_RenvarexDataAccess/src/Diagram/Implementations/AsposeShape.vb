@@ -376,7 +376,7 @@ Namespace Diagram.Implementations
             ' A second component is accepted only if, lower-cased, it is one of these cell names.
             ' A lone row name is also accepted.
             Dim validPropComponents = {"label", "prompt", "type", "format", "sortkey", "invisible", "verify", "langid", "calendar"}
-            If (nameComponents.Count() = 1 OrElse validPropComponents.Contains(nameComponents(1).ToLower())) AndAlso _
+            If (nameComponents.Count() = 1 OrElse validPropComponents.Contains(nameComponents(1).ToLowerInvariant())) AndAlso _
                     MasterBackedShapeProps().Any(Function(p) String.Compare(p.NameU, nameComponents(0), True) = 0) Then
                 Return True
             Else
@@ -533,9 +533,9 @@ Namespace Diagram.Implementations
                 End If
             End If
             If rowName.Length = 0 Then
-                ' An empty name is numbered from the Users count in both sections, and the
+                ' An empty name is numbered from the row count of its own section, and the
                 ' generated name is not checked for duplicates.
-                rowName = String.Format("Row_{0}", Me._shape.Users.Count + 1)
+                rowName = String.Format("Row_{0}", If(section = SectionIndices.SectionProp, Me._shape.Props.Count, Me._shape.Users.Count) + 1)
             End If
             If section = SectionIndices.SectionUser Then
                 Dim user As New Aspose.Diagram.User()
