@@ -46,7 +46,7 @@ Namespace Diagram.Implementations
         Try
           ' Only this one COM error code becomes ArgumentOutOfRangeException. Any other COM
           ' failure reaches the caller unchanged.
-          Return New VisioConnect(Me._connects.Item(index))
+          Return New VisioConnect(Me._connects.Item(CShort(index)))
         Catch e As COMException When e.ErrorCode = -2032465751
           Throw New ArgumentOutOfRangeException()
         End Try
