@@ -589,6 +589,7 @@ Public Class Activity
         mblnCalledIDEFMechanisms = False
         mblnCalledInputActivities = False
         mblnCalledOutputActivities = False
+        mblnCalledRSI = False
     End Sub
 
     ''' <summary>
@@ -2470,6 +2471,7 @@ ExitDrillDownSub:
             With Me.Source.Shapes
                 Try
                     shp = .Item(c_mstrMainShapeName)
+                    blnFound = True
                     For intCounter = .Count To 1 Step -1
                         If blnFound Then
                             Exit For
@@ -3272,6 +3274,7 @@ ExitDrillDownSub:
 
         For Each hl As Hyperlink In Me.Hyperlinks
             strAddress = hl.Address
+            strTemp = Nothing
 
             'If the hyperlink has an address then proceed to upgrade it
             '************************************************************
