@@ -95,7 +95,7 @@ Public Class DMManagedObject
                 ' SortedList.Add throws ArgumentException on a duplicate key, so two properties
                 ' marked for deletion must not share a column number.
                 colDeleteColumnsNumbers.Add(objDelete.CurrentColumnNumber, objDelete.CurrentColumnNumber)
-                colDeletelastSyncColumnsNumbers.Add(objDelete.CurrentColumnNumber, objDelete.CurrentColumnNumber)
+                colDeletelastSyncColumnsNumbers.Add(objDelete.LastSyncColumnNumber, objDelete.LastSyncColumnNumber)
             End If
 
         Next
