@@ -149,6 +149,7 @@ Public Class PlanningChartPage
         ' mencDuplicateUniqueIDCheck maps each registered shape GUID to its Visio shape ID.
         If mencDuplicateUniqueIDCheck.Contains(strVisioShapeGUID) Then
             If shpArg.ID <> mencDuplicateUniqueIDCheck(strVisioShapeGUID) Then
+                strVisioShapeGUID = shpArg.UniqueID(Visio.VisUniqueIDArgs.visDeleteGUID)
                 strVisioShapeGUID = shpArg.UniqueID(Visio.VisUniqueIDArgs.visGetOrMakeGUID)
             End If
         End If
