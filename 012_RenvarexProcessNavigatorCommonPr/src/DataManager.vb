@@ -77,9 +77,11 @@ Public Class DataManager
                     Dim bolChanged As Boolean = True
                     Dim objValue As String
                     Dim iColumnNumber As Integer = objManagedProperty.CurrentColumnNumber
+                    Dim iLastSyncColumnNumber As Integer = objManagedProperty.LastSyncColumnNumber
                     If objManagedProperty.Name.ToLower = "text" Then
                         objValue = m_objElement.Name
                         iColumnNumber = Me.AlternateTextColumnNumber
+                        iLastSyncColumnNumber = Me.AlternateTextColumnNumber
                     Else
                         objValue = m_objElement.Properties(objManagedProperty.Name).Value
                     End If
@@ -98,7 +100,7 @@ Public Class DataManager
                             ' The last-sync sheet is read at this instance's own last-sync
                             ' row, which is looked up separately, because the same shape can
                             ' sit on different rows in the two sheets.
-                            If objCurrentWorksheet.Cells(m_iCurrentRow, iColumnNumber).Value = objLastSyncWorksheet.Cells(m_iLastSyncRow, iColumnNumber).Value Then
+                            If objCurrentWorksheet.Cells(m_iCurrentRow, iColumnNumber).Value = objLastSyncWorksheet.Cells(m_iLastSyncRow, iLastSyncColumnNumber).Value Then
                                 bolChangedSinceLastSync = False
                             End If
                         Catch ex As Exception
@@ -501,8 +503,8 @@ Public Class DataManager
         End If
 
 
-        ' Folders are not searched recursively. A folder that cannot be read adds no files and
-        ' raises no message. The pattern matches in any letter case, as on Windows.
+        ' Folders are not searched recursively. A folder that cannot be read is reported and
+        ' stops the load, as an unreadable file does. The pattern matches in any letter case, as on Windows.
         For Each strChosenFolder In ChosenFolders
             Try
                 Dim objChosenFolderAsDirInfo As New DirectoryInfo(strChosenFolder)
@@ -512,6 +514,12 @@ Public Class DataManager
                     End If
                 Next
             Catch ex As Exception
+                ' A map file that the folder tree lists among the folders (a .vsdx beside .vsdm
+                ' maps) is not a folder and adds nothing here.
+                If Not File.Exists(strChosenFolder) Then
+                    gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString($"Cannot synchronise {strChosenFolder}", "Does the folder exist? If so check it can be read during the synchronise.")
+                    Throw
+                End If
             End Try
         Next
 
