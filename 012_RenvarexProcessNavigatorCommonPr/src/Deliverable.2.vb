@@ -30,9 +30,11 @@ Partial Public Class Deliverable
             End If
         End Get
         Set(ByVal Value As String)
-            ' Writes go to the drawing whenever a format shape exists, so the stored field is only
-            ' updated when there is none.
-            If FormatShapeExists Then
+            ' A map loaded from XML keeps the stored field. Otherwise writes go to the drawing
+            ' whenever a format shape exists, and the stored field is only updated when there is none.
+            If ParentMap.SourceType = enumObjMode.trSolutionXML Then
+                mstrFormat = Value
+            ElseIf FormatShapeExists Then
                 FormatShape.Text = Value
             Else
                 mstrFormat = Value
@@ -563,6 +565,7 @@ Partial Public Class Deliverable
             If Source.Type = VisShapeTypes.visTypeGroup Then
                 intShapeCount = Source.Shapes.Count
                 If intShapeCount > 0 Then
+                    blnShapeFound = True
                     Dim intIndex As Integer
                     Try
                         shpInternal = Source.Shapes.Item(c_mstrTextShapeName)
