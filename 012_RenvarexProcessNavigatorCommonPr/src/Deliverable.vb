@@ -152,7 +152,7 @@ Partial Public Class Deliverable
                             blnResult = True
                         End If
                     Case trConnectedStatus.trOutput
-                        If trTargetStatus = trConnectedStatus.trInput Or trTargetStatus = trConnectedStatus.trInput Then
+                        If trTargetStatus = trConnectedStatus.trInput Or trTargetStatus = trConnectedStatus.trOutput Then
                             blnResult = True
                         End If
                     Case trConnectedStatus.trBoth
