@@ -197,6 +197,9 @@ Public MustInherit Class DocumentBase
 
                 If mstrFullPathAndFileName <> String.Empty Then
                     toReturn = mstrFullPathAndFileName
+                ElseIf Document Is Nothing AndAlso _dataAccessDocument Is Nothing Then
+                    '*** No Visio document and no stored path, so there is nothing to read
+                    toReturn = String.Empty
                 Else
                     '*** We haven't retrieved the FullPathAndFileName yet, so
                     '*** Get the full path name from the Visio document
