@@ -271,13 +271,13 @@ Public MustInherit Class DocumentsBase
                                 ' Loads the document in Visio
                                 gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading in Visio : " & strVersion, ProcessNavigatorConstants.MessageStatus.trLow)
 
+                                ' The current alert setting is kept in intFormat so it can be
+                                ' put back once the document has been created or opened.
+                                intFormat = CInt(g_appVisio.alertresponse)
                                 Try
                                     ' 20110523 - #195 When the user declines a save of a Visio document, the ThisDocument_Before_close event is raised.
                                     ' #196:  "System is in read only" is not shown
                                     ' Turns the alert off
-                                    intFormat = CInt(g_appVisio.alertresponse)
-                                    ' The current alert setting is kept in intFormat so it can be
-                                    ' put back once the document has been created or opened.
                                     g_appVisio.alertresponse = 1
 
                                     ' #153: "Missing Filename or Location" popup dialog
@@ -293,8 +293,6 @@ Public MustInherit Class DocumentsBase
                                         docAdd = VisioSupport.OpenDocument(g_appVisio, strFullPathAndFileName)
 
                                     End If
-
-                                    g_appVisio.alertresponse = intFormat
 
                                 Catch COMExcep As System.Runtime.InteropServices.COMException
 
@@ -340,6 +338,8 @@ Public MustInherit Class DocumentsBase
                                 Catch Ex As Exception
 
                                     Throw Ex
+                                Finally
+                                    g_appVisio.alertresponse = intFormat
                                 End Try
 
                             End If
@@ -746,22 +746,24 @@ Public MustInherit Class DocumentsBase
 
                 If mmfActionLogEntry IsNot Nothing Then
 
-                    Dim mmvs As MemoryMappedViewStream = mmfActionLogEntry.CreateViewStream
+                    Using mmvs As MemoryMappedViewStream = mmfActionLogEntry.CreateViewStream
 
-                    If mmvs.Length > 0 Then
+                        If mmvs.Length > 0 Then
 
 
-                        Dim br As New BinaryReader(mmvs)
+                            Using br As New BinaryReader(mmvs)
 
-                        ' ReadString expects a length-prefixed string at the start of the view. A
-                        ' zero length gives an empty string, which is not reported.
-                        Dim strActionLogEntry As String = br.ReadString
+                                ' ReadString expects a length-prefixed string at the start of the view. A
+                                ' zero length gives an empty string, which is not reported.
+                                Dim strActionLogEntry As String = br.ReadString
 
-                        If Not String.IsNullOrEmpty(strActionLogEntry) Then
+                                If Not String.IsNullOrEmpty(strActionLogEntry) Then
 
-                            gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("Action Log Entry Returned by Visio in map " & strFullPathAndFilename, strActionLogEntry)
+                                    gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("Action Log Entry Returned by Visio in map " & strFullPathAndFilename, strActionLogEntry)
+                                End If
+                            End Using
                         End If
-                    End If
+                    End Using
                 End If
             End Using
         Catch ex As Exception
