@@ -971,7 +971,7 @@ Public Class E2EDiagram : Inherits DocumentBase
                 If bolOKToContinue Then DirectCast(shpTarget, Visio.IVShape).Ungroup()
                 For Each shpCurrent In DirectCast(DirectCast(DirectCast(DirectCast(pagTargetPage, Visio.IVPage).Application, Visio.IVApplication).ActiveWindow, Visio.IVWindow).Selection, Visio.IVSelection)
                     Dim objma As Diag.Master = DirectCast(shpCurrent, Visio.IVShape).Master
-                    If DirectCast(objma, Visio.IVMaster).Name.ToUpper.Contains("NODE") Then
+                    If Not objma Is Nothing AndAlso DirectCast(objma, Visio.IVMaster).Name.ToUpper.Contains("NODE") Then
                         shpTarget = shpCurrent
                         Exit For
                     End If
@@ -1096,9 +1096,8 @@ Public Class E2EDiagram : Inherits DocumentBase
         intNumber = objOutputNode.InputNodes.Count
 
         For Each objNode As Node In objOutputNode.InputNodes
-            ' Every input node must already have an E2EShape. Otherwise this throws, and the
-            ' caller's handler skips the remaining connectors of that source.
-            If DirectCast(DirectCast(objNode.E2EShape, Visio.IVShape).Cells("PinY"), Visio.IVCell).ResultIU < DirectCast(DirectCast(objSourceNode.E2EShape, Visio.IVShape).Cells("PinY"), Visio.IVCell).ResultIU Then
+            ' Input nodes without an E2EShape are not compared and do not count as lower.
+            If Not objNode.E2EShape Is Nothing AndAlso DirectCast(DirectCast(objNode.E2EShape, Visio.IVShape).Cells("PinY"), Visio.IVCell).ResultIU < DirectCast(DirectCast(objSourceNode.E2EShape, Visio.IVShape).Cells("PinY"), Visio.IVCell).ResultIU Then
                 intTotal += 1
             End If
         Next objNode
