@@ -86,9 +86,9 @@ Partial Public Class E2ERoutesFinder
     End Get
     End Property
     Private Sub TraverseRoutes(ByVal objStart As VariableConnectionPointsElementBase, ByVal colToHere As Collection(Of ElementBase))
-        ' The flag is never cleared on the way back, so a node reached by a second branch is
-        ' skipped and not walked again. This also stops a loop in the model from recursing
-        ' forever.
+        ' The flag is cleared on the way back, so it only marks nodes on the current path and
+        ' a node reached by a second branch is walked again. This also stops a loop in the
+        ' model from recursing forever.
         If Not objStart.E2ETraversed Then
             colToHere.Add(objStart)
             objStart.E2ETraversed = True
@@ -105,9 +105,10 @@ Partial Public Class E2ERoutesFinder
                 'copy the routing list to the collection
                 mcolE2ERoutes.Add(colRouteCopy)
             End If
-            ' Each node is added only once per pass, so this removes the entry just added and
+            ' Each node is on the current path only once, so this removes the entry just added and
             ' gives the caller back its own path.
             colToHere.Remove(objStart)
+            objStart.E2ETraversed = False
         End If
     End Sub
 
