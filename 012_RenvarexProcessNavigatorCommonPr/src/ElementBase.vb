@@ -1322,7 +1322,7 @@ Partial Public MustInherit Class ElementBase
                     'Send a token up to the parent only if the current object is connected to the parent through a relationship
 
                     For Each objRelationship As Relationship In SimRelationshipsOut()
-                        If CType(objRelationship.TargetConnectedElement.Element, ElementBase).GlobalUniqueID = CType(objTokenReceived.ParentElement, ElementBase).GlobalUniqueID Then
+                        If objRelationship.TargetConnectedElement IsNot Nothing AndAlso objRelationship.TargetConnectedElement.Element IsNot Nothing AndAlso CType(objRelationship.TargetConnectedElement.Element, ElementBase).GlobalUniqueID = CType(objTokenReceived.ParentElement, ElementBase).GlobalUniqueID Then
                             Dim objNewToken As New TokenPass(Me,
                                                               objRelationship,
                                                               objTokenReceived.TokenID,
