@@ -1636,8 +1636,9 @@ Friend Class ExcelExportHelper
 						Case ProcessNavigatorConstants.enumVisioDataTypes.trNumber, ProcessNavigatorConstants.enumVisioDataTypes.trCurrency
 							strDataType = c_mstrDataTypeNumber
 							Try
-								' CDbl and ToString both use the current culture.
-								strValue = CDbl(objProperty.Value).ToString
+								' CDbl uses the current culture; the cell text uses the invariant
+								' culture that the spreadsheet format expects.
+								strValue = CDbl(objProperty.Value).ToString(Globalization.CultureInfo.InvariantCulture)
 							Catch objException As Exception
 								strValue = ""
 							End Try
@@ -1723,13 +1724,12 @@ Friend Class ExcelExportHelper
 								Dim strPropertyName As String = ""
 								Try
 									' A row without rowVisioDataType raises here and is skipped.
-									' rowName is read without a guard, so a row with a type but no
-									' rowName throws out of the constructor.
+									' A row with a type but no rowName is skipped below.
 									strDataType = xmlNodeList(intNode).Attributes("rowVisioDataType").Value
 								Catch objException As Exception
 									' If invalid type, default to String
 								End Try
-								If Not strDataType = "" Then
+								If Not strDataType = "" AndAlso Not xmlNodeList(intNode).Attributes("rowName") Is Nothing Then
 									' The first row for a name wins and later rows with the same
 									' name are ignored. Each entry is stored as {name, type}, and
 									' CreateColumn reads index 1.
