@@ -686,7 +686,7 @@ Public Class ExcelImportHelper
     ' With no registry value the limit reads as 0, so any positive exported count throws. A
     ' count at or below a configured limit only warns that those shapes are not imported. The
     ' count is read from the first Metrics data row only.
-    If mintMetricsNonRenvarexShapesColumn > -1 Then
+    If mintMetricsNonRenvarexShapesColumn > -1 AndAlso mstrMetricsData.GetLength(0) > 0 Then
       intNonRenvarexShapes = CInt(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Excel Max Non Renvarex Shapes", 0))
       intImportedNonRenvarexShapes = CInt(mstrMetricsData(0, mintMetricsNonRenvarexShapesColumn))
       If intImportedNonRenvarexShapes > 0 Then
@@ -772,6 +772,7 @@ Public Class ExcelImportHelper
           ' Collection keys compare case-insensitively, so "a1" and "A1" collide. The row is
           ' reported and processing continues with the next row.
           Try
+            objObject = Nothing
             Dim strReference As String = mstrProcessElementsData(i, mintReferenceColumn).ToString
             Select Case enumShapeType
               Case ProcessNavigatorConstants.ShapeType.trActivity
@@ -1469,7 +1470,9 @@ Public Class ExcelImportHelper
         Dim strShapeName As String
 
         'Find full name of anchor shape
-        strShapeName = GetShapeSourceName(mstrProcessElementsData(intIndex, mintShapeMasterColumn), strAnchor)
+        Dim intAnchorIndex As Integer = GetIndexByValue(mstrProcessElementsData, strAnchor, mintReferenceColumn)
+        If intAnchorIndex = -1 Then intAnchorIndex = intIndex
+        strShapeName = GetShapeSourceName(mstrProcessElementsData(intAnchorIndex, mintShapeMasterColumn), strAnchor)
 
         Dim objProperty As [Property]
 
@@ -1533,7 +1536,7 @@ Public Class ExcelImportHelper
         If Not objElement Is Nothing Then 'existing type, element must have been created
 
           'now check for cell values to work with
-          If strVerticalAnchor IsNot Nothing Then
+          If strVerticalAnchor IsNot Nothing AndAlso GetIndexByValue(mstrProcessElementsData, strVerticalAnchor.Trim(), mintReferenceColumn) > -1 Then
             strVerticalAnchor = strVerticalAnchor.Trim()
             Dim intVAnchorIndex As Integer = GetIndexByValue(mstrProcessElementsData, strVerticalAnchor, mintReferenceColumn)
             Dim strVAnchorShapeName As String = GetShapeSourceName(mstrProcessElementsData(intVAnchorIndex, mintShapeMasterColumn), strVerticalAnchor)
@@ -1548,7 +1551,7 @@ Public Class ExcelImportHelper
             objProperty.Visible = False
           End If
 
-          If strHorizontalAnchor IsNot Nothing Then
+          If strHorizontalAnchor IsNot Nothing AndAlso GetIndexByValue(mstrProcessElementsData, strHorizontalAnchor.Trim(), mintReferenceColumn) > -1 Then
             strHorizontalAnchor = strHorizontalAnchor.Trim()
             Dim intHAnchorIndex As Integer = GetIndexByValue(mstrProcessElementsData, strHorizontalAnchor, mintReferenceColumn)
             Dim strHAnchorShapeName As String = GetShapeSourceName(mstrProcessElementsData(intHAnchorIndex, mintShapeMasterColumn), strHorizontalAnchor)
@@ -2889,7 +2892,9 @@ Public Class ExcelImportHelper
       ' with no crlf and merely worry about problematic names.
       ' As we are concerned with just one object, we don't need to worry about considerations like crlf strings
 
-      If hshIDText.ContainsKey(UCase(mstrFilenamesData(intRowCounterA, mintFilenamesNodeReferenceColumn))) Then
+      If hshIDText.ContainsKey(mstrFilenamesData(intRowCounterA, mintFilenamesNodeReferenceColumn)) Then
+        strNodeA = hshIDText(mstrFilenamesData(intRowCounterA, mintFilenamesNodeReferenceColumn))
+      ElseIf hshIDText.ContainsKey(UCase(mstrFilenamesData(intRowCounterA, mintFilenamesNodeReferenceColumn))) Then
         strNodeA = hshIDText(UCase(mstrFilenamesData(intRowCounterA, mintFilenamesNodeReferenceColumn)))
       End If
 
