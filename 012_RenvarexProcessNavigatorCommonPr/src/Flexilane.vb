@@ -591,7 +591,7 @@ Public Class Flexilane
             blnFound = False
             ' Searches the Action section for the row whose menu formula is the quoted text.
             ' Only the first match is used.
-            Do Until intRowCount > swShape.RowCount(CShort(Visio.VisSectionIndices.visSectionAction)) Or blnFound
+            Do Until intRowCount >= swShape.RowCount(CShort(Visio.VisSectionIndices.visSectionAction)) Or blnFound
                 If swShape.CellsSRC(CShort(Visio.VisSectionIndices.visSectionAction), CShort(intRowCount), CShort(Visio.VisCellIndices.visActionMenu)).Formula = """Re-set Lane Sizes""" Then
                     cellArg = swShape.CellsSRC(CShort(Visio.VisSectionIndices.visSectionAction), CShort(intRowCount), CShort(Visio.VisCellIndices.visActionAction))
                     blnFound = True
