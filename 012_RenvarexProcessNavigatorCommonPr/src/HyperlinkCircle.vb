@@ -121,6 +121,27 @@ Public Class HyperlinkCircle
                 blnStatus = UpgradeHyperlinkCircleTo2_5_1()
             End If
         End If
+
+        If blnStatus Then
+            strNewVersion = New Version(c_mstrHyperlinkCircleVersion2_5_2)
+            If strNewVersion.CompareTo(strOldVersion) > 0 Then
+                blnStatus = UpgradeHyperlinkCircleTo2_5_2()
+            End If
+        End If
+
+        If blnStatus Then
+            strNewVersion = New Version(c_mstrHyperlinkCircleVersion2_6_0)
+            If strNewVersion.CompareTo(strOldVersion) > 0 Then
+                blnStatus = UpgradeHyperlinkCircleTo2_6_0()
+            End If
+        End If
+
+        If blnStatus Then
+            strNewVersion = New Version(c_mstrHyperlinkCircleVersion2_7_0)
+            If strNewVersion.CompareTo(strOldVersion) > 0 Then
+                blnStatus = UpgradeHyperlinkCircleTo2_7_0()
+            End If
+        End If
     End Sub
 
 #End Region
