@@ -556,7 +556,14 @@ Public Class Hyperlink : Implements IHyperlink
                End If
            End Get
            Set(value As String)
-               mstrName = value
+               If Source Is Nothing Then
+
+                   ' is originating from network path when Visio Document is closed
+                   mstrName = value
+               Else
+
+                   mhlinkObj.Name = value
+               End If
            End Set
        End Property
 
