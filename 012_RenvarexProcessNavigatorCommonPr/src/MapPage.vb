@@ -1443,7 +1443,7 @@ Partial Public Class MapPage
         Dim strUniqueID As String = shpObj.UniqueID(CInt(VisUniqueIDArgs.visGetOrMakeGUID))
 
         Select Case VisioSupport.GetShapeType(shpObj)
-            Case "Activity"
+            Case "Activity", "Decision"
                 Try
                     mcolActivities.Remove(strUniqueID)
                 Catch objException As ArgumentException
@@ -1452,7 +1452,7 @@ Partial Public Class MapPage
                     Throw objException
                 End Try
                 mlngElementCount = mlngElementCount - 1
-            Case "Deliverable"
+            Case "Deliverable", "External Deliverable"
                 ' The deliverable's off-page connectors are cleared first, while the deliverable
                 ' can still be looked up by its GUID.
                 mcolDeliverables.Item(strUniqueID).ClearOffPageConnectors()
@@ -1504,7 +1504,7 @@ Partial Public Class MapPage
                 Catch objException As Exception
                     Throw objException
                 End Try
-            Case "OffPageConnector2"
+            Case "OffPageConnector", "OffPageConnector2"
                 DeleteOPC(shpObj)
             Case "HyperlinkCircle"
                 Try
