@@ -358,7 +358,10 @@ Public Class Maps
 
             If gProcessModel.gLastCalcFlag = dtmLastCalcFlag And Not mcolE2ESourceDeliverables Is Nothing Then Return mcolE2ESourceDeliverables
 
-            mcolE2ESourceDeliverables = UnMatchedInputs
+            mcolE2ESourceDeliverables = New Collection
+            For Each objUnMatchedInput As Deliverable In UnMatchedInputs
+                mcolE2ESourceDeliverables.Add(objUnMatchedInput, objUnMatchedInput.GlobalUniqueID)
+            Next
 
             For Each objMapPage As MapPage In Me.MapPages
                 gProcessModel.EventProgress.RaiseDisplayProgressMessage("Finding E2E Triggers in " & FileSupport.GetRelativePathFromMMR(objMapPage.ParentMap.FullPathAndFileName) & ":" & objMapPage.Name, MessageStatus.trMedium)
