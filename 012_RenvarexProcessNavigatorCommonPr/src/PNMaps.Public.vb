@@ -179,9 +179,12 @@ Partial Public Class Maps
             Dim objExcelExportHelper As New ExcelExportHelper
             Dim objStream As New System.IO.MemoryStream
 
-            objExcelExportHelper.PopulateXML(Me)
-            If Not gProcessModel.EventProgress.Cancelled Then objStream = CType(objExcelExportHelper.SaveStream(objStream), System.IO.MemoryStream)
-            objExcelExportHelper.Dispose()
+            Try
+                objExcelExportHelper.PopulateXML(Me)
+                If Not gProcessModel.EventProgress.Cancelled Then objStream = CType(objExcelExportHelper.SaveStream(objStream), System.IO.MemoryStream)
+            Finally
+                objExcelExportHelper.Dispose()
+            End Try
             objExcelExportHelper = Nothing
             Return objStream
         Catch objRenvarexGeneralException As RenvarexGeneralException
