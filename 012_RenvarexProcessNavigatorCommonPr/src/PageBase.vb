@@ -1534,7 +1534,7 @@ Public MustInherit Class PageBase
         Next
 
         If blnInvalidCharacters Then
-            Dim exception As New ApplicationException("The page '" & Me.Name & "' in '" & CStr(Me.Source.Document.FullName) & "' was not exported because its name contained invalid characters. Valid characters are " & " 0-9, A-Z, a-z, dash, and space")
+            Dim exception As New ApplicationException("The page '" & Me.Name & "' in '" & CStr(ParentDocumentBase.DataAccessDocument.FullName) & "' was not exported because its name contained invalid characters. Valid characters are " & " 0-9, A-Z, a-z, dash, and space")
             gProcessModel.EventProgress.RaiseUnanticipatedException(exception.Message, exception)
         End If
 
