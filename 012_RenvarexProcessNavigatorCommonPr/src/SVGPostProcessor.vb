@@ -206,7 +206,7 @@ Public Class SVGPostProcessor
     Dim xDoc As XDocument = XDocument.Load(dataXmlFilename)
     Dim dghlinkextNS As XNamespace = "urn:schemas-microsoft-com:office:visio:dghlinkext"
     Return xDoc.Root.Element("Pages").Elements("Page").Elements("Shapes").Elements("Shape").
-                     Where(Function(s) s.Element("Scratch") IsNot Nothing).
+                     Where(Function(s) s.Element("Scratch") IsNot Nothing AndAlso s.Element("Scratch").Elements("B").Elements("SolutionXML").Elements(dghlinkextNS + "Hyperlinks").Any()).
                      Select(Function(s)
                               Dim mastershapeID As String = s.Attribute("ID").Value
                               Dim vHyperlinks() As HyperlinkData = s.Element("Scratch").Element("B").Element("SolutionXML").
@@ -236,7 +236,11 @@ Public Class SVGPostProcessor
     End If
     ' "_top" opens the link in the full window rather than in a frame.
     SetAttribute(anchorXElement, "target", If(hyperlink.NewWindow, "_blank", "_top"))
-    If hyperlink.NewWindow Then SetAttribute(anchorXElement, _xlinkNS + "show", "new")
+    If hyperlink.NewWindow Then
+      SetAttribute(anchorXElement, _xlinkNS + "show", "new")
+    Else
+      RemoveAttribute(anchorXElement, _xlinkNS + "show")
+    End If
   End Sub
 
   Private Sub RemoveAttribute(element As XElement, attributeName As XName)
