@@ -274,9 +274,9 @@ Public Class UnknownShapePlaceholder
             sngParentWidth = shp.Cells(c_strWidthTagName).Result(VisUnitCodes.visNoCast)
             sngParentHeight = shp.Cells(c_strHeightTagName).Result(VisUnitCodes.visNoCast)
 
-            ' A side is reported only when the shape has a custom properties section somewhere.
+            ' A side is reported only when the shape has a connection points section somewhere.
             ' Without one, every connection point comes back as trNone.
-            If shp.SectionExists(VisSectionIndices.visSectionProp, VisExistsFlags.visExistsAnywhere) Then
+            If shp.SectionExists(VisSectionIndices.visSectionConnectionPts, VisExistsFlags.visExistsAnywhere) Then
                 ' Sides are tested in the order left, top, right, bottom, and the first match
                 ' wins. A corner point such as (0, Height) is reported as left. Each test is an
                 ' exact equality, so a point even slightly off an edge gets trNone.
