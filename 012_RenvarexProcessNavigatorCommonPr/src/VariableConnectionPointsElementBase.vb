@@ -257,6 +257,7 @@ Partial Public MustInherit Class VariableConnectionPointsElementBase
 
         intOutput = 0
         lngConnectionPoints = ConnectionPoints(lngSide)
+        If lngConnectionPoints Is Nothing Then Return intOutput
         For lngIndex = LBound(lngConnectionPoints) To UBound(lngConnectionPoints)
             If IsConnectionUsed(lngConnectionPoints(lngIndex)) Then
                 intOutput += 1
