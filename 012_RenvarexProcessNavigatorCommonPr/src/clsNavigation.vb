@@ -215,6 +215,8 @@ Public Class Hyperlinks
         Dim intNeutralArray() As Integer = Nothing
         Dim intNegativeArray() As Integer = Nothing
         Dim intIndex As Integer
+        Dim strExtraInfoArray(mhlinksSource.Count - 1) As String
+        Dim shtNewWindowArray(mhlinksSource.Count - 1) As Short
 
         For intCount As Integer = 0 To mhlinksSource.Count - 1
             With mhlinksSource(intCount)
@@ -223,6 +225,8 @@ Public Class Hyperlinks
                 ' mhlinksSource are overwritten in place below and would otherwise be read
                 ' back already changed.
                 encTEmpHyperlinkStore.Add(objHlink, CStr(intCount))
+                strExtraInfoArray(intCount) = .ExtraInfo
+                shtNewWindowArray(intCount) = .NewWindow
                 Select Case objHlink.Description.Substring(0, 1)
                     Case "+"
                         Dim intNewIndex As Integer
@@ -266,6 +270,8 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
+                    .ExtraInfo = strExtraInfoArray(intPositiveArray(intCounter))
+                    .NewWindow = shtNewWindowArray(intPositiveArray(intCounter))
                 End With
                 intIndex += 1
             Next
@@ -278,6 +284,8 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
+                    .ExtraInfo = strExtraInfoArray(intNeutralArray(intCounter))
+                    .NewWindow = shtNewWindowArray(intNeutralArray(intCounter))
                 End With
                 intIndex += 1
             Next
@@ -291,6 +299,8 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
+                    .ExtraInfo = strExtraInfoArray(intNegativeArray(intCounter))
+                    .NewWindow = shtNewWindowArray(intNegativeArray(intCounter))
                 End With
                 intIndex += 1
             Next
