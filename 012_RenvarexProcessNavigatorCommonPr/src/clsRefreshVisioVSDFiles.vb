@@ -210,6 +210,10 @@ Friend Class clsRefreshVisioVSDFiles
 							gProcessModel.EventProgress.RaiseUnanticipatedException(ex.Message, ex)
 						Finally
 							If objVisioDocumentToConvert IsNot Nothing Then VisioSupport.CloseDocument(objVisioDocumentToConvert, MsgBoxResult.No)
+							If mobjVisioReportingHandler IsNot Nothing Then
+								mobjVisioReportingHandler.Dispose()
+								mobjVisioReportingHandler = Nothing
+							End If
 						End Try
 
 					Else
