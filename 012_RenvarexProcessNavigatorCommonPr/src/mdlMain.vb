@@ -391,8 +391,8 @@ Friend Module mdlMain
         strResult = oRM.GetString(strID)
 
         'Replace escaped characters with their proper equivalents
-        strResult = Replace(strResult, "\n", vbNewLine, , , CompareMethod.Text)
-        strResult = Replace(strResult, "\t", vbTab, , , CompareMethod.Text)
+        strResult = Replace(strResult, "\n", vbNewLine, , , CompareMethod.Binary)
+        strResult = Replace(strResult, "\t", vbTab, , , CompareMethod.Binary)
 
         Return strResult
 
@@ -744,12 +744,13 @@ Friend Module mdlMain
         ' Puts the "visio:" prefix on every step and on every predicate that starts with an
         ' element. Attribute steps are then put back, so "Shapes/Shape[@ID]" becomes
         ' "visio:Shapes/visio:Shape[@ID]" and "Shape[Name='x']" becomes
-        ' "visio:Shape[visio:Name='x']". Every "/" and "[" is rewritten, even inside quoted
-        ' literals. The caller's namespace manager must define the "visio" prefix.
+        ' "visio:Shape[visio:Name='x']". Every "/", and every "[" before an element name, is
+        ' rewritten, even inside quoted literals. The caller's namespace manager must define
+        ' the "visio" prefix.
         strResult = strResult.Replace("/", "/" & "visio" & ":")
 
         strResult = strResult.Replace("/" & "visio" & ":" & "@", "/@")
-        strResult = strResult.Replace("[", "[" & "visio:")
+        strResult = System.Text.RegularExpressions.Regex.Replace(strResult, "\[(?=[A-Za-z_][\w.-]*(?![\w.-]|\s*\())", "[" & "visio:")
         strResult = strResult.Replace("[" & "visio:" & "@", "[@")
 
         Return strResult
