@@ -205,11 +205,11 @@ Errhand:
     End If
 
     Select Case vaoRegisterGIO(True, 0)
-      Case visGet
+      Case visGet, visRegistered
         vaoGetWithMsgBox = visOK
       Case Else
         If bLetCreate Then
-          userChoice = CType(MsgBox(szMessage, MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, szMsgTitle), MsgBoxResult)
+          userChoice = CType(MsgBox(szMessage, MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, szMsgTitle), MsgBoxResult)
           If Not userChoice = MsgBoxResult.Ok Then
             vaoGetWithMsgBox = visUserDeclined
             Exit Function
