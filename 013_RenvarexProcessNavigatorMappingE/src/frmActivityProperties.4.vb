@@ -32,10 +32,10 @@ Partial Friend Class frmActivityProperties
         '
         'Initialize progress bar
         pbarActivity.Minimum = 0
-        ' The General tab progress is sized at 11 for the fixed steps. Maximum is raised to cover
+        ' The General tab progress is sized at 12 for the fixed steps. Maximum is raised to cover
         ' the deliverable collections once their sizes are known.
         pbarActivity.Value = 0
-        pbarActivity.Maximum = 11
+        pbarActivity.Maximum = 12
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
@@ -49,7 +49,7 @@ Partial Friend Class frmActivityProperties
 
         '
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         '
         'Get the diagram object's attributes
@@ -57,20 +57,20 @@ Partial Friend Class frmActivityProperties
         txtName.Text = g_ActivityObj.Name
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         With mcolProperties
             txtDescription.Text = .Item(c_strPromptLabel_Description, True, True).Value
             'Step the progress bar
-            pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+            pbarActivity.Value = pbarActivity.Value + 1
 
             txtID.Text = .Item(c_strPromptLabel_ID, True, False).Value
             'Step the progress bar
-            pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+            pbarActivity.Value = pbarActivity.Value + 1
 
             txtLevel.Text = .Item(c_strPromptLabel_Level, True, False).Value
             'Step the progress bar
-            pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+            pbarActivity.Value = pbarActivity.Value + 1
         End With
 
         'Reset the change flags, so that we
@@ -83,38 +83,38 @@ Partial Friend Class frmActivityProperties
         bChange_ID = False
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         '
         'Get the deliverables
         m_colDelivs = g_ActivityObj.MapPage.Deliverables
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         'Get the ICMs
         m_colICMs = g_ActivityObj.IDEFInputs
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         'Get the Controls
         m_colControls = g_ActivityObj.IDEFControls
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         'Get the Mechanisms
         m_colMechanisms = g_ActivityObj.IDEFMechanisms
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         'Get the right side inputs
         m_colRightSideInputs = g_ActivityObj.RightSideInputs
 
         'Step the progress bar
-        pbarActivity.Value = CInt(pbarActivity.Value = pbarActivity.Value + 1)
+        pbarActivity.Value = pbarActivity.Value + 1
 
         'Get the outputs
         m_colOutputs = g_ActivityObj.Outputs
@@ -124,7 +124,7 @@ Partial Friend Class frmActivityProperties
 
         'Increase the maximum of the progress bar based on the sizes
         'of the collections
-        pbarActivity.Maximum = 3 + m_colDelivs.Count + m_colICMs.Count + _
+        pbarActivity.Maximum = pbarActivity.Value + m_colDelivs.Count + m_colICMs.Count + _
                                     m_colControls.Count + m_colMechanisms.Count + _
                                     m_colOutputs.Count + m_colRightSideInputs.Count
 
