@@ -280,6 +280,9 @@ Partial Friend Class frmActivityProperties
                 blnFound = False
                 Do Until intCount2 < 0 Or blnFound
                     If CType(listInputs.Items(intCount2), DeliverableListItem).UniqueID = CType(lstIDEFInputs.Items(intCount), DeliverableListItem).UniqueID Then
+                        If mencRightSideInputs.Contains(CType(listInputs.Items(intCount2), DeliverableListItem).UniqueID) Then
+                            mencRightSideInputs.Remove(CType(listInputs.Items(intCount2), DeliverableListItem).UniqueID)
+                        End If
                         listInputs.Items.RemoveAt(intCount2)
                         cmdInDel.Enabled = False
                         blnFound = True
