@@ -153,6 +153,7 @@ Friend Class frmFlexilane
 				Catch ex As System.Exception
 					lngHeight = DefaultLaneHeight
 					mTxtLaneHeight(lngLoop).Text = CStr(lngHeight)
+					blnDisallowLaneHeightEvent = False
 					Throw (ex)
 				End Try
 				
@@ -401,7 +402,7 @@ Friend Class frmFlexilane
 	Private Sub txtLabelHeight_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtLabelHeight.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 		Select Case KeyAscii
-			Case 8, Keys.D0 To Keys.D9, Keys.Decimal
+			Case 8, Keys.D0 To Keys.D9, Asc(".")
 			Case Else
 				KeyAscii = 0
 		End Select
