@@ -54,7 +54,8 @@ Public Class Connect
     Private Function IsActiveWindowDrawingType() As Boolean
 
         'Current window must be a Drawing
-        Return mappVisio.ActiveWindow.Type = visio.VisWinTypes.visDrawing AndAlso _
+        Return Not mappVisio.ActiveWindow Is Nothing AndAlso _
+                    mappVisio.ActiveWindow.Type = visio.VisWinTypes.visDrawing AndAlso _
                     mappVisio.ActiveWindow.SubType = 128
 
     End Function
@@ -520,7 +521,9 @@ Public Class Connect
 
         'Respond to application windows changed event
 
-        UpdateRibbon()
+        If Not mribbon Is Nothing Then
+            UpdateRibbon()
+        End If
 
     End Sub
 
