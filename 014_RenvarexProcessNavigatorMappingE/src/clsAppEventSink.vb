@@ -430,7 +430,7 @@ Partial Public Class clsAppEventSink
 
         ' Application.Version is text such as "16.0", giving 16 here. Int(16) then selects the
         ' 16.0 security key.
-        Dim sngDocVersion As Single = CSng(docObj.Application.Version)
+        Dim sngDocVersion As Single = Single.Parse(docObj.Application.Version, System.Globalization.CultureInfo.InvariantCulture)
         Dim strSecuritySetting As String = Nothing
         Dim strMsg As String
         Dim strAddendum As String = Nothing
@@ -484,8 +484,9 @@ Partial Public Class clsAppEventSink
     End Function
 
     ''' <summary>
-    ''' Undoes HookDocument. The lock file is deleted for every Process Navigator document,
-    ''' including types that never got one. Model entries are removed only when they are loaded.
+    ''' Undoes HookDocument. The lock file is deleted only for documents this instance hooked,
+    ''' which the model holds under their current name, also after Save As. Model entries are
+    ''' removed only when they are loaded.
     ''' The sink's Delete runs before the sink leaves the collection.
     ''' </summary>
     Private Sub UnHookDocument(ByVal docObj As Microsoft.Office.Interop.Visio.Document)
@@ -499,7 +500,9 @@ Partial Public Class clsAppEventSink
         If VisioSupport.IsProcessNavigatorDoc(docObj) Then
 
             'Remove any lock file for Process Navigator
-            FileSupport.DeleteLockFile(docObj.FullName)
+            If gProcessModel.Maps.IsLoaded(strDocFullName) OrElse gProcessModel.ProcessHierarchies.IsLoaded(strDocFullName) OrElse gProcessModel.PlanningCharts.IsLoaded(strDocFullName) Then
+                FileSupport.DeleteLockFile(docObj.FullName)
+            End If
 
             'First find out what type of doc it is
             Select Case gProcessModel.GetPNDocumentType(docObj)
