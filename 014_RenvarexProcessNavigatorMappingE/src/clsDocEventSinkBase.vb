@@ -217,7 +217,7 @@ Partial Public MustInherit Class clsDocEventSinkBase
 			' returns True. Any extension not listed returns False and the save-as handler is
 			' skipped.
 			Select Case UCase(pnHelper.FileSupport.GetExtension(strFile))
-				Case "VSD", "VDX", "VSS", "VSX", "VTX", "VSDX", "VSTM", "VSSX", "VSSM", "VSTX"
+				Case "VSD", "VDX", "VSS", "VSX", "VTX", "VSDX", "VSTM", "VSSX", "VSSM", "VSTX", "VSDM", "VST"
 					Return True
 
 				Case Else
