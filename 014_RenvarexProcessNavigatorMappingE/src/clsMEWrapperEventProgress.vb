@@ -191,6 +191,7 @@ Friend Class clsMEWrapperEventProgress
     Friend Sub Dispose() Implements IDisposable.Dispose
         Dim objDocEventProgress As clsDocEventProgress
 
+        mobjProcessObjectsEventProgress = Nothing
         For Each objDocEventProgress In mcolDocEventProgress
             objDocEventProgress.Dispose()
         Next
