@@ -199,9 +199,8 @@ Public Class clsMapEventSink
                             If mintHidePopups > 0 Then
                                 mintHidePopups = mintHidePopups - 1
                             Else
-                                mintHidePopups = 0
+                                objMapPage.DisabledWindowsCount -= 1
                             End If
-                            objMapPage.DisabledWindowsCount -= 1
                         End If
                     Else
                         ' The audit entry is written before the type switch. Shapes deleted
@@ -929,6 +928,7 @@ Public Class clsMapEventSink
                     ' yields the pairs (A,A), (A,B), (B,A) and (B,B). ProcessConnections drops
                     ' the self-pairs by ID, so the link is handled once from each direction.
                     For bytCount2 = 1 To colFromConnects.Count
+                        blnSkip = False
                         Try
                             conOtherConnection = colFromConnects.Item(bytCount2)
                         Catch ex As COMException
