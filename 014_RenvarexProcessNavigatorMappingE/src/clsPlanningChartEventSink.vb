@@ -179,19 +179,21 @@ Public Class clsPlanningChartEventSink
         ' type. Otherwise only "Process" shapes are added.
         If blnDeleteOperation Or mintHidePopups > 0 Then
             'If Shape is a ProcessNavigator shape, Add to corresponding Map page process object
-            If Renvarex.ProcessNavigator.Common.Helper.VisioSupport.IsPNPlanningChartShape(Shape) Then objPlanningChartPage.Add(Shape)
-            ' Each shape consumes one pending popup count, and the count never goes below zero
-            ' here.
-            If mintHidePopups > 0 Then
-                mintHidePopups = CShort(mintHidePopups - 1)
-            Else
-                mintHidePopups = 0
+            If Renvarex.ProcessNavigator.Common.Helper.VisioSupport.IsPNPlanningChartShape(Shape) Then
+                objPlanningChartPage.Add(Shape)
+                ' Each added shape consumes one pending popup count, and the count never goes below zero
+                ' here.
+                If mintHidePopups > 0 Then
+                    mintHidePopups = CShort(mintHidePopups - 1)
+                Else
+                    mintHidePopups = 0
+                End If
+                With objPlanningChartPage
+                    ' Decremented for every shape added through this branch, whichever counter
+                    ' triggered it.
+                    .DisabledWindowsCount -= 1
+                End With
             End If
-            With objPlanningChartPage
-                ' Decremented for every shape taken through this branch, whichever counter
-                ' triggered it.
-                .DisabledWindowsCount -= 1
-            End With
         Else
             ' Any type other than "Process" is left out of the page model.
             strShapeType = Renvarex.ProcessNavigator.Common.Helper.VisioSupport.GetShapeType(Shape)
