@@ -132,6 +132,21 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub ReattachStencilsFromATemplateWhoseDrawingWindowNamesNoPage()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"})
+        WritePart(strMap, "/visio/windows.xml", ReadPart(strMap, "/visio/windows.xml").Replace("Document=""", "Document=""C:\Elsewhere\"))
+        ' The template's drawing window was saved without a page.
+        Dim strTemplate As String = Path.Combine(mOut, "No Page.vstx")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vstx"), strTemplate)
+        WritePart(strTemplate, "/visio/windows.xml", Regex.Replace(ReadPart(strTemplate, "/visio/windows.xml"), " Page=""\d+""", ""))
+        LoadMaps(mFolder)
+
+        FixStencils.FixStencilsForProjectEdition({gProcessObjects.Maps, gProcessObjects.E2EDiagrams}, strTemplate)
+
+        Assert.DoesNotContain("Elsewhere", ReadPart(strMap, "/visio/windows.xml"))
+    End Sub
+
+    <Fact>
     Public Sub GenerateFromExcelTaskBuildsTheMapOfTheWorkbook()
         Directory.CreateDirectory(mFolder)
         MakeWorkbook(Path.Combine(mFolder, "sales.xlsx"), New String() {"Activity", "A1", "Take order", ""}, New String() {"Activity", "A2", "Ship goods", "A1"})
