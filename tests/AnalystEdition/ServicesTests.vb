@@ -69,6 +69,8 @@ Public Class ServicesTests
         Assert.Equal(mGuid, colReply("guid"))
         Assert.Equal("publication-server", colReply("serverName"))
         Assert.NotEqual(bytPosted, File.ReadAllBytes(strDrawing))
+        ' The job's working folder goes once the job is done.
+        Assert.False(Directory.Exists(Path.Combine(Path.GetTempPath(), mGuid)))
     End Sub
 
     <Fact>
