@@ -74,6 +74,21 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub ImportFromCatalogueTaskWithAnUnreadableCatalogueEndsItsRollbackSession()
+        Dim strTarget As String = Path.Combine(mFolder, "Target")
+        MakeMap(strTarget, "order.vsdx", {"Approve order"}, {"Order"})
+        LoadMaps(strTarget)
+        File.WriteAllText(Path.Combine(strTarget, "catalogue.xml"), "<ProcessNavigator><File>")
+
+        RunTaskSet("<Task Type=""IMPORTFROMCATALOGUE"" Source=""" & Path.Combine(strTarget, "catalogue.xml") & """/>")
+
+        ' The rollback set (a copy of the multi-map root) made as the run began goes when the run fails.
+        Dim strRollbacks As String = Path.Combine(mFolder, "Rollbacks")
+        Assert.Empty(If(Directory.Exists(strRollbacks), Directory.GetDirectories(strRollbacks), New String() {}))
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub RefreshProcessMetricsWritesTheStatusComparisonAndTransformationReports()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         For Each strSite As String In {"Maps for As-Is", "Maps for To-Be"}
