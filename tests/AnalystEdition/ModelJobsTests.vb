@@ -286,4 +286,29 @@ Public Class ModelJobsTests
         Assert.Equal("tabCommandLineAutomation", strTab)
     End Sub
 
+    <Fact>
+    Public Sub OptionsSavesTheProcessMetricsPathsInTheSaveThatEnablesProcessMetrics()
+        LoadMaps(mFolder)
+        Dim objKey As RegistryKey = Registry.CurrentUser.CreateSubKey(c_strAE)
+        Dim objEnabled As Object = objKey.GetValue("Enable Process Metrics")
+        Dim objOutput As Object = objKey.GetValue("Process Metrics Output Path")
+        objKey.SetValue("Enable Process Metrics", False)
+        Dim strOutput As String = Path.Combine(mFolder, "Metrics")
+        Try
+            ' Process Metrics ticked for the first time and an output folder entered, OK.
+            Using tmrOptions As Timer = Answer(Of frmOptions)(Sub(frm)
+                                                                  frm.chkEnableProcessMetrics.Checked = True
+                                                                  frm.txtProcessMetricsReportOutput.Text = strOutput
+                                                                  frm.cmdOK.PerformClick()
+                                                              End Sub)
+                gfrmMainMDI.mnuToolsOption.PerformClick()
+            End Using
+            Assert.Equal(strOutput, CStr(RegistryInterface.ReadValue(Registry.CurrentUser, c_strAE, "Process Metrics Output Path", "")))
+        Finally
+            objKey = Registry.CurrentUser.CreateSubKey(c_strAE)
+            If objEnabled Is Nothing Then objKey.DeleteValue("Enable Process Metrics", False) Else objKey.SetValue("Enable Process Metrics", objEnabled)
+            If objOutput Is Nothing Then objKey.DeleteValue("Process Metrics Output Path", False) Else objKey.SetValue("Process Metrics Output Path", objOutput)
+        End Try
+    End Sub
+
 End Class
