@@ -311,4 +311,30 @@ Public Class ModelJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OptionsLoadsTheDataTypesOfAPropertiesFileWithARowWithoutAName()
+        LoadMaps(mFolder)
+        Dim strProperties As String = Path.Combine(mFolder, "Properties.xml")
+        File.WriteAllText(strProperties, "<ProcessNavigator><ActivityProperties><row rowName=""Cost"" rowVisioDataType=""7""/><row rowVisioDataType=""2""/></ActivityProperties></ProcessNavigator>")
+        Dim excLoad As Exception = Nothing
+        Dim colNames As New List(Of String)
+        ' Export tab: Override Data Types ticked, the properties file named and Load pressed.
+        Using tmrOptions As Timer = Answer(Of frmOptions)(Sub(frm)
+                                                              frm.tabControlOptions.SelectedTab = frm.tabExport
+                                                              frm.chkOverrideDataTypes.Checked = True
+                                                              frm.txtPropertiesXMLFile.Text = strProperties
+                                                              Try
+                                                                  frm.btnLoadDataTypes.PerformClick()
+                                                              Catch ex As Exception
+                                                                  excLoad = ex
+                                                              End Try
+                                                              colNames.AddRange(frm.dgDataTypes.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+                                                              frm.cmdCancel.PerformClick()
+                                                          End Sub)
+            gfrmMainMDI.mnuToolsOption.PerformClick()
+        End Using
+        Assert.Null(excLoad)
+        Assert.Equal({"Cost"}, colNames)
+    End Sub
+
 End Class
