@@ -150,6 +150,29 @@ Public Class FormsAndLayoutTests
         Assert.Equal(shpAnchor.Cells("PinX").Result("") + 0.9842519685, shpMoved.Cells("PinX").Result(""), 6)
     End Sub
 
+    <Fact>
+    Public Sub PositionalOverride_TakesAnOffsetTypedWithAThousandsSeparator()
+        Dim docMap As Visio.Document = NewMap("positional1000.vsdx")
+        Dim pagMap As Visio.Page = docMap.Pages(1)
+        Dim shpAnchor As Visio.Shape = DropShape(pagMap, "Activity", 1)
+        Dim shpMoved As Visio.Shape = DropShape(pagMap, "Activity", 4)
+        mappVisio.ActiveWindow.Select(shpAnchor, 2)
+        mappVisio.ActiveWindow.Select(shpMoved, 2)
+
+        Using tmr As Timer = Answer("frmPositionalOverride", Sub(frm)
+                                                                   Ctl(Of RadioButton)(frm, "optXRelative").Checked = True
+                                                                   Ctl(Of TextBox)(frm, "txtXPos").Text = "1,000"
+                                                                   Ctl(Of Button)(frm, "cmdOK").PerformClick()
+                                                               End Sub)
+            Using objTr As New Renvarex.ProcessNavigator.MappingEdition.Forms.trInterface(MappingEditionTests.AddInModel())
+                objTr.ShowPositionalOverride()
+            End Using
+        End Using
+
+        ' 1000 mm from the anchor, in inches.
+        Assert.Equal(shpAnchor.Cells("PinX").Result("") + 39.3700787402, shpMoved.Cells("PinX").Result(""), 6)
+    End Sub
+
     ''' <summary>
     ''' The property forms are owned by Visio's main window, which part 013 finds by process name; this
     ''' process stands in for Visio's (the stand-in itself runs inside the test).
