@@ -88,6 +88,18 @@ Public Class VisioFileInterfaceTests
     End Sub
 
     <Fact>
+    Public Sub ADrawingCopiedAsATemplateKeepsItsContentType()
+        Dim file As String = Path.Combine(mFolder, "copy.vsdx")
+        WritePackage(file, "application/vnd.ms-visio.drawing.main+xml", Shape, MasterShape)
+
+        VisioFileInterface.GetVisioFileInterface(file, FileAccess.ReadWrite, True).Dispose()
+
+        Using package As Package = Package.Open(file, FileMode.Open, FileAccess.Read)
+            Assert.Equal("application/vnd.ms-visio.drawing.main+xml", package.GetPart(New Uri("/visio/document.xml", UriKind.Relative)).ContentType)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnXmlDrawingKeepsItsInstructionsAndShapeData()
         Dim file As String = Path.Combine(mFolder, "old.vdx")
         IO.File.WriteAllText(file,
