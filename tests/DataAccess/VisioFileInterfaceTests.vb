@@ -100,6 +100,23 @@ Public Class VisioFileInterfaceTests
     End Sub
 
     <Fact>
+    Public Sub ATemplateThatFailsToCopyIsNotLeftOpen()
+        Dim file As String = Path.Combine(mFolder, "broken.vsdm")
+        WritePackage(file, "application/vnd.ms-visio.template.macroEnabled.main+xml", Shape, MasterShape)
+        ' The app properties hold no TimeEdited property to set.
+        Using package As Package = Package.Open(file, FileMode.Open, FileAccess.ReadWrite)
+            Using writer As New StreamWriter(package.GetPart(New Uri("/docProps/app.xml", UriKind.Relative)).GetStream(FileMode.Create))
+                writer.Write("<Properties xmlns=""http://schemas.openxmlformats.org/officeDocument/2006/extended-properties""/>")
+            End Using
+        End Using
+
+        Assert.ThrowsAny(Of Exception)(Function() VisioFileInterface.GetVisioFileInterface(file, FileAccess.ReadWrite, True))
+
+        Using package As Package = Package.Open(file, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnXmlDrawingKeepsItsInstructionsAndShapeData()
         Dim file As String = Path.Combine(mFolder, "old.vdx")
         IO.File.WriteAllText(file,
