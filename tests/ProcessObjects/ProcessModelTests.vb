@@ -128,6 +128,27 @@ Public Class ProcessModelTests
     End Sub
 
     <Fact>
+    Public Sub ADataManagerSyncWhileItsFolderIsAwayKeepsTheFoldersRows()
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
+        MakeMapFile("order.VSDM", OrderMap)
+        NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        Dim strFile As String = mFolder & " Order Data.xlsx"
+        ProcessNavigatorSupport.MultiMapRoot = mFolder
+        Dim objCreate As New DataManager(strFile)
+        objCreate.ChosenFolders.Add(mFolder)
+        objCreate.AddObject("Activity:Owner:String", False)
+        objCreate.Create(False)
+
+        ' The maps' folder cannot be reached (a share that is offline) when Synchronise runs, as frmMain runs it.
+        Directory.Move(mFolder, mFolder & ".away")
+        Dim objSync As New DataManager(strFile)
+        objSync.Synchronise()
+
+        Assert.NotNull(New Aspose.Cells.Workbook(strFile).Worksheets("Activity").Cells.FindString("Approve order", Nothing))
+    End Sub
+
+    <Fact>
     Public Sub VisioStartsAndClosesInsideTheProgramWithoutEndingIt()
         Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
 
