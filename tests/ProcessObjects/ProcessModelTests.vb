@@ -25,6 +25,16 @@ Public Class ProcessModelTests
         "<Node><UniqueID>{N9}</UniqueID><Name>Ship</Name></Node>" &
         "<Name>Page-1</Name><UniqueID>{P9}</UniqueID></MapPage></MapPages><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map>"
 
+    ' Two activities each turn a Request into an Approval, from which "Reply" makes the Answer.
+    Private Const TwoBranchMap As String = "<Map><MapPages><MapPage Name=""P1""><Activities>" &
+        "<Activity><UniqueID>{A1}</UniqueID><Name>Approve</Name><IDEFInputs><DeliverableID>{D1}</DeliverableID></IDEFInputs><Outputs><DeliverableID>{D2}</DeliverableID></Outputs></Activity>" &
+        "<Activity><UniqueID>{A2}</UniqueID><Name>Deputise</Name><IDEFInputs><DeliverableID>{D1}</DeliverableID></IDEFInputs><Outputs><DeliverableID>{D2}</DeliverableID></Outputs></Activity>" &
+        "<Activity><UniqueID>{A3}</UniqueID><Name>Reply</Name><IDEFInputs><DeliverableID>{D2}</DeliverableID></IDEFInputs><Outputs><DeliverableID>{D3}</DeliverableID></Outputs></Activity></Activities><Deliverables>" &
+        "<Deliverable><UniqueID>{D1}</UniqueID><Name>Request</Name><Customers><ActivityID>{A1}</ActivityID><ActivityID>{A2}</ActivityID></Customers></Deliverable>" &
+        "<Deliverable><UniqueID>{D2}</UniqueID><Name>Approval</Name><Suppliers><ActivityID>{A1}</ActivityID><ActivityID>{A2}</ActivityID></Suppliers><Customers><ActivityID>{A3}</ActivityID></Customers></Deliverable>" &
+        "<Deliverable><UniqueID>{D3}</UniqueID><Name>Answer</Name><Suppliers><ActivityID>{A3}</ActivityID></Suppliers></Deliverable></Deliverables>" &
+        "<Name>Page-1</Name><UniqueID>{P2}</UniqueID></MapPage></MapPages><Version>21</Version><NoVbaSupported>True</NoVbaSupported></Map>"
+
     Public Sub New()
         Directory.CreateDirectory(mFolder)
     End Sub
@@ -84,6 +94,20 @@ Public Class ProcessModelTests
 
         Assert.False(objModel.CheckForCircularity(Path.Combine(mFolder, "order.vsdx")))
         Assert.True(objModel.CheckForCircularity(strLoop))
+    End Sub
+
+    <Fact>
+    Public Sub EndToEndRoutesFollowBothBranchesThatMeetAtOneDeliverable()
+        MakeMapFile("order.vsdx", TwoBranchMap)
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        Dim objMap As Map = LoadFolder(objModel)
+
+        ' As the E2E generator wizard sets its start point.
+        Dim objFinder As New E2ERoutesFinder
+        objFinder.StartDeliverable = objMap.Deliverables.Cast(Of Deliverable)().Single(Function(d) d.Name = "Request")
+
+        Assert.Equal(2L, objFinder.Count)
+        Assert.Equal(1, objFinder.EndPoints(True).Count)
     End Sub
 
     <Fact>
