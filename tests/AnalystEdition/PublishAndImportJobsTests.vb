@@ -105,6 +105,32 @@ Public Class PublishAndImportJobsTests
     End Sub
 
     <Fact>
+    Public Sub ExportToHtmlTaskThroughAsposeSkipsAPageWithAnInvalidNameAndExportsTheRest()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell",
+                Sub(objPage)
+                    objPage.ParentMap.CreatePage("Old_detail")
+                    objPage.ParentMap.CreatePage("Detail")
+                End Sub)
+        Dim strSite As String = Path.Combine(mOut, "site")
+        Directory.CreateDirectory(strSite)
+        LoadMaps(mFolder)
+        Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Enable Aspose", True)
+        RunTask("<Task Type=""EXPORTTOHTML"" TargetRoot=""" & strSite & """ Backup=""False"" BackupRoot=""" & mOut & """ HeaderPage="""" FooterPage="""" AddHeaderFooter=""False"" AddMetaData=""False""" &
+                " IncludePropertyValues=""False"" ConvertHyperlinkCircles=""False"" UseVisio2002MouseOver=""False"" UseDescriptionMouseOver=""False"" ExportModifiedFilesOnly=""False""/>")
+
+        Dim strIntranet As String = ProcessNavigatorSupport.Intranet(True)
+        ProcessNavigatorSupport.Intranet(True) = strSite
+        Try
+            ' "_" is not a valid character of a page name: that page is reported and skipped, the pages after it are exported.
+            For Each objPage As MapPage In gProcessObjects.Maps.Item(Path.Combine(mFolder, "order.vsdx")).MapPages
+                Assert.Equal(objPage.Name <> "Old_detail", File.Exists(objPage.HTMLURL))
+            Next
+        Finally
+            ProcessNavigatorSupport.Intranet(True) = strIntranet
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RefreshLevelsTaskWritesTheNodeLevelIntoTheLevelProperty()
         Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
         LoadMaps(mFolder)
