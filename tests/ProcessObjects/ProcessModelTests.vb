@@ -252,6 +252,21 @@ Public Class ProcessModelTests
     End Sub
 
     <Fact>
+    Public Sub DeletingADecisionShapeTakesItOutOfThePagesActivities()
+        Dim app As New Visio.Application
+        Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
+        Dim objPage As MapPage = DrawMapInVisio(objModel, app, Path.Combine(mFolder, "decide.vsdx")).MapPages(1)
+        Dim objDecision As Activity = objPage.CreateActivity("In stock?", "Decision", 4.0, 3.0)
+        Assert.Equal(2, objPage.Activities.Count)
+
+        ' The add-in's ShapeDelete handler, as the user deletes the decision shape.
+        objPage.DeleteShape(objDecision.Source)
+
+        Assert.Equal("Approve order", Assert.Single(objPage.Activities.Cast(Of Activity)()).Name)
+        Assert.Empty(mErrors)
+    End Sub
+
+    <Fact>
     Public Sub AutoLayoutSetsThePagePlacementAndRoutingStyles()
         Dim app As New Visio.Application
         Dim objModel As ProcessModel = NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition)
