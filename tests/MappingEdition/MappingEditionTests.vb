@@ -196,6 +196,31 @@ Public Class MappingEditionTests
     End Sub
 
     <Fact>
+    Public Sub DocumentOpened_AMapLockedByAnotherVisioKeepsItsLockFile()
+        Dim strFile As String = Path.Combine(mstrFolder, "locked.vsdx")
+        Dim docMap As Visio.Document = NewMap("locked.vsdx")
+        docMap.Save()
+        docMap.Close()
+        Using keyAE As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition")
+            keyAE.SetValue("Enable Distributed File Locking", "True")
+            Try
+                ' Another Visio of the same user has the map open.
+                FileSupport.CreateLockFile(strFile)
+
+                ' The add-in closes it and opens it read-only, which the user then closes.
+                mappVisio.Documents.Open(strFile)
+                For intDoc As Integer = mappVisio.Documents.Count To 1 Step -1
+                    mappVisio.Documents(intDoc).Close()
+                Next
+
+                Assert.True(File.Exists(FileSupport.GetLockFileName(strFile)))
+            Finally
+                keyAE.DeleteValue("Enable Distributed File Locking", False)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Save_WritesTheMapIntoTheSolutionXml()
         Dim docMap As Visio.Document = NewMap("saved.vsdx")
 
