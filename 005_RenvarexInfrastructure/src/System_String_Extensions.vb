@@ -70,8 +70,8 @@ Public Module System_String_Extensions
     ''' <remarks>The entity must have the DataContract attribute.</remarks>
     <System.Runtime.CompilerServices.Extension()>
     Public Function ObjectFromJsonAs(Of T)(ByVal json As String) As T
-        ' ASCII matches the encoding ToJson writes with, so JSON produced there reads back here.
-        Using stream As New MemoryStream(Encoding.ASCII.GetBytes(json))
+        ' UTF-8 matches the encoding ToJson writes with, so JSON produced there reads back here.
+        Using stream As New MemoryStream(Encoding.UTF8.GetBytes(json))
             Dim serializer As New DataContractJsonSerializer(GetType(T))
 
             Return CType(serializer.ReadObject(stream), T)
