@@ -86,7 +86,7 @@ Public Class PlanningChartGenerator
             gProcessObjects.PlanningCharts.Delete(strFileName)
 
         ' The existing file is deleted even if the run is cancelled just after.
-        IO.File.Delete(strFileName)
+        If IO.File.Exists(strFileName) Then IO.File.Delete(strFileName)
         ' On cancellation this returns Nothing with no message, and the caller skips charting.
         If Not Cancelled Then
             Try

@@ -159,7 +159,7 @@ Public Class clsGNL
                     gProcessObjects.Maps.Delete(FullPathAndFileName)
                 End If
                 If gProcessObjects.ProcessHierarchies.IsLoaded(FullPathAndFileName) Then gProcessObjects.ProcessHierarchies.Delete(FullPathAndFileName)
-                IO.File.Delete(FullPathAndFileName)
+                If IO.File.Exists(FullPathAndFileName) Then IO.File.Delete(FullPathAndFileName)
                 Dim objMap As Map
                 Try
                     objMap = gProcessObjects.Maps.CreateOrOpenMap(FullPathAndFileName)
