@@ -574,7 +574,7 @@ Public Class GenerateFilesFromExcel
             'Step 1: see if there has been a change.
             If colmapconsolemapelementshapeproperties.Value <> objExcelElementProperty.Value Then
                 'Is this a special excel property such as xAbsoluteOnce or yAbsoluteOnce? If not continue.
-                'We dont want to update any properties with this name to avoid losing absoluteonce settings. See bug#307
+                'We dont want to update any properties with this name to avoid losing absoluteonce settings.
                 If objExcelElementProperty.Name.ToLower <> "xabsoluteonce" And objExcelElementProperty.Name.ToLower <> "yabsoluteonce" Then
                     ' The setting is read under HKEY_CURRENT_USER on each call. When it is
                     ' set, any difference counts, including leading or trailing spaces.

@@ -13,9 +13,9 @@ Imports Aspose.Cells
 '''<history>
 ''' Ver.    Date        Reason
 ''' 223.0   2014-05-01  Add method GetFilesRecursive() to return a list of files for the passed initial directory and sub sirectories
-''' 250.0   2014-05-23  Ticket 2384. Split file GetLockFilename into GetFileName() and GetLockFilename(), this allows FileNames to be tested separatly without a path
+''' 250.0   2014-05-23  Split file GetLockFilename into GetFileName() and GetLockFilename(), this allows FileNames to be tested separatly without a path
 ''' 250.0   2015-02-23  Modified UpdateLocalFileFromServer() so that the remote file is checked to load okay into a xmlDocument. If not a BadPropertiesFileException exception is thrown
-''' 260.0   2015-08-06  Ticket #2702.   Fix a regression introduced by VSTO adoption which led to locked files never being deleted when println() was used.
+''' 260.0   2015-08-06  Fix a regression introduced by VSTO adoption which led to locked files never being deleted when println() was used.
 ''' 260.0   2015-10-01  New Method DeleteFile(string, blnDeleteReadonly)
 ''' 260.0   2015-11-23  Generate a DiagramException where FileNotFoundException and DirectoryNotFoundException are encoutnered by FileSupport.OpenFileInAssociatedApp()
 ''' 270.0   2016-12-02  address Exception reported following pn client upgrade to 2.0.130.
@@ -361,7 +361,7 @@ Public Class FileSupport
   '''<returns>String containing a valid path</returns>
   '''<history>
   ''' Ver.   Date        Reason
-  ''' 130.0  2011-10-18  Ticket #2237   Cannot copy a partner file store into a location which has a folder structure several levels deep.
+  ''' 130.0  2011-10-18  Cannot copy a partner file store into a location which has a folder structure several levels deep.
   ''' </history>
   Public Shared Function EnsureProperFullPath(ByVal strFullPath As String) As String
 
@@ -389,7 +389,7 @@ Public Class FileSupport
   '''</remarks>
   '''<history>
   ''' Ver.   Date        Reason
-  ''' 130.0  2011-10-18  Ticket #2032  Some files incorrectly reported as Already exists
+  ''' 130.0  2011-10-18  Some files incorrectly reported as Already exists
   ''' 113.0  2010-12-09  Files can be erroneously reported as not existing. At a time when other threads are querying file. Create new method in.
   ''' 101.0  2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
   ''' </history>
@@ -475,7 +475,7 @@ Public Class FileSupport
   '''<returns>boolean True if they are equivalent</returns>
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 130.0   2011-10-18  Ticket #2032   Some files incorrectly reported as Already exists. 
+  ''' 130.0   2011-10-18  Some files incorrectly reported as Already exists. 
   ''' 112.0   2010-01-11  Add support for detection of locked files using a lock file
   ''' </history>
   Public Shared Function FilesMatch(ByVal strFile1 As String, ByVal strFile2 As String) As Boolean
@@ -856,7 +856,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 113.0   2010-05-27  Ticket #2049 Relative paths not substituted properly in PN WebAccess shared  Package
+  ''' 113.0   2010-05-27  Relative paths not substituted properly in PN WebAccess shared  Package
   ''' </history>
   Public Shared Function GetFileDateModified(ByVal strFile As String) As Date
     ' Return modification date - a date
@@ -872,7 +872,7 @@ Public Class FileSupport
   '''<returns>The file name</returns>
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 130.0   2011-10-18  Ticket #2032   Some files incorrectly reported as Already exists. 
+  ''' 130.0   2011-10-18  Some files incorrectly reported as Already exists. 
   ''' </history>
   Public Shared Function GetFileName(ByVal strFileAndPath As String) As String
     Return Path.GetFileName(strFileAndPath)
@@ -887,8 +887,8 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 112.0   2010-01-11  Add support for detection of locked files using a lock file
-  ''' 250.0   2014-05-23  Ticket 2384. Split file GetLockFilename into GetFileName() and GetLockFilename(), this allows FileNames to be tested separatly without a path
-  ''' 250.0   2014-05-23  Ticket 2384. Correct use of filename and extension so that they are removed from filename for lock file
+  ''' 250.0   2014-05-23  Split file GetLockFilename into GetFileName() and GetLockFilename(), this allows FileNames to be tested separatly without a path
+  ''' 250.0   2014-05-23  Correct use of filename and extension so that they are removed from filename for lock file
   '''</history>
   Public Shared Function GetLockFileName(ByVal strFileAndPath As String) As String
     ' Create the lock file name
@@ -930,7 +930,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 113.031 2010-06-03  Ticket #2036. Add method FileSupport.GetFileSizeInBytes() from updating files.
+  ''' 113.031 2010-06-03  Add method FileSupport.GetFileSizeInBytes() from updating files.
   ''' </history>
   Public Shared Function GetFileSizeInBytes(ByVal strFile As String) As Int64
     Dim objFile As System.IO.FileInfo
@@ -1173,7 +1173,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 113.0   2010-05-27  Ticket #2049 Relative paths not substituted properly in PN WebAccess shared  Package
+  ''' 113.0   2010-05-27  Relative paths not substituted properly in PN WebAccess shared  Package
   ''' 113.0   2010-06-17  SF00002287 - ProcessNavigator.onmessage event is not being fired
   ''' </history>
   Public Shared Function GetHTMLFileFromPath(ByRef strPath As String) As String
@@ -1212,7 +1212,7 @@ Public Class FileSupport
   ''' Ver.    Date        Reason
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
   ''' 101.0   2009-11-06  SF00001810: Last working folder reset 
-  ''' 117.0   2010-09-22  Ticket #1893 Previously opened file path returns error message: Parameter is not valid.
+  ''' 117.0   2010-09-22  Previously opened file path returns error message: Parameter is not valid.
   ''' </history>
   Public Shared Function GetPath(ByVal strFileAndPath As String) As String
 
@@ -1300,8 +1300,8 @@ Public Class FileSupport
   ''' Ver.    Date        Reason
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
   ''' 250.0   2015-02-15  Modified GetRelativePath() to handle mapping of relative path originating in a URI style file with forward slashes to local Windows style path for Step-by-Step install
-  '''                     Ticket #2591,  allows MMR files and Tooling to be placed in the Windows Sharepoint drive managed by the Microsoft Webclient Windows service.
-  ''' 270.0   2016-06-25  Ticket 2869 Only try to find relative path between two paths if they have a common base path
+  '''                     allows MMR files and Tooling to be placed in the Windows Sharepoint drive managed by the Microsoft Webclient Windows service.
+  ''' 270.0   2016-06-25  Only try to find relative path between two paths if they have a common base path
   '''</history>
   Public Shared Function GetRelativePath(ByVal strPathOrFileFrom As String, ByVal strPathOrFileTo As String, Optional strfilename As String = Nothing) As String
 
@@ -1532,7 +1532,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 113.0   2010-07-22  Addin crashes when a session is opened or is started with OpenLast
-  ''' 113.0   2010-07-06  Ticket #2731 - Crashing bug captured by scenario test
+  ''' 113.0   2010-07-06  Crashing bug captured by scenario test
   '''</history>
   ''' 
   '''<example>Code snippet to determine if file can be read at a particular path
@@ -1567,9 +1567,9 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 130.0   2011-08-17  Ticket #2191,  Create new version of ProcessNavigator so that it runs on Visio 2010 32 and 64-bit
+  ''' 130.0   2011-08-17  Create new version of ProcessNavigator so that it runs on Visio 2010 32 and 64-bit
   ''' 113.0   2010-07-22  Addin crashes when a session is opened or is started with OpenLast
-  ''' 113.0   2010-07-06  Ticket #2731 - Crashing bug captured by scenario test
+  ''' 113.0   2010-07-06  Crashing bug captured by scenario test
   '''</history>
   ''' 
   '''<example>Code snippet to determine if file can be opened for writing
@@ -1776,7 +1776,7 @@ Public Class FileSupport
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
   ''' 101.0   2009-11-02  SF00002220: Check whether PN Analyst is running under the LogicalDisplay folder before Uninstalling shared files.
   ''' 113.0   2010-07-15  Modify IsPathWitable to use FileSupport.FileExist(), not File.Exists
-  ''' 130.0   2011-09-01  Ticket #2233 Copying large files to a network collection-path can take several minutes to succeed.
+  ''' 130.0   2011-09-01  Copying large files to a network collection-path can take several minutes to succeed.
   ''' </history>
   Public Shared Function IsPathWritable(ByVal strFullPath As String) As Boolean
     ' Must use File.CreateText to make this function work under convoluted UNC paths.
@@ -1880,7 +1880,7 @@ Public Class FileSupport
   '''<remarks>Paths must be relative to strSourceFolder, not to the running code's path</remarks>
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 130.0   2011-10-18  Ticket #2032   Some files incorrectly reported as Already exists. 
+  ''' 130.0   2011-10-18  Some files incorrectly reported as Already exists. 
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
   ''' </history>
   Public Shared Function IsRelativePath(ByVal strPathAndFileName As String) As Boolean
@@ -2007,7 +2007,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 130.0   2011-10-18  Ticket #2032   Some files incorrectly reported as Already exists. 
+  ''' 130.0   2011-10-18  Some files incorrectly reported as Already exists. 
   ''' 108.0   2010-01-09  SF00002014 AC00000047: Compare two file names 
   ''' </history>
   Public Shared Function PathsMatch(ByVal strPath1 As String, ByVal strPath2 As String) As Boolean
@@ -2267,7 +2267,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 113.0   2010-03-09  Ticket #2052  Remove the Object Browser .xml file
+  ''' 113.0   2010-03-09  Remove the Object Browser .xml file
   ''' </history>
   Public Shared Sub CopyPath(ByVal strSource As String, ByVal strDestination As String, ByVal blnOverwrite As Boolean)
 
@@ -2313,8 +2313,8 @@ Public Class FileSupport
   ''' Call the overloaded DeleteFile(strFullPathAndFileName, blnDeleteReadonly) to circumvent this.</remarks> 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 255.0   2015-06-18  Ticket #2611.   This overloaded method now calls the overload that handles both cases.
-  ''' 250.0   2015-01-02  Ticket #2583, modify PN setup program to make supporting the new SIP file directory structure for both administrators and users.
+  ''' 255.0   2015-06-18  This overloaded method now calls the overload that handles both cases.
+  ''' 250.0   2015-01-02  modify PN setup program to make supporting the new SIP file directory structure for both administrators and users.
   ''' </history>
   Public Shared Sub DeleteFile(ByVal strFullPathAndFileName As String)
     DeleteFile(strFullPathAndFileName, False)
@@ -2327,7 +2327,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 255.0   2015-06-18  Ticket #2611.   Correct underlying coding error which emphasised using the overload which is uselessly calling itself. Refactor by calling this method which logically is intended to handle both cases.
+  ''' 255.0   2015-06-18  Correct underlying coding error which emphasised using the overload which is uselessly calling itself. Refactor by calling this method which logically is intended to handle both cases.
   ''' </history>
   Public Shared Sub DeleteFile(ByVal strFullPathAndFileName As String, ByVal blnDeleteReadOnly As Boolean)
     Dim blnFileExists As Boolean
@@ -2403,7 +2403,7 @@ Public Class FileSupport
   ''' <returns>the stream contents as string or empty string</returns>
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 270.0   2016-09-14  Ticket 2777  Local page state gets lost
+  ''' 270.0   2016-09-14  Local page state gets lost
   '''</history>
   Public Shared Function StreamToString(ByVal s As Stream) As String
     ' A Nothing or unreadable stream gives "" instead of an exception.

@@ -91,7 +91,6 @@ Friend Class AssemblyConstants
     Friend Const c_strHyperlinkAddressCacheCell As String = "HyperlinkAddressCache"
     Friend Const c_strHyperlinkSubAddressCacheCell As String = "HyperlinkSubAddressCache"
 
-    'TFS #1702
     Friend Const c_sngUnglueDistance As Single = 0.25
 
     ''' <summary>

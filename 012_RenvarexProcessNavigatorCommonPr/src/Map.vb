@@ -686,7 +686,7 @@ Public Class Hyperlink : Implements IHyperlink
 			strAddress = Me.Address
 			' Double quotes are stripped from a non-null address before it is written.
 			If Not IsNothing(strAddress) = True Then
-				' BUG 0000568 Remove any "" from strAddress as this was breaking network path to HTM file on export
+				' Remove any "" from strAddress as this was breaking network path to HTM file on export
 				strAddress = strAddress.Replace("""", "")
 			End If
 
