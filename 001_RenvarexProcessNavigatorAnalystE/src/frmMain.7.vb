@@ -357,15 +357,15 @@ Partial Friend Class frmMain
 						EnableVisio2013VSDMUpgrade()
 					End If
 
-					Dim lstStrAllMapFiles_TRI923 As New List(Of String)
-					lstStrAllMapFiles_TRI923.AddRange(strFiles)
-					lstStrAllMapFiles_TRI923.AddRange(strVSDMFiles)
-					lstStrAllMapFiles_TRI923.AddRange(strVSDXFiles)
+					Dim lstStrAllMapFiles As New List(Of String)
+					lstStrAllMapFiles.AddRange(strFiles)
+					lstStrAllMapFiles.AddRange(strVSDMFiles)
+					lstStrAllMapFiles.AddRange(strVSDXFiles)
 
-					lstStrAllMapFiles_TRI923.Sort()
+					lstStrAllMapFiles.Sort()
 
 					Dim intc As Integer = 0
-					Dim strAllMapFiles As String() = lstStrAllMapFiles_TRI923.ToArray
+					Dim strAllMapFiles As String() = lstStrAllMapFiles.ToArray
 					Do Until intc > strAllMapFiles.GetUpperBound(0) Or gEventProgress.Cancelled
 						Try
 							strFile2 = strAllMapFiles(intc)
