@@ -110,16 +110,16 @@ Partial Public Class SimulateAndAggregate
                         mobjPTRBuilder.InsertCell()
                         mobjPTRBuilder.Write(objActivity.Name)
                         For intLoop = 1 To colSimulates.Count - 1
-                            Dim objSimulate1 As SimulateAndAggregate = colSimulates(intLoop)
+                            Dim objToBeSimulate As SimulateAndAggregate = colSimulates(intLoop)
                             mobjPTRBuilder.InsertCell()
                             ' A To-Be without this E2EP does not count as a removal, so it leaves
                             ' bolPresentInAllScenarios True.
-                            If Not objSimulate1.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
+                            If Not objToBeSimulate.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
                                 mobjPTRBuilder.Write("No corresponding process")
                             Else 'if the To-Be contains the E2EP
                                 Dim bolPresent As Boolean = False
-                                For Each objActivity1 As Activity In objSimulate1.SimulatedE2EPs(objE2EP.StartDeliverable.Name).E2EPActivities
-                                    If objActivity1.Name = objActivity.Name Then
+                                For Each objToBeActivity As Activity In objToBeSimulate.SimulatedE2EPs(objE2EP.StartDeliverable.Name).E2EPActivities
+                                    If objToBeActivity.Name = objActivity.Name Then
                                         'found it, ie it wasn't removed in this To-Be
                                         bolPresent = True
                                         Exit For
@@ -129,7 +129,7 @@ Partial Public Class SimulateAndAggregate
                                     mobjPTRBuilder.Write("Present")
                                 Else 'not found - removed
                                     mobjPTRBuilder.Write("Removed")
-                                    objActivity.E2EPsInWhichToDecommission.Add(objSimulate1.SimulatedE2EPs.Item(objE2EP.StartDeliverable.Name))
+                                    objActivity.E2EPsInWhichToDecommission.Add(objToBeSimulate.SimulatedE2EPs.Item(objE2EP.StartDeliverable.Name))
                                     bolPresentInAllScenarios = False
                                 End If
                             End If
@@ -157,12 +157,12 @@ Partial Public Class SimulateAndAggregate
                     ' This is the reverse comparison. A To-Be Activity whose Name has no match in
                     ' the As-Is E2EP is listed and recorded as added.
                     For intLoop = 1 To colSimulates.Count - 1
-                        Dim objSimulate1 As SimulateAndAggregate = colSimulates(intLoop)
+                        Dim objToBeSimulate As SimulateAndAggregate = colSimulates(intLoop)
                         mobjPTRBuilder.ParagraphFormat.StyleName = "Heading 4"
-                        mobjPTRBuilder.Writeln(objSimulate1.FolderNameWithoutMapsFor())
+                        mobjPTRBuilder.Writeln(objToBeSimulate.FolderNameWithoutMapsFor())
                         mobjPTRBuilder.ParagraphFormat.StyleName = "Normal"
-                        If objSimulate1.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
-                            For Each objActivity As Activity In objSimulate1.SimulatedE2EPs(objE2EP.StartDeliverable.Name).E2EPActivities
+                        If objToBeSimulate.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
+                            For Each objActivity As Activity In objToBeSimulate.SimulatedE2EPs(objE2EP.StartDeliverable.Name).E2EPActivities
                                 Dim bolPresent As Boolean = False
                                 For Each objAsIsActivity As Activity In objE2EP.E2EPActivities
                                     If objActivity.Name = objAsIsActivity.Name Then
@@ -173,7 +173,7 @@ Partial Public Class SimulateAndAggregate
                                 If Not bolPresent Then
                                     mobjPTRBuilder.Writeln(objActivity.Name)
                                     'Add it
-                                    objSimulate1.SimulatedE2EPs(objE2EP.StartDeliverable.Name).AddedObjectsComparedToAsIs.Add(objActivity)
+                                    objToBeSimulate.SimulatedE2EPs(objE2EP.StartDeliverable.Name).AddedObjectsComparedToAsIs.Add(objActivity)
                                 End If
                             Next
                         Else
@@ -186,17 +186,17 @@ Partial Public Class SimulateAndAggregate
                     mobjPTRBuilder.Writeln("Transformation Checklists")
                     mobjPTRBuilder.ParagraphFormat.StyleName = "Normal"
                     For intLoop = 1 To colSimulates.Count - 1
-                        Dim objSimulate1 As SimulateAndAggregate = colSimulates(intLoop)
+                        Dim objToBeSimulate As SimulateAndAggregate = colSimulates(intLoop)
                         'OK so checklists for artefacts to be discontinued
                         mobjPTRBuilder.ParagraphFormat.StyleName = "Heading 3"
-                        mobjPTRBuilder.Writeln("Checklist to Transform to " & objSimulate1.FolderNameWithoutMapsFor())
+                        mobjPTRBuilder.Writeln("Checklist to Transform to " & objToBeSimulate.FolderNameWithoutMapsFor())
                         mobjPTRBuilder.ParagraphFormat.StyleName = "Normal"
                         mobjPTRBuilder.Writeln("All of the following artefacts have been discontinued in the ToBe process, and therefore need to be properly decommissioned.")
                         ' A checklist table is written only for Activities marked Removed for this
                         ' particular To-Be. Activities that are present produce no output.
                         For Each objActivity As Activity In objE2EP.E2EPActivities
-                            If objSimulate1.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
-                                If objActivity.E2EPsInWhichToDecommission.Contains(objSimulate1.SimulatedE2EPs(objE2EP.StartDeliverable.Name)) Then
+                            If objToBeSimulate.SimulatedE2EPs.ContainsKey(objE2EP.StartDeliverable.Name) Then
+                                If objActivity.E2EPsInWhichToDecommission.Contains(objToBeSimulate.SimulatedE2EPs(objE2EP.StartDeliverable.Name)) Then
                                     mobjPTRBuilder.Writeln("For " & objActivity.Name & ":")
                                     mobjPTRBuilder.Writeln()
                                     mobjPTRBuilder.StartTable()
@@ -336,7 +336,7 @@ Partial Public Class SimulateAndAggregate
                 If IsNumeric(objElement.Properties(strPropertyName).Value) Then
                     Try 'Try 200
                         Dim dblValue As Double = ProcessNavigatorSupport.CDblRenvarex(objElement.Properties(strPropertyName).Value)
-                        Dim dblOldValue As Double = dblValue
+                        Dim dblRoundedValue As Double = dblValue
                         ' A factor of 0 skips this step. Otherwise the value snaps to the nearest
                         ' multiple of the factor: 1234 with factor 50 gives 24.68, which rounds to
                         ' 25, giving 1250. Math.Round uses banker's rounding, so 125 with factor
@@ -344,8 +344,8 @@ Partial Public Class SimulateAndAggregate
                         If dblRoundingFactor <> 0 Then
                             dblValue = dblValue / dblRoundingFactor
                             dblValue = System.Math.Round(dblValue)
-                            dblOldValue = dblValue * dblRoundingFactor
-                            objElement.Properties.Item(strPropertyName).Value = CStr(dblOldValue)
+                            dblRoundedValue = dblValue * dblRoundingFactor
+                            objElement.Properties.Item(strPropertyName).Value = CStr(dblRoundedValue)
                         End If
                     Catch objException As System.Exception 'Try 200
                     End Try 'Try 200

@@ -251,11 +251,11 @@ Partial Public Class SimulateAndAggregate
                 Exit While
             End If
 
-            Dim lngRunNavigator As Long = 0
+            Dim lngRunRemainder As Long = 0
             ' The remainder is 0 on every 50th completed run (50, 100, ...), so progress is
             ' reported once per 50 runs and only while the simulation is still succeeding.
-            Math.DivRem(CLng(intRun), 50L, lngRunNavigator)
-            If blnReturn And lngRunNavigator = 0 Then
+            Math.DivRem(CLng(intRun), 50L, lngRunRemainder)
+            If blnReturn And lngRunRemainder = 0 Then
                 gEventProgress.RaiseProgressIncrement(intRun & " runs complete", Common.Helper.ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
             End If
 

@@ -271,10 +271,10 @@ Partial Public Class SimulateAndAggregate
             mobjPSRBuilder.Writeln("The following links are all referenced from the process. Mailto links, and links to Microsoft Visio documents are not included.")
             mobjPSRBuilder.Writeln()
 
-            Dim TstTable As Aspose.Words.Tables.Table
+            Dim objTable As Aspose.Words.Tables.Table
             ' The table is kept in a variable so that its first row can be marked as a heading row
             ' after the table is closed.
-            TstTable = mobjPSRBuilder.StartTable()
+            objTable = mobjPSRBuilder.StartTable()
             mobjPSRBuilder.InsertCell()
             mobjPSRBuilder.Write("Link")
             mobjPSRBuilder.InsertCell()
@@ -318,7 +318,7 @@ Partial Public Class SimulateAndAggregate
             Next
             mobjPSRBuilder.EndTable()
             ' A heading row is repeated at the top of each page the table spans.
-            TstTable.FirstRow.RowFormat.HeadingFormat = True
+            objTable.FirstRow.RowFormat.HeadingFormat = True
             mobjPSRBuilder.Writeln()
         Else
             mobjPSRBuilder.ParagraphFormat.StyleName = "Normal"
@@ -335,7 +335,7 @@ Partial Public Class SimulateAndAggregate
         mobjPSRBuilder.Writeln("The objects are ordered as if they were being read left to right across the process from beginning to end.")
 
         mobjPSRBuilder.Writeln()
-        Dim possbleBranches As Integer = 0
+        Dim possibleBranches As Integer = 0
         Dim possibleBackLoops As Integer = 0
 
         mobjPSRBuilder.StartTable()
@@ -397,7 +397,7 @@ Partial Public Class SimulateAndAggregate
                             ' with 2 and then 3 outputs give 1*2=2, then 2*3=6. The count comes
                             ' from SimPercentageRelationshipsOut, while the names listed come from
                             ' OutputsAll(True).
-                            possbleBranches = Math.Max(1, possbleBranches) * objElp.SimPercentageRelationshipsOut.Count
+                            possibleBranches = Math.Max(1, possibleBranches) * objElp.SimPercentageRelationshipsOut.Count
 
                             For Each objRelationship As ElementBase In objElp.OutputsAll(True)
                                 If strBranches Is Nothing Then
@@ -434,7 +434,7 @@ Partial Public Class SimulateAndAggregate
 
                         If objElp.SimPercentageRelationshipsOut.Count > 0 Then
                             blnBranches = True
-                            possbleBranches = Math.Max(1, possbleBranches) * objElp.SimPercentageRelationshipsOut.Count
+                            possibleBranches = Math.Max(1, possibleBranches) * objElp.SimPercentageRelationshipsOut.Count
                             For Each objRelationship As ElementBase In objElp.OutputsAll(True)
                                 If strBranches Is Nothing Then
                                     strBranches = objRelationship.ConnectName
@@ -479,10 +479,10 @@ Partial Public Class SimulateAndAggregate
         mobjPSRBuilder.EndTable()
         mobjPSRBuilder.Writeln()
         mobjPSRBuilder.ParagraphFormat.StyleName = "Normal"
-        mobjPSRBuilder.Write("There are a possible " & possbleBranches & " branches. When multiplied by the " & possibleBackLoops & " back loops this ")
+        mobjPSRBuilder.Write("There are a possible " & possibleBranches & " branches. When multiplied by the " & possibleBackLoops & " back loops this ")
         ' Max(…, 1) keeps a zero from cancelling the other factor. For example, 6 branches and 0
         ' back loops give 6*1=6 pathways.
-        mobjPSRBuilder.Write("gives a possible upper limit of " & Math.Max(possbleBranches, 1) * Math.Max(possibleBackLoops, 1) & " possible pathways (not all will be feasible however.)")
+        mobjPSRBuilder.Write("gives a possible upper limit of " & Math.Max(possibleBranches, 1) * Math.Max(possibleBackLoops, 1) & " possible pathways (not all will be feasible however.)")
         mobjPSRBuilder.Writeln()
 
     End Sub

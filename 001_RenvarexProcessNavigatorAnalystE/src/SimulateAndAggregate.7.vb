@@ -112,11 +112,11 @@ Partial Public Class SimulateAndAggregate
     Next
 
     ' Clears Aggregated so every node is aggregated afresh from the top level.
-    For Each objMap As Node In gProcessObjects.Maps.Nodes
-      objMap.Aggregated = False
+    For Each objNode As Node In gProcessObjects.Maps.Nodes
+      objNode.Aggregated = False
     Next
-    For Each objMap As Node In gProcessObjects.Maps.NodesAtLevel(1)
-      AggregateVertically(objMap)
+    For Each objNode As Node In gProcessObjects.Maps.NodesAtLevel(1)
+      AggregateVertically(objNode)
     Next
 
     Persist()

@@ -36,7 +36,7 @@ Partial Public Class SimulateAndAggregate
     Dim mobjPTR As Document
     Dim mobjPTRBuilder As DocumentBuilder
     Dim mobjOverviewWorksheet As Worksheet
-    Dim mobjKeyMetricswWorksheet As Worksheet
+    Dim mobjKeyMetricsWorksheet As Worksheet
     Dim mobjChecklistWorksheet As Worksheet
     Dim mcolAggregateProperties As SortedDictionary(Of String, PropertiesXMLProperty)  'List of fields to aggregate
 
@@ -189,16 +189,16 @@ Partial Public Class SimulateAndAggregate
 
             Dim colMapsToSave As New Collection(Of String)
 
-            For Each i As Map In gProcessObjects.Maps
+            For Each objMap As Map In gProcessObjects.Maps
 
                 ' Only maps with pending custom property changes and no lock file are saved. A
                 ' locked map is left untouched.
-                If i.UpdateCustomPropertiesCount > 0 Then
+                If objMap.UpdateCustomPropertiesCount > 0 Then
 
                     'Does it have a lock on it as present, if not flag it for saving so that the custom properties are not lost
-                    If Not FileSupport.FileExists(FileSupport.GetLockFileName(i.FullPathAndFileName)) Then
+                    If Not FileSupport.FileExists(FileSupport.GetLockFileName(objMap.FullPathAndFileName)) Then
 
-                        colMapsToSave.Add(i.FullPathAndFileName)
+                        colMapsToSave.Add(objMap.FullPathAndFileName)
 
                     End If
 
@@ -277,19 +277,19 @@ Partial Public Class SimulateAndAggregate
             mobjPSRBuilder.Writeln("The report content and structure is being constantly expanded and refined by the Renvarex team. For the latest version, please contact Renvarex.")
             mobjPSRBuilder.Writeln("The report look and feel can be defined in a Word template, please contact Renvarex for details.")
 
-            Const conShapeSheetName As String = "Simulation Overview"
+            Const conOverviewSheetName As String = "Simulation Overview"
             ' A new workbook already holds "Sheet1". It is removed only after these sheets
             ' exist, because a workbook must keep at least one sheet.
-            mobjSummaryWorkbook.Worksheets.Add(conShapeSheetName)
-            mobjOverviewWorksheet = mobjSummaryWorkbook.Worksheets(conShapeSheetName)
+            mobjSummaryWorkbook.Worksheets.Add(conOverviewSheetName)
+            mobjOverviewWorksheet = mobjSummaryWorkbook.Worksheets(conOverviewSheetName)
 
             Const conKeyMetricsSheetName As String = "Key Metrics"
             mobjSummaryWorkbook.Worksheets.Add(conKeyMetricsSheetName)
-            mobjKeyMetricswWorksheet = mobjSummaryWorkbook.Worksheets(conKeyMetricsSheetName)
+            mobjKeyMetricsWorksheet = mobjSummaryWorkbook.Worksheets(conKeyMetricsSheetName)
 
-            Const conSheetName As String = "Simulation Summary"
-            mobjSummaryWorkbook.Worksheets.Add(conSheetName)
-            mobjSummaryWorksheet = mobjSummaryWorkbook.Worksheets(conSheetName)
+            Const conSummarySheetName As String = "Simulation Summary"
+            mobjSummaryWorkbook.Worksheets.Add(conSummarySheetName)
+            mobjSummaryWorksheet = mobjSummaryWorkbook.Worksheets(conSummarySheetName)
 
             Const conChecklistSheetName As String = "Checklist"
             mobjSummaryWorkbook.Worksheets.Add(conChecklistSheetName)
@@ -298,13 +298,13 @@ Partial Public Class SimulateAndAggregate
             ' Columns 0 to 2 hold the fixed headings. The count is raised before each write,
             ' so the first aggregated property lands in column 3.
             Dim intPropertyCount As Integer = 2
-            mobjKeyMetricswWorksheet.Cells(0, 0).PutValue("StartPointID")
-            mobjKeyMetricswWorksheet.Cells(0, 1).PutValue("EndPointID")
-            mobjKeyMetricswWorksheet.Cells(0, 2).PutValue("Cost")
-            mobjKeyMetricswWorksheet.Cells(0, 3).PutValue("Cycle Time")
-            mobjKeyMetricswWorksheet.Cells(0, 4).PutValue("Effort")
-            mobjKeyMetricswWorksheet.Cells(0, 5).PutValue("Value Add Time")
-            mobjKeyMetricswWorksheet.Cells(0, 6).PutValue("Process Cycle Efficiency")
+            mobjKeyMetricsWorksheet.Cells(0, 0).PutValue("StartPointID")
+            mobjKeyMetricsWorksheet.Cells(0, 1).PutValue("EndPointID")
+            mobjKeyMetricsWorksheet.Cells(0, 2).PutValue("Cost")
+            mobjKeyMetricsWorksheet.Cells(0, 3).PutValue("Cycle Time")
+            mobjKeyMetricsWorksheet.Cells(0, 4).PutValue("Effort")
+            mobjKeyMetricsWorksheet.Cells(0, 5).PutValue("Value Add Time")
+            mobjKeyMetricsWorksheet.Cells(0, 6).PutValue("Process Cycle Efficiency")
 
             mobjSummaryWorksheet.Cells(0, 0).PutValue("StartPointID")
             mobjSummaryWorksheet.Cells(0, 1).PutValue("EndPointID")
@@ -331,62 +331,62 @@ Partial Public Class SimulateAndAggregate
             Dim intKeyMetricsPosition As Integer = 1
 
             'Process each E2EP
-            For Each j As E2EP In gProcessObjects.Maps.E2EPs.Values
-                If j.StartPoints.Count > 0 Then 'One exists as the start of an E2EP
+            For Each objE2EP As E2EP In gProcessObjects.Maps.E2EPs.Values
+                If objE2EP.StartPoints.Count > 0 Then 'One exists as the start of an E2EP
                     ' A start and end pair already simulated is skipped.
-                    If Not colProcessingCompleted.Contains(j.StartPointID & j.EndPointID) Then 'I have not yet processed this
+                    If Not colProcessingCompleted.Contains(objE2EP.StartPointID & objE2EP.EndPointID) Then 'I have not yet processed this
                         If Not gEventProgress.Cancelled Then
 
-                            mobjOverviewWorksheet.Cells(intStartRowPosition, 0).PutValue(j.StartPointID)
-                            mobjOverviewWorksheet.Cells(intStartRowPosition, 1).PutValue(j.EndPointID)
-                            mobjOverviewWorksheet.Cells(intStartRowPosition, 2).PutValue(CType(j, ElementBase).ParentMap.FileName)
-                            mobjOverviewWorksheet.Cells(intStartRowPosition, 3).PutValue(CType(CType(j, ElementBase).MapPage, PageBase).Name)
+                            mobjOverviewWorksheet.Cells(intStartRowPosition, 0).PutValue(objE2EP.StartPointID)
+                            mobjOverviewWorksheet.Cells(intStartRowPosition, 1).PutValue(objE2EP.EndPointID)
+                            mobjOverviewWorksheet.Cells(intStartRowPosition, 2).PutValue(CType(objE2EP, ElementBase).ParentMap.FileName)
+                            mobjOverviewWorksheet.Cells(intStartRowPosition, 3).PutValue(CType(CType(objE2EP, ElementBase).MapPage, PageBase).Name)
 
-                            For n As Integer = 0 To j.StartPoints.Count - 1
+                            For n As Integer = 0 To objE2EP.StartPoints.Count - 1
                                 ' The row 5 heading is rewritten for each E2EP, so the heading
                                 ' row widens to the largest start point count seen.
                                 mobjOverviewWorksheet.Cells(5, n + 4).PutValue("Start Point " & CStr(n + 1))
-                                mobjOverviewWorksheet.Cells(intStartRowPosition, n + 4).PutValue("Level " & j.StartPoints(n).Level & ": " & j.StartPoints(n).Name)
+                                mobjOverviewWorksheet.Cells(intStartRowPosition, n + 4).PutValue("Level " & objE2EP.StartPoints(n).Level & ": " & objE2EP.StartPoints(n).Name)
                             Next
                             ' The row is advanced before simulating, so an E2EP cancelled
                             ' mid-run keeps its overview row.
                             intStartRowPosition += 1
 
-                            Simulate(j)
+                            Simulate(objE2EP)
 
                             If Not gEventProgress.Cancelled Then
-                                SimReportExcel(j)
-                                SimReportPSR(j)
-                                colProcessingCompleted.Add(j.StartPointID & j.EndPointID)
+                                SimReportExcel(objE2EP)
+                                SimReportPSR(objE2EP)
+                                colProcessingCompleted.Add(objE2EP.StartPointID & objE2EP.EndPointID)
                                 ' SortedDictionary.Add throws on a duplicate key, so start
                                 ' deliverable names must be unique across the E2EPs simulated.
-                                SimulatedE2EPs.Add(j.StartDeliverable.Name, j)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 0).PutValue(j.StartPointID)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 1).PutValue(j.EndPointID)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 2).PutValue(ProcessNavigatorSupport.CDblRenvarex(j.Properties("Cost").Value))
-                                Dim objCostCellStyle As Aspose.Cells.Style = mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 2).GetStyle()
+                                SimulatedE2EPs.Add(objE2EP.StartDeliverable.Name, objE2EP)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 0).PutValue(objE2EP.StartPointID)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 1).PutValue(objE2EP.EndPointID)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 2).PutValue(ProcessNavigatorSupport.CDblRenvarex(objE2EP.Properties("Cost").Value))
+                                Dim objCostCellStyle As Aspose.Cells.Style = mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 2).GetStyle()
                                 ' Built-in Excel number format ids. 5 is currency with no
                                 ' decimals, 1 is a whole number "0", and 9 is a whole percent
                                 ' "0%". Times therefore display rounded, and an efficiency of
                                 ' 0.25 shows as 25%.
                                 objCostCellStyle.Number = 5
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 2).SetStyle(objCostCellStyle)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 3).PutValue(ProcessNavigatorSupport.CDblRenvarex(j.Properties("CycleTime").Value))
-                                objCostCellStyle = mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 3).GetStyle()
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 2).SetStyle(objCostCellStyle)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 3).PutValue(ProcessNavigatorSupport.CDblRenvarex(objE2EP.Properties("CycleTime").Value))
+                                objCostCellStyle = mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 3).GetStyle()
                                 objCostCellStyle.Number = 1
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 3).SetStyle(objCostCellStyle)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 4).PutValue(ProcessNavigatorSupport.CDblRenvarex(j.Properties("ActivityTime").Value))
-                                objCostCellStyle = mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 4).GetStyle()
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 3).SetStyle(objCostCellStyle)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 4).PutValue(ProcessNavigatorSupport.CDblRenvarex(objE2EP.Properties("ActivityTime").Value))
+                                objCostCellStyle = mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 4).GetStyle()
                                 objCostCellStyle.Number = 1
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 4).SetStyle(objCostCellStyle)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 5).PutValue(ProcessNavigatorSupport.CDblRenvarex(j.Properties("ValueAddTime").Value))
-                                objCostCellStyle = mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 5).GetStyle()
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 4).SetStyle(objCostCellStyle)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 5).PutValue(ProcessNavigatorSupport.CDblRenvarex(objE2EP.Properties("ValueAddTime").Value))
+                                objCostCellStyle = mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 5).GetStyle()
                                 objCostCellStyle.Number = 1
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 5).SetStyle(objCostCellStyle)
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 6).PutValue(ProcessNavigatorSupport.CDblRenvarex(j.Properties("ProcessCycleEfficiency").Value))
-                                objCostCellStyle = mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 6).GetStyle()
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 5).SetStyle(objCostCellStyle)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 6).PutValue(ProcessNavigatorSupport.CDblRenvarex(objE2EP.Properties("ProcessCycleEfficiency").Value))
+                                objCostCellStyle = mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 6).GetStyle()
                                 objCostCellStyle.Number = 9
-                                mobjKeyMetricswWorksheet.Cells(intKeyMetricsPosition, 6).SetStyle(objCostCellStyle)
+                                mobjKeyMetricsWorksheet.Cells(intKeyMetricsPosition, 6).SetStyle(objCostCellStyle)
                                 intKeyMetricsPosition += 1
                             End If
 
@@ -395,7 +395,7 @@ Partial Public Class SimulateAndAggregate
                 Else
                     ' This is reported for each E2EP without a start point, and the loop
                     ' carries on with the rest.
-                    gEventProgress.RaiseAnticipatedExceptionFromString("Simulation Cannot Start", "No Start Point Identified corresponding to " & j.StartPointID)
+                    gEventProgress.RaiseAnticipatedExceptionFromString("Simulation Cannot Start", "No Start Point Identified corresponding to " & objE2EP.StartPointID)
                 End If
             Next
             ' On cancel nothing below runs: no files are written and Persist is not called.
@@ -407,8 +407,8 @@ Partial Public Class SimulateAndAggregate
                 mobjSummaryWorksheet.AutoFitColumns()
                 mobjOverviewWorksheet.AutoFilter.SetRange(5, 0, mobjOverviewWorksheet.Cells.EndCellInRow(5).Column)
                 mobjOverviewWorksheet.AutoFitColumns()
-                mobjKeyMetricswWorksheet.AutoFilter.SetRange(0, 0, mobjKeyMetricswWorksheet.Cells.EndCellInRow(0).Column)
-                mobjKeyMetricswWorksheet.AutoFitColumns()
+                mobjKeyMetricsWorksheet.AutoFilter.SetRange(0, 0, mobjKeyMetricsWorksheet.Cells.EndCellInRow(0).Column)
+                mobjKeyMetricsWorksheet.AutoFitColumns()
                 mobjSummaryWorkbook.Worksheets.RemoveAt("Sheet1")
                 ' Fills the table of contents before the first save, so both the Word and PDF
                 ' copies include it.
