@@ -58,8 +58,8 @@ Public Class PlanningChartGenerator
                     mstrFileName = ""
                 End If
             Else  'filename is to be created
-                Dim pathExists As String = FileSupport.GetExistingPath(value)
-                If FileSupport.IsPathWritable(pathExists) Then
+                Dim strExistingPath As String = FileSupport.GetExistingPath(value)
+                If FileSupport.IsPathWritable(strExistingPath) Then
                     mstrFileName = value
                 Else
                     gEventProgress.ReportEvent("The path '" & FileSupport.GetPath(value) & "' is not accessible or could not be created. Please select another file.", ProcessNavigatorConstants.enumMessageType.trException)
@@ -118,7 +118,7 @@ Public Class PlanningChartGenerator
                 ' Finally block, but only outside task pane mode.
                 If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
 
-                Dim colMaps As Collection(Of Renvarex.ProcessNavigator.Common.ProcessObjects.Node) = gProcessObjects.Maps.Nodes
+                Dim colNodes As Collection(Of Renvarex.ProcessNavigator.Common.ProcessObjects.Node) = gProcessObjects.Maps.Nodes
 
                 gEventProgress.RaiseDisplayProgressMessage("Gathering Planning Chart Data", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -126,7 +126,7 @@ Public Class PlanningChartGenerator
                 Dim arlNodesBySortKey As New ArrayList
 
                 ' This loop creates the ArrayList of chartable shapes
-                For Each objNode As Node In colMaps
+                For Each objNode As Node In colNodes
                     Dim objProperties As Properties = objNode.Properties
                     If objProperties.Contains("PlanInclude") Then
                         ' A PlanInclude value that does not convert still includes the node. Only
@@ -202,20 +202,20 @@ Public Class PlanningChartGenerator
 
                             Dim intYearsSpan As Integer = dteEndDate.Year - dteStartDate.Year
 
-                            Dim blnIsNonRecurring As Boolean
-                            ' The comparison ignores case. blnIsNonRecurring ends up True, meaning
+                            Dim blnIsRecurring As Boolean
+                            ' The comparison ignores case. blnIsRecurring ends up True, meaning
                             ' the node repeats, unless NonRecurring is "TRUE" or "YES".
                             Select Case objNode.Properties("NonRecurring").Value.ToUpper
                                 Case "TRUE", "YES"
-                                    blnIsNonRecurring = False
+                                    blnIsRecurring = False
                                 Case Else
-                                    blnIsNonRecurring = True
+                                    blnIsRecurring = True
                             End Select
 
                             ' The span value created in New arlNodesBySortKey assures that there is a valid end date
                             ProcessChartElement(objPlanningChartNew, objNode, dteStartDate, dteEndDate, False)
-                            ' The following loop adds recurrences when blnIsNonRecurring is set to True
-                            If blnIsNonRecurring Then
+                            ' The following loop adds recurrences when blnIsRecurring is set to True
+                            If blnIsRecurring Then
                                 ' Copies are shifted one year at a time up to the end year. For
                                 ' example, a start year two before the end year gives copies
                                 ' shifted by 1 and 2 years. A start year at or after the end year
@@ -308,11 +308,11 @@ Public Class PlanningChartGenerator
     Private Sub ProcessChartElement(objPlanningChart As PlanningChart, objNode As Node, dteStart As Date, dteEnd As Date, blnRecurrance As Boolean)
         Dim blnCreateElement As Boolean = False
         ' This loop makes the determination of which year charts apply to the item based on dteStart, dteEnd
-        For intYearSpan As Integer = dteStart.Year To dteEnd.Year
+        For intYear As Integer = dteStart.Year To dteEnd.Year
             If Cancelled Then Exit For
-            If intYearSpan >= mintStartYear Then
-                If intYearSpan <= mintEndYear Then
-                    Dim objPlanningChartPage As PlanningChartPage = GetOrCreatePlanningChartPage(objPlanningChart, intYearSpan)
+            If intYear >= mintStartYear Then
+                If intYear <= mintEndYear Then
+                    Dim objPlanningChartPage As PlanningChartPage = GetOrCreatePlanningChartPage(objPlanningChart, intYear)
 
                     ' The page is shown before the element is created on it.
                     objPlanningChartPage.Show(False)
@@ -358,12 +358,12 @@ Public Class PlanningChartGenerator
         Dim blnIsValidDate As Boolean = False
 
         If objProperties.Contains(strPropName) Then
-            Dim strStartDate As String = objProperties(strPropName).Value
+            Dim strDateValue As String = objProperties(strPropName).Value
             ' An empty value rejects the node without any message, unlike a missing or unparsable
             ' value.
-            If strStartDate <> "" Then
+            If strDateValue <> "" Then
                 Try
-                    dteTestDate = Date.Parse(strStartDate)
+                    dteTestDate = Date.Parse(strDateValue)
                     blnIsValidDate = True
                 Catch ex As FormatException
                     blnIsValidDate = False
