@@ -36,11 +36,11 @@ Public Class GenerateFilesFromExcel
         Dim enc As Encyclopaedia
         Dim blnNewMap As Boolean
         Dim colFilesToProcess As New Collection
-        Dim objRB As New clsRollback
+        Dim objRollback As New clsRollback
 
         ' Each recursive call opens and terminates its own rollback session, and restores it
         ' when the user has cancelled.
-        objRB.InitiateRollbackSession("Generate Files From Excel")
+        objRollback.InitiateRollbackSession("Generate Files From Excel")
 
         'Check if this is the initial import
         If mlngLevel = 0 Then
@@ -252,13 +252,13 @@ Public Class GenerateFilesFromExcel
         End If
 
         If gEventProgress.Cancelled Then
-            objRB.RestoreRollback()
+            objRollback.RestoreRollback()
             gEventProgress.CancelCompleted()
         Else
             gEventProgress.RaiseProgressEnd("Completed Import from Excel")
         End If
 
-        objRB.TerminateRollbackSession()
+        objRollback.TerminateRollbackSession()
 
     End Sub
 
@@ -346,9 +346,9 @@ Public Class GenerateFilesFromExcel
         Dim colConsoleMapsToCheck As Collection
         Dim colListOfSortedFiles As New Collection
         Dim objExcelDataDirectory As System.IO.DirectoryInfo
-        Dim objRB As New clsRollback
+        Dim objRollback As New clsRollback
 
-        objRB.InitiateRollbackSession("Import Properties from Excel")
+        objRollback.InitiateRollbackSession("Import Properties from Excel")
 
         'Get a list of files to process - either just one... 
         If strExcelFolder = "" Then
@@ -459,8 +459,8 @@ Public Class GenerateFilesFromExcel
                     Else
 
                         ' Look at every map in the console, and compare with the map from Excel 
-                        For Each consoleMapcolToCheck As Map In gProcessObjects.Maps
-                            colConsoleMapsToCheck.Add(consoleMapcolToCheck)
+                        For Each consoleMapToCheck As Map In gProcessObjects.Maps
+                            colConsoleMapsToCheck.Add(consoleMapToCheck)
                         Next
 
                     End If
@@ -545,10 +545,10 @@ Public Class GenerateFilesFromExcel
         ' On cancel, the whole run is rolled back, including maps already saved by earlier
         ' files.
         If gEventProgress.Cancelled Then
-            objRB.RestoreRollback()
+            objRollback.RestoreRollback()
         End If
 
-        objRB.TerminateRollbackSession()
+        objRollback.TerminateRollbackSession()
 
         gEventProgress.RaiseProgressEnd("Completed Import from Excel")
 
@@ -569,10 +569,10 @@ Public Class GenerateFilesFromExcel
         ' properties. A missing one is still added.
         If objConsoleMapElement.Properties.Contains(objExcelElementProperty.Name) Then
 
-            Dim colmapconsolemapelementshapeproperties As [Property] = objConsoleMapElement.Properties(objExcelElementProperty.Name)
+            Dim objConsoleMapElementProperty As [Property] = objConsoleMapElement.Properties(objExcelElementProperty.Name)
 
             'Step 1: see if there has been a change.
-            If colmapconsolemapelementshapeproperties.Value <> objExcelElementProperty.Value Then
+            If objConsoleMapElementProperty.Value <> objExcelElementProperty.Value Then
                 'Is this a special excel property such as xAbsoluteOnce or yAbsoluteOnce? If not continue.
                 'We dont want to update any properties with this name to avoid losing absoluteonce settings.
                 If objExcelElementProperty.Name.ToLower <> "xabsoluteonce" And objExcelElementProperty.Name.ToLower <> "yabsoluteonce" Then
@@ -582,7 +582,7 @@ Public Class GenerateFilesFromExcel
                     If CBool(RegistryInterface.ReadValue(Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Analyst Edition", "Import Properties White Space is Significant", False)) = True Then
                         blnFoundUpdates = True
                     Else
-                        If colmapconsolemapelementshapeproperties.Value.Trim = objExcelElementProperty.Value.Trim Then
+                        If objConsoleMapElementProperty.Value.Trim = objExcelElementProperty.Value.Trim Then
                             blnFoundUpdates = False
                         Else
                             blnFoundUpdates = True

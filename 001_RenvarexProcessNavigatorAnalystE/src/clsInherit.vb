@@ -19,13 +19,13 @@ Public Class clsInherit
 
     ' Perform inheritance. 
     Public Sub PerformInheritance()
-        Dim rb As clsRollback
+        Dim objRollback As clsRollback
 
         If gProcessObjects.Maps.Count > 0 Then
-            rb = New clsRollback
+            objRollback = New clsRollback
             ' The session is opened before any value changes, so the restore below covers
             ' everything this run changed.
-            rb.InitiateRollbackSession("Refresh Property Inheritance")
+            objRollback.InitiateRollbackSession("Refresh Property Inheritance")
 
             ' The progress total is the map count. Each processed map adds one step; maps after a
             ' cancel add none.
@@ -62,11 +62,11 @@ Public Class clsInherit
             ' after these properties are persisted.
             PersistProperties()
             If gEventProgress.Cancelled Then
-                rb.RestoreRollback()
+                objRollback.RestoreRollback()
                 gEventProgress.CancelCompleted()
             End If
-            rb.TerminateRollbackSession()
-            rb = Nothing
+            objRollback.TerminateRollbackSession()
+            objRollback = Nothing
         Else
             gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before inheriting Properties.",
                                                     ProcessNavigatorConstants.enumMessageType.trException)
