@@ -123,8 +123,8 @@ Public Class ResetLibraryFiles
             ' every map path starting with that root, trailing slash included. For example,
             ' root "C:\Prelive\" (11 characters) and map "C:\Prelive\Sales\Order.map" give
             ' "Sales\Order.map", which is then appended to the Live root.
-            Dim strMapRoot As String = objMap.FullPathAndFileName.Substring(m_strPreliveMapStoreRoot.Length)
-            Dim strLiveMapFullPathAndFileName As String = m_strLiveMapStoreRoot & strMapRoot
+            Dim strRelativeMapPath As String = objMap.FullPathAndFileName.Substring(m_strPreliveMapStoreRoot.Length)
+            Dim strLiveMapFullPathAndFileName As String = m_strLiveMapStoreRoot & strRelativeMapPath
 
             ' Copies only when the Live file is absent, so an existing Live map is never
             ' overwritten.
@@ -157,9 +157,9 @@ Public Class ResetLibraryFiles
 
         For Each objMap As Map In gProcessObjects.Maps
             ' Same relative-path rule as the Prelive copy, here against the Live root.
-            Dim strMapRoot As String = objMap.FullPathAndFileName.Substring(m_strLiveMapStoreRoot.Length)
-            Dim strPreliveMapFullPathAndFileName As String = m_strPreliveMapStoreRoot & strMapRoot
-            Dim strSandpitMapFullPathAndFileName As String = m_strSandpitMapStoreRoot & strMapRoot
+            Dim strRelativeMapPath As String = objMap.FullPathAndFileName.Substring(m_strLiveMapStoreRoot.Length)
+            Dim strPreliveMapFullPathAndFileName As String = m_strPreliveMapStoreRoot & strRelativeMapPath
+            Dim strSandpitMapFullPathAndFileName As String = m_strSandpitMapStoreRoot & strRelativeMapPath
 
             ' Sandpit and Prelive are checked independently, so a failed copy to one does not
             ' skip the other.
@@ -275,9 +275,9 @@ Public Class ResetLibraryFiles
             For Each objNode As Node In objMap.Nodes
                 Try
                     ' A missing property throws here, and the node is counted as not ready.
-                    Dim strReadyForAapproval As String = objNode.Properties("ReadyForApproval").Value
+                    Dim strReadyForApproval As String = objNode.Properties("ReadyForApproval").Value
 
-                    If strReadyForAapproval.ToLower = "yes" Then
+                    If strReadyForApproval.ToLower = "yes" Then
                         intTotalReadyForApprovalShapes += 1
                     End If
                 Catch ex As Exception

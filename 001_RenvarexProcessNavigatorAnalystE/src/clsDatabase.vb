@@ -1453,7 +1453,7 @@ Friend Class clsDatabase
 		Try
 			blnOkToContinue = True
 			
-			Dim hadACrack As Boolean = False
+			Dim blnBackupNameCheckFailed As Boolean = False
 			
 			mstrTempFileName = GetUniqueFilename("tmp")
 			
@@ -1490,7 +1490,7 @@ Friend Class clsDatabase
 								Catch objException As Exception
 									' When checking a backup name throws, the name is cleared so
 									' the loop ends, and the export is stopped below.
-									hadACrack = True
+									blnBackupNameCheckFailed = True
 									strBackUpFileName = ""
 									blnFileExists = False
 								End Try
@@ -1508,10 +1508,10 @@ Friend Class clsDatabase
 									End Try
 								End If
 							Catch objException As Exception
-								hadACrack = True
+								blnBackupNameCheckFailed = True
 							End Try
 						End If
-						If hadACrack Then
+						If blnBackupNameCheckFailed Then
 							gEventProgress.RaiseAnticipatedExceptionFromString(2663, "")
 							blnOkToContinue = False
 						Else
@@ -1539,7 +1539,7 @@ Friend Class clsDatabase
 					End If
 					' The temp copy is made even when no backup path is set, so the export never
 					' writes into the user's file while it runs.
-					If Not hadACrack Then
+					If Not blnBackupNameCheckFailed Then
 						mconAdoConnection = New ADODB.Connection
 						Try
 							CopyFile(FileName, mstrTempFileName)

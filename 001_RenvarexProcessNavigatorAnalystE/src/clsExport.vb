@@ -88,17 +88,17 @@ Public Class clsExport
     Private Function GetExportDescription(ByVal enumExportFormat As ProcessNavigatorConstants.ExportFormats) As String
 
         ' Any format other than the two below is described as "Unknown Format".
-        Dim strExportDescrivePtion As String = "Unknown Format"
+        Dim strExportDescription As String = "Unknown Format"
 
         Select Case enumExportFormat
 
             Case ProcessNavigatorConstants.ExportFormats.trVisio
-                strExportDescrivePtion = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToVisio)
+                strExportDescription = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToVisio)
             Case ProcessNavigatorConstants.ExportFormats.trMultipleExcel
-                strExportDescrivePtion = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToMultipleExcel)
+                strExportDescription = GetResourceString(AssemblyConstants.enumResourceStringID.trIDExportingToMultipleExcel)
         End Select
 
-        Return strExportDescrivePtion
+        Return strExportDescription
 
     End Function
 

@@ -43,7 +43,7 @@ Public Class clsOpc
         Dim objSolutionUtility As New Encyclopaedia
         Dim strResult As String
         Dim StrExceptionMessage As String
-        Dim eioPackagingException As MatchedDeliverablePairsLockedFile
+        Dim objLockedFile As MatchedDeliverablePairsLockedFile
         Dim objRollback As New clsRollback
 
         Try
@@ -64,8 +64,8 @@ Public Class clsOpc
                 ' Locked files found while building the matched pairs are reported once here,
                 ' under the reports functionality, and recorded by path so the loop below skips
                 ' them without a second alert.
-                For Each eioPackagingException In gProcessObjects.Maps.MatchedDeliverablePairsLockedFiles
-                    Dim objPackagingException = eioPackagingException
+                For Each objLockedFile In gProcessObjects.Maps.MatchedDeliverablePairsLockedFiles
+                    Dim objPackagingException = objLockedFile
                     ProcessLockedFileException(gProcessObjects.Maps.Item(objPackagingException.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objPackagingException.IOException)
                     objSolutionUtility.Add(objPackagingException.FullPathAndFileName, objPackagingException.FullPathAndFileName)
                 Next
@@ -229,7 +229,7 @@ Public Class clsOpc
         Dim strMessage As String
         Dim objSolutionUtility As New Encyclopaedia
         Dim StrExceptionMessage As String
-        Dim eioPackagingException As MatchedDeliverablePairsLockedFile
+        Dim objLockedFile As MatchedDeliverablePairsLockedFile
         Dim objRollback As clsRollback
 
         Try
@@ -251,8 +251,8 @@ Public Class clsOpc
 
                 ' The locked-file list comes from the cache just generated, so it must be read
                 ' after Generate.
-                For Each eioPackagingException In gProcessObjects.Maps.MatchedMapPagesByDelTypeCache.MatchedDeliverablePairsLockedFiles
-                    Dim objPackagingException = eioPackagingException
+                For Each objLockedFile In gProcessObjects.Maps.MatchedMapPagesByDelTypeCache.MatchedDeliverablePairsLockedFiles
+                    Dim objPackagingException = objLockedFile
                     ProcessLockedFileException(gProcessObjects.Maps.Item(objPackagingException.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objPackagingException.IOException)
                     objSolutionUtility.Add(objPackagingException.FullPathAndFileName, objPackagingException.FullPathAndFileName)
                 Next
