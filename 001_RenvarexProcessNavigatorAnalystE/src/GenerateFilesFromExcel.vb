@@ -148,7 +148,7 @@ Public Class GenerateFilesFromExcel
                                 ' A map that isn't loaded is loaded temporarily, only so its
                                 ' approval state can be read.
                                 If Not blnNewMap Then gProcessObjects.Maps.Add(strMapName)
-                                blnMapIsUndergoingApproval = CType(gProcessObjects.Maps.Item(strMapName), Map).UndergoingApproval
+                                blnMapIsUndergoingApproval = gProcessObjects.Maps.Item(strMapName).UndergoingApproval
                                 ' A temporarily loaded map is always unloaded again. A map
                                 ' that was already loaded is unloaded only when it isn't
                                 ' undergoing approval, so a map pending approval stays loaded

@@ -265,7 +265,7 @@ Partial Public Class SimulateAndAggregate
             mobjPSRBuilder.Writeln()
             ' The count covers every E2EP, including any later skipped for having no start
             ' point. For one process it reads "There is 1 such Process".
-            mobjPSRBuilder.Writeln("It contains a process status report for each End-to-end Process found in the site. There " & CStr(If(intProcessCount = 1, "is ", "are ")) & intProcessCount.ToString & " such " & CStr(If(intProcessCount = 1, "Process ", "Processes ")) & " in this report.")
+            mobjPSRBuilder.Writeln("It contains a process status report for each End-to-end Process found in the site. There " & If(intProcessCount = 1, "is ", "are ") & intProcessCount.ToString & " such " & If(intProcessCount = 1, "Process ", "Processes ") & " in this report.")
             mobjPSRBuilder.Writeln("The report is organised and grouped according to the triggering Deliverable of each End-to-end Process as shown below:")
             mobjPSRBuilder.Writeln()
             mobjPSRBuilder.InsertTableOfContents("\o ""1-3"" \h \z \u")

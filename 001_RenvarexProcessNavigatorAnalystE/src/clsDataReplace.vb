@@ -209,7 +209,7 @@ Public Class clsDataReplace
             blnChanged = False
             If strNodes <> "" Then
                 For Each strElement As String In arrNodes
-                    If strElement.ToLower = (objCurrentElement.ParentMap.FullPathAndFileName & "!" & CStr(objCurrentElement.UniqueID)).ToLower Then
+                    If strElement.ToLower = (objCurrentElement.ParentMap.FullPathAndFileName & "!" & objCurrentElement.UniqueID).ToLower Then
                         blnChanged = True
                         Exit For
                     End If
