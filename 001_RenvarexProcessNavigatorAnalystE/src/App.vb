@@ -50,16 +50,14 @@ Public Class App
     Friend Shared ReadOnly Property ExecutingAssembly() As String
         Get
             ' Full path of the loaded assembly file, including the file name.
-            Dim l_strExecutingAssembly As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-            Return l_strExecutingAssembly
+            Return System.Reflection.Assembly.GetExecutingAssembly().Location
         End Get
     End Property
 
     Friend Shared ReadOnly Property Path() As String
         Get
             ' The folder part of ExecutingAssembly, derived by FileSupport.GetPath.
-            Dim l_strPath As String = Renvarex.ProcessNavigator.Common.Helper.FileSupport.GetPath(ExecutingAssembly)
-            Return l_strPath
+            Return Renvarex.ProcessNavigator.Common.Helper.FileSupport.GetPath(ExecutingAssembly)
         End Get
     End Property
 

@@ -65,9 +65,8 @@ Public Class clsOpc
                 ' under the reports functionality, and recorded by path so the loop below skips
                 ' them without a second alert.
                 For Each objLockedFile In gProcessObjects.Maps.MatchedDeliverablePairsLockedFiles
-                    Dim objPackagingException = objLockedFile
-                    ProcessLockedFileException(gProcessObjects.Maps.Item(objPackagingException.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objPackagingException.IOException)
-                    objSolutionUtility.Add(objPackagingException.FullPathAndFileName, objPackagingException.FullPathAndFileName)
+                    ProcessLockedFileException(gProcessObjects.Maps.Item(objLockedFile.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objLockedFile.IOException)
+                    objSolutionUtility.Add(objLockedFile.FullPathAndFileName, objLockedFile.FullPathAndFileName)
                 Next
                 gEventProgress.RaiseProgressBegin("Refreshing Off-page Connectors", mobjMaps.Count, ProcessNavigatorConstants.MessageStatus.trMedium, True)
                 ' The session starts before any file is opened, so every save in the loop falls
@@ -252,9 +251,8 @@ Public Class clsOpc
                 ' The locked-file list comes from the cache just generated, so it must be read
                 ' after Generate.
                 For Each objLockedFile In gProcessObjects.Maps.MatchedMapPagesByDelTypeCache.MatchedDeliverablePairsLockedFiles
-                    Dim objPackagingException = objLockedFile
-                    ProcessLockedFileException(gProcessObjects.Maps.Item(objPackagingException.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objPackagingException.IOException)
-                    objSolutionUtility.Add(objPackagingException.FullPathAndFileName, objPackagingException.FullPathAndFileName)
+                    ProcessLockedFileException(gProcessObjects.Maps.Item(objLockedFile.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trReports, objLockedFile.IOException)
+                    objSolutionUtility.Add(objLockedFile.FullPathAndFileName, objLockedFile.FullPathAndFileName)
                 Next
 
                 For l = mobjMaps.Count To 1 Step -1
