@@ -11,7 +11,7 @@ Public Class RefreshLevels
 		Dim objRollback As New clsRollback
 		pMapCount = gProcessObjects.Maps.Count
 
-		gEventProgress.RaiseProgressBegin("Refreshing Levels", pMapCount, 2, True)
+		gEventProgress.RaiseProgressBegin("Refreshing Levels", pMapCount, ProcessNavigatorConstants.MessageStatus.trMedium, True)
 
 		If pMapCount > 0 Then
 			Try
@@ -27,7 +27,7 @@ Public Class RefreshLevels
 							If objNode.Properties(LevelPropertyName).Value.ToString.ToLower <> objNode.Level.ToString.ToLower Then
 
 								objMap.AddUpdateCustomPropertyLoadTimeAction(objNode.MatchingReference, _
-								LevelPropertyName, objNode.Level.ToString, 0)
+								LevelPropertyName, objNode.Level.ToString, ProcessNavigatorConstants.enumVisioDataTypes.trString)
 
 							End If
 						Catch
@@ -39,23 +39,23 @@ Public Class RefreshLevels
 					' are not saved.
 					If gEventProgress.Cancelled Then Exit For
 					objMap.SaveLoadTimeActions()
-					gEventProgress.RaiseProgressIncrement("Completed " & objMap.FullPathAndFileName, 3, Nothing)
+					gEventProgress.RaiseProgressIncrement("Completed " & objMap.FullPathAndFileName, ProcessNavigatorConstants.MessageStatus.trHigh, Nothing)
 				Next
 			Catch ex As Exception
 				gEventProgress.RaiseUnanticipatedException("An error occurred when refreshing levels.", ex)
 			Finally
 				If gEventProgress.Cancelled Then
-					gEventProgress.RaiseProgressEnd("Refresh Level cancelled by user.", 2, False)
+					gEventProgress.RaiseProgressEnd("Refresh Level cancelled by user.", ProcessNavigatorConstants.MessageStatus.trMedium, False)
 					' Undoes the maps already saved since the session began.
 					objRollback.RestoreRollback()
 				Else
-					gEventProgress.RaiseProgressEnd("Completed Refresh Levels", 2, False)
+					gEventProgress.RaiseProgressEnd("Completed Refresh Levels", ProcessNavigatorConstants.MessageStatus.trMedium, False)
 				End If
 				gEventProgress.CancelCompleted()
 				objRollback.TerminateRollbackSession()
 			End Try
 		Else
-			gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Refreshing Levels.", 2)
+			gEventProgress.ReportEvent("There are no maps loaded. Load at least one map before Refreshing Levels.", ProcessNavigatorConstants.enumMessageType.trException)
 		End If
 		gEventProgress.CancelCompleted()
 	End Sub
