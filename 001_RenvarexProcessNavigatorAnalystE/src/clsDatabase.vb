@@ -1512,7 +1512,7 @@ Friend Class clsDatabase
 							End Try
 						End If
 						If blnBackupNameCheckFailed Then
-							gEventProgress.RaiseAnticipatedExceptionFromString(2663, "")
+							gEventProgress.RaiseAnticipatedExceptionFromString(AssemblyConstants.enumResourceStringID.trIdclsDBNoAccessFatalMsg, "")
 							blnOkToContinue = False
 						Else
 							Try
