@@ -560,7 +560,6 @@ Partial Friend Class frmMain
         Dim objLevels As RefreshLevels
         Try
             objLevels = New RefreshLevels
-            ' Added for Bugzilla ID 3612
             ProcessFileChanges = False
             objLevels.RefreshLevels()
             ' The flag should be set to True explicitly
