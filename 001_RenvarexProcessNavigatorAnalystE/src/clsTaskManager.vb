@@ -1114,7 +1114,7 @@ Friend Class clsTaskManager
             ' SETMULTIMAPROOT task run by this instance, and it is Nothing if no such task has
             ' run yet. A task set therefore needs to set the multi-map root before
             ' IMPORTFROMEXCEL.
-            strTargetPath = ssimportfromexcel
+            strTargetPath = mstrImportFromExcelFolder
 
             gEventProgress.ReportEvent(GetResourceString(AssemblyConstants.enumResourceStringID.trIDCmdLineImportExcelFiles))
             genFilesFromExcel = New GenerateFilesFromExcel
@@ -1524,7 +1524,7 @@ Friend Class clsTaskManager
         Dim intStartYear As Integer
         Dim intEndYear As Integer
         Dim blnRowRecurrence As Boolean
-        Dim pcripGenerator As PlanningChartGenerator
+        Dim pcGenerator As PlanningChartGenerator
 
         blnArgumentDefinitionsValid = ValidateTaskArgumentExistence(colPlanningChartArgumentDefinitions, encTaskAttributes)
         If blnArgumentDefinitionsValid Then
@@ -1537,8 +1537,8 @@ Friend Class clsTaskManager
                 blnRowRecurrence = CBool(encTaskAttributes(UCase(c_mstrExportToPlanningChartTaskArgumentRowRecurrence)))
                 FileSupport.CreatePath(FileSupport.GetPath(strTargetFile))
                 LoadDocuments()
-                pcripGenerator = New PlanningChartGenerator(strTargetFile, intStartYear, intEndYear, blnRowRecurrence)
-                pcripGenerator.GeneratePlanningChart(False)
+                pcGenerator = New PlanningChartGenerator(strTargetFile, intStartYear, intEndYear, blnRowRecurrence)
+                pcGenerator.GeneratePlanningChart(False)
             End If
         End If
     End Sub
@@ -1680,7 +1680,7 @@ Friend Class clsTaskManager
                 strNewFolder = CStr(.Item(UCase(c_mstrSetMultiMapTaskArgumentNewFolder)))
 
                 'Remember the folder so that the Import from Excel task uses it as its target.
-                ssimportfromexcel = strNewFolder
+                mstrImportFromExcelFolder = strNewFolder
             End With
 
             Try
@@ -1707,7 +1707,7 @@ Friend Class clsTaskManager
     ''' Written only by ProcessSetMultiMapTask and read only by ProcessImportExcelFilesTask. It
     ''' lasts for the life of this instance, across task sets.
     ''' </summary>
-    Private ssimportfromexcel As String
+    Private mstrImportFromExcelFolder As String
 
     ''' <summary>
     ''' Changes the intranet root that later tasks in the run use.

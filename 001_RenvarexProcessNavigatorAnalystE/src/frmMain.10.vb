@@ -332,7 +332,7 @@ Partial Friend Class frmMain
         Dim itmMap As System.Windows.Forms.ListViewItem
         Dim strPath As String
         Dim strFile As String
-        Dim _MapTest As Map = Nothing
+        Dim objMap As Map = Nothing
         Dim objProcessHierarchy As ProcessHierarchy
         Dim objPlanningChart As PlanningChart
         Dim objE2EDiagram As E2EDiagram
@@ -404,8 +404,8 @@ Partial Friend Class frmMain
         End If
 
         If blnLoaded Then
-            _MapTest = gProcessObjects.Maps.Item(strMap)
-            With _MapTest
+            objMap = gProcessObjects.Maps.Item(strMap)
+            With objMap
 
                 'Creates a string representing Map complexity
                 strComplexity = CStr(.Activities.Count + .Deliverables.Count)
@@ -426,7 +426,7 @@ Partial Friend Class frmMain
         ' Runs after the status column (index 6) exists and before the full path is added. A file
         ' matching none of the cases keeps the plain "Not Loaded" text in default colours.
         If blnLoaded Then
-            SetMapLoadStatus(itmMap, _MapTest.LoadStatus)
+            SetMapLoadStatus(itmMap, objMap.LoadStatus)
         ElseIf blnLoadedAsProcessHierarchy Then
             objProcessHierarchy = gProcessObjects.ProcessHierarchies.Item(strMap)
             SetMapLoadStatus(itmMap, objProcessHierarchy.LoadStatus)

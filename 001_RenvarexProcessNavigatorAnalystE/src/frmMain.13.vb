@@ -48,7 +48,7 @@ Partial Friend Class frmMain
             ' File-change processing is suspended while files are created and moved, and restored
             ' in the outer Finally. In AutomationActivation mode it is left untouched both times.
             If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = False
-            Dim ep = gfrmMainMDI.SnapshotLoadedFiles
+            Dim encSnapshot = gfrmMainMDI.SnapshotLoadedFiles
             Dim UndergoingApproval As New Collection(Of String)
             ' Every map under the root is loaded just for the approval check. The Finally puts the
             ' load state back to the snapshot even if loading throws.
@@ -58,7 +58,7 @@ Partial Friend Class frmMain
                     If m.UndergoingApproval Then UndergoingApproval.Add(m.FullPathAndFileName)
                 Next
             Finally
-                gfrmMainMDI.RevertLoadStatusToSnapshot(ep)
+                gfrmMainMDI.RevertLoadStatusToSnapshot(encSnapshot)
             End Try
 
             If UndergoingApproval.Count > 0 Then

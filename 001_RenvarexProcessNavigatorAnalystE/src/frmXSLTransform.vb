@@ -54,7 +54,7 @@ Public Class frmXSLTransform
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim xslt As New XslCompiledTransform
-        Dim acentt As New clsReportGenerator
+        Dim objReportGenerator As New clsReportGenerator
         Dim blnOK As Boolean = True
         Dim strXMLFileName As String = Nothing
         Dim blnDeleteXMLFileAfterProcessing As Boolean = False
@@ -101,8 +101,8 @@ Public Class frmXSLTransform
                         End If
                         gEventProgress.RaiseDisplayProgressMessage("Applying User Defined Report " & Me.txtXSLFile.Text, ProcessNavigatorConstants.MessageStatus.trLow)
                         Try
-                            xslt.Transform(strXMLFileName, acentt.GetFileName(StripReportNameFromXSLFileName(sXSLFile)))
-                            acentt.DisplayReport()
+                            xslt.Transform(strXMLFileName, objReportGenerator.GetFileName(StripReportNameFromXSLFileName(sXSLFile)))
+                            objReportGenerator.DisplayReport()
                         Catch exXml As XmlException
                             gEventProgress.RaiseAnticipatedExceptionFromString("It was not possible to generate the custom report." & Environment.NewLine & _
                                                                            "Check that the report definition file is a valid XSL transform, and that a valid XML catalogue has been selected." & Environment.NewLine & _
