@@ -50,12 +50,12 @@ Partial Friend Class frmOptions
                 enuOPCStyle = AssemblyConstants.enumOPCStyle.trSingleOPC
             End If
             ' The enum is stored as its integer value.
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Style", CType(CInt(enuOPCStyle), Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Style", CInt(enuOPCStyle))
 
             ' This is saved even while the checkbox is disabled because multiple OPCs are
             ' selected.
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Enforce Level Matching", CType(chkEnforceLevelMatching.Checked, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Top Level Link Only", CType(chkTopLevelLinkOnly.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Enforce Level Matching", chkEnforceLevelMatching.Checked)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "OPC Top Level Link Only", chkTopLevelLinkOnly.Checked)
 
             If blnExitFunction = False Then
 
@@ -70,7 +70,7 @@ Partial Friend Class frmOptions
 
                     If Not strSelectedFolder = "" Then
                         If FileSupport.FileExists(strSelectedFolder) = True Then
-                            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Task Definition File", CType(strSelectedFolder, Object))
+                            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Task Definition File", strSelectedFolder)
                         Else
                             gEventProgress.ReportEvent(Replace(GetResourceString(AssemblyConstants.enumResourceStringID.tridfrmOptionFileNotFoundMsg), "%s", "'" & strSelectedFolder & "'", 1, -1, CompareMethod.Text), ProcessNavigatorConstants.enumMessageType.trException)
                             blnExitFunction = True
@@ -96,7 +96,7 @@ Partial Friend Class frmOptions
                             strSelectedFolder = ""
                         End If
 
-                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Task Definition File", CType(strSelectedFolder, Object))
+                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Task Definition File", strSelectedFolder)
                     End If
                 End If
 
@@ -106,14 +106,14 @@ Partial Friend Class frmOptions
                 ' A non-empty archive location is stored as typed, with no check that the folder
                 ' exists. Only the default is checked.
                 If Not strSelectedFolder = "" Then
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Archive Location", CType(strSelectedFolder, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Archive Location", strSelectedFolder)
                 Else
                     strSelectedFolder = GetDefaultLogArchiveLocation()
                     If FileSupport.PathExists(strSelectedFolder) = False Then
                         strSelectedFolder = ""
                     End If
 
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Archive Location", CType(strSelectedFolder, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Archive Location", strSelectedFolder)
                 End If
 
                 ' blnExitFunction may have been set by the task file check, so this skips the
@@ -128,7 +128,7 @@ Partial Friend Class frmOptions
                     If strSelectedFolder = "" Then
                         strSelectedFolder = ProcessNavigatorSupport.GetDefaultIntranetFolder
                     End If
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Intranet", CType(strSelectedFolder, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Intranet", strSelectedFolder)
 
                     'save Multi-Map location
                     strSelectedFolder = txtMultiMapRootLocation.Text
@@ -144,7 +144,7 @@ Partial Friend Class frmOptions
                     If strSelectedFolder = "" Then
                         strSelectedFolder = ProcessNavigatorSupport.GetDefaultRollbackFolder
                     End If
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Rollbacks", CType(strSelectedFolder, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Rollbacks", strSelectedFolder)
 
                     ' This reads chkEnableProcessMetrics, so the metrics paths are saved in the same
                     ' save that enables process metrics.
@@ -153,31 +153,31 @@ Partial Friend Class frmOptions
                         If strSelectedFolder = "" Then
                             strSelectedFolder = ProcessNavigatorSupport.ProcessNavigatorTemplateAndStencilsFolder
                         End If
-                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Templates", CType(strSelectedFolder, Object))
+                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Templates", strSelectedFolder)
 
                         strSelectedFolder = txtProcessMetricsReportOutput.Text
                         If strSelectedFolder = "" Then
                             strSelectedFolder = GetDefaultProcessMetricsFolder()
                         End If
-                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Output Path", CType(strSelectedFolder, Object))
+                        RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Output Path", strSelectedFolder)
                     End If
 
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Block Excel Export", CType(chkBlockExport.Checked, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Block Excel Export", chkBlockExport.Checked)
                     ' The shape limit is converted to Integer. The purge days and simulation
                     ' counts below are passed as boxed Decimal values.
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Excel Max Non Renvarex Shapes", CType(CInt(Me.udMaxNonRenvarexShapes.Value), Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Excel Max Non Renvarex Shapes", CInt(Me.udMaxNonRenvarexShapes.Value))
 
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Import Properties White Space is Significant", CType(Me.chkWhiteSpaceIsSignificant.Checked, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Import Properties White Space is Significant", Me.chkWhiteSpaceIsSignificant.Checked)
 
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Create Label and Prompt", CType(Me.chkCreateLabel.Checked, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Create Label and Prompt", Me.chkCreateLabel.Checked)
 
                     'Allow user to specify "Yes Datafield" or "No Datafield" for prompts
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Override Data Types", CType(Me.chkOverrideDataTypes.Checked, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Override Data Types", Me.chkOverrideDataTypes.Checked)
                     ' The path is saved whether or not the override is checked, and it is not
                     ' validated here.
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Override Properties File", CType(Me.txtPropertiesXMLFile.Text, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Override Properties File", Me.txtPropertiesXMLFile.Text)
 
-                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Aspose", CType(Me.chkAspose.Checked, Object))
+                    RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Aspose", Me.chkAspose.Checked)
 
 
                 End If
@@ -187,8 +187,8 @@ Partial Friend Class frmOptions
             ' the form stays open.
             gfrmMainMDI.AdvancedMode = chkRunInAdvancedMode.Checked
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Always Add Replace Hyperlink LTA", CType(chkAddRHLTA.Checked, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Rollback", CType(chkEnableRollback.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Always Add Replace Hyperlink LTA", chkAddRHLTA.Checked)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Rollback", chkEnableRollback.Checked)
 
             'default to roll back after execution
             Dim blnDeleteRollbackOnCompletion As Boolean
@@ -199,46 +199,46 @@ Partial Friend Class frmOptions
                 blnDeleteRollbackOnCompletion = True
             End If
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Delete Rollback Sets on Completion", CType(blnDeleteRollbackOnCompletion, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Rollback Purge Days", CType(Me.numRollbackPurgeDays.Value, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Delete Rollback Sets on Completion", blnDeleteRollbackOnCompletion)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Rollback Purge Days", Me.numRollbackPurgeDays.Value)
 
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "End-to-End Diagram Ungroup on Drop", CType(chkUngroupOnDrop.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "End-to-End Diagram Ungroup on Drop", chkUngroupOnDrop.Checked)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Put Process Islands on Separate Page", CType(chkProcessIslands.Checked, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Runs", CType(numSimulationRuns.Value, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Iterations Maximim", CType(numSweepMax.Value, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Write to Map", CType(chkAggregateVertically.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Put Process Islands on Separate Page", chkProcessIslands.Checked)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Runs", numSimulationRuns.Value)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Iterations Maximim", numSweepMax.Value)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Simulation Write to Map", chkAggregateVertically.Checked)
             ' SelectedItem is passed through unconverted and is Nothing when no time unit is
             ' selected.
             RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Time Units", cbTimeUnits.SelectedItem)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics File", CType(txtProcessMetrics.Text, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Web Server Root", CType(txtWebServerRoot.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics File", txtProcessMetrics.Text)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Process Metrics Web Server Root", txtWebServerRoot.Text)
 
             'Feedback
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Delete Duplicate Feedback E-mails", CType(chkDeleteDuplicates.Checked, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "AutoLevel Property Name", CType(txtLevelPropertyName.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Delete Duplicate Feedback E-mails", chkDeleteDuplicates.Checked)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "AutoLevel Property Name", txtLevelPropertyName.Text)
 
             'matching rules
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Matching Rules File", CType(txtMatchingRules.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Matching Rules File", txtMatchingRules.Text)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Open Cross Library Link in New Window", CType(chkOpenInNewWindow.Checked, Object))
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Colour Cross Library Off-Page Connectors", CType(chkColourParentDeliverable.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Open Cross Library Link in New Window", chkOpenInNewWindow.Checked)
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Colour Cross Library Off-Page Connectors", chkColourParentDeliverable.Checked)
 
             'progress log
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Progress Window to File", CType(chkLogProgressWindow.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log Progress Window to File", chkLogProgressWindow.Checked)
 
             ' The audit trail flag is set both here and in mblnAuditTrail below.
             ProcessNavigatorSupport.LogAuditTrail = chkAuditTrail.Checked
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Audit Trail", CType(txtAuditTrail.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Audit Trail", txtAuditTrail.Text)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Progress Log", CType(txtProgressLog.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Progress Log", txtProgressLog.Text)
 
             'Action Required
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log User Actions Required Window to File", CType(chkLogActionWindow.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Log User Actions Required Window to File", chkLogActionWindow.Checked)
 
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "User Actions Required Log", CType(txtUARLog.Text, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "User Actions Required Log", txtUARLog.Text)
 
             ' The same flags and file names are copied into the shared ProcessNavigatorSupport
             ' fields as well as the registry.
@@ -251,13 +251,13 @@ Partial Friend Class frmOptions
             ProcessNavigatorSupport.mstrAuditTrailFileName = txtAuditTrail.Text
 
             'Feedback
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Allow Only 1 Feedback E-mail", CType(chk1FeedbackEmail.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Allow Only 1 Feedback E-mail", chk1FeedbackEmail.Checked)
 
             ' The value written here matches the checkbox state used by the check above.
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Process Metrics", CType(chkEnableProcessMetrics.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Process Metrics", chkEnableProcessMetrics.Checked)
 
             'enable DFL - if unset then exception kills session + there is no opt-in/out form
-            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Distributed File Locking", CType(chkEnableDFL.Checked, Object))
+            RegistryInterface.WriteValue(Registry.CurrentUser, "SOFTWARE\Renvarex\" & "Process Navigator\Analyst Edition", "Enable Distributed File Locking", chkEnableDFL.Checked)
 
         Catch ex As Exception
             ' Settings written before the failure stay in the registry and later ones are lost.
@@ -326,9 +326,9 @@ Partial Friend Class frmOptions
 
     Private Sub optMultipleOPC_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optMultipleOPC.CheckedChanged
         If optMultipleOPC.Checked Then
-            Me.picOPCDisplay.Image = CType(GetResourceBitmap(AssemblyConstants.enumResourceBitmapID.trMultipleOPC), Image)
+            Me.picOPCDisplay.Image = GetResourceBitmap(AssemblyConstants.enumResourceBitmapID.trMultipleOPC)
         Else
-            Me.picOPCDisplay.Image = CType(GetResourceBitmap(AssemblyConstants.enumResourceBitmapID.trSingleOPC), Image)
+            Me.picOPCDisplay.Image = GetResourceBitmap(AssemblyConstants.enumResourceBitmapID.trSingleOPC)
         End If
     End Sub
 

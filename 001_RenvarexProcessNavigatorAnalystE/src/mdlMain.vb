@@ -1236,7 +1236,7 @@ Module mdlMain
         Static lngLogginStrength As MessageStatus
 
         If lngLogginStrength = CType(0, MessageStatus) Then
-            lngLogginStrength = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", CType(MessageStatus.trMedium, Object)), ProcessNavigatorConstants.MessageStatus)
+            lngLogginStrength = CType(RegistryInterface.ReadValue(Registry.CurrentUser, "Software\Renvarex\Process Navigator", "Logging Strength", MessageStatus.trMedium), ProcessNavigatorConstants.MessageStatus)
         End If
 
         If ProcessNavigatorSupport.mblnProgressLog Then
