@@ -102,7 +102,7 @@ Public Class E2EGenerator
                             For Each objRouteElement In objRoute
                                 ' Inclusion is decided by the page of the element's containing
                                 ' node, not by the element itself.
-                                CType(CType(objRouteElement, ElementBase).ContainingNode, ElementBase).MapPage.ExcludeTreeFromSolutionXML = False
+                                objRouteElement.ContainingNode.MapPage.ExcludeTreeFromSolutionXML = False
                             Next
                         Next
 

@@ -269,7 +269,7 @@ Partial Friend Class frmMain
     Private Sub mnuXMLCatalogue_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuXMLCatalogue.Click, tbarExportToXMLCatalogue.Click
         Call EnableInteraction(False)
         Try
-            If DirectCast(gProcessObjects.Maps, Renvarex.ProcessNavigator.Common.ProcessObjects.DocumentsBase).Count > 0 Then
+            If gProcessObjects.Maps.Count > 0 Then
                 Me.SaveFileDialog1.Title = "Specify Process Navigator XML Catalogue File"
                 Me.SaveFileDialog1.DefaultExt = "xml"
                 Me.SaveFileDialog1.Filter = "XML|*.xml"
