@@ -383,7 +383,6 @@ Friend Class clsReportGenerator
     Public Function GetReportsFolder() As String
 
         Dim strReportsFolder As String = Nothing
-        Dim strRetVal As String = ""
         Dim blnFolderIsGood As Boolean
         Dim blnAccessDenied As Boolean
         Dim strDefaultReportsFolder As String
@@ -425,8 +424,7 @@ Friend Class clsReportGenerator
             strReportsFolder = FileSupport.GetTempFolder()
         End If
 
-        strRetVal = strReportsFolder
-        Return strRetVal
+        Return strReportsFolder
 
     End Function
 

@@ -534,12 +534,7 @@ Partial Friend Class frmMain
     ''' </summary>
     Private Function CreateFirstColumnString(ByVal strFile As String) As String
 
-        Dim strTemp As String
-
-
-        strTemp = FileSupport.GetRelativePathFromMMR(strFile)
-
-        Return strTemp
+        Return FileSupport.GetRelativePathFromMMR(strFile)
 
     End Function
 
