@@ -59,88 +59,88 @@ Partial Friend Class frmMain
                         End If
                     Next
 
-                    With itmMap.SubItems(6)
+                    With itmMap.SubItems(enumMapsListColumn.trLoadState)
                         .Text = mc_strIncorrectFileType
                         .BackColor = Color.IndianRed
                         .ForeColor = Color.White
                     End With
 
                     'Set complexity to be not applicable
-                    itmMap.SubItems(5).Text = "-"
+                    itmMap.SubItems(enumMapsListColumn.trComplexity).Text = "-"
 
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trUnknown
-                    itmMap.SubItems(6).Text = mc_strNotLoaded
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strNotLoaded
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.White
-                    itmMap.SubItems(5).Text = "-"
-                    itmMap.SubItems(6).ForeColor = Color.Black
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trComplexity).Text = "-"
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.Black
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trPartial, ProcessNavigatorConstants.enumLoadStatus.trFull
-                    itmMap.SubItems(6).Text = mc_strLoaded
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strLoaded
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Green
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Green
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trLockedForApproval
-                    itmMap.SubItems(6).Text = "Pending Approval"
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = "Pending Approval"
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Fuchsia
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Fuchsia
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trReading
-                    itmMap.SubItems(6).Text = mc_strReading
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strReading
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Yellow
-                    itmMap.SubItems(6).ForeColor = Color.Black
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Yellow
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.Black
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trProcessHierarchy
-                    itmMap.SubItems(6).Text = mc_strProcessHierarchy
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strProcessHierarchy
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Teal
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Teal
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trOpenInVisio
-                    itmMap.SubItems(6).Text = mc_strOpenInVisio
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strOpenInVisio
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.GreenYellow
-                    itmMap.SubItems(6).ForeColor = Color.Black
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.GreenYellow
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.Black
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trInvalidMap
-                    itmMap.SubItems(6).Text = mc_strInvalidMap
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strInvalidMap
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.IndianRed
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.IndianRed
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trCircularityError
-                    itmMap.SubItems(6).Text = mc_strCircularityError
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strCircularityError
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.IndianRed
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.IndianRed
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trLockedByOtherProcess
-                    itmMap.SubItems(6).Text = mc_strLockedByOtherProcess
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strLockedByOtherProcess
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Firebrick
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Firebrick
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trPlanningChart
-                    itmMap.SubItems(6).Text = mc_strPlanningChart
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strPlanningChart
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Teal
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Teal
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case ProcessNavigatorConstants.enumLoadStatus.trE2EDiagram
-                    itmMap.SubItems(6).Text = mc_strE2EDiagram
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strE2EDiagram
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.Teal
-                    itmMap.SubItems(6).ForeColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.Teal
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.White
 
                 Case Else
-                    itmMap.SubItems(6).Text = mc_strNotLoaded
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).Text = mc_strNotLoaded
                     itmMap.UseItemStyleForSubItems = False
-                    itmMap.SubItems(6).BackColor = Color.White
-                    itmMap.SubItems(6).ForeColor = Color.Black
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).BackColor = Color.White
+                    itmMap.SubItems(enumMapsListColumn.trLoadState).ForeColor = Color.Black
 
             End Select
         End If
@@ -159,7 +159,7 @@ Partial Friend Class frmMain
         Loop
 
         'Sets new Listitem in FileSize column
-        itmMap.SubItems(3).Text = strSize
+        itmMap.SubItems(enumMapsListColumn.trFileSize).Text = strSize
 
     End Sub
 
@@ -181,7 +181,7 @@ Partial Friend Class frmMain
         End Try
 
         'Sets new Listitem in DateModified column
-        itmMap.SubItems(4).Text = strDate
+        itmMap.SubItems(enumMapsListColumn.trLastModified).Text = strDate
 
     End Sub
 
@@ -196,13 +196,13 @@ Partial Friend Class frmMain
         Loop
 
         'Sets new Listitem in Complexity column
-        itmMap.SubItems(5).Text = strComplexity
+        itmMap.SubItems(enumMapsListColumn.trComplexity).Text = strComplexity
 
     End Sub
 
     Private Sub SetMapExtension(ByVal itmMap As System.Windows.Forms.ListViewItem, ByVal strExtension As String)
 
-        itmMap.SubItems(2).Text = strExtension
+        itmMap.SubItems(enumMapsListColumn.trExtension).Text = strExtension
 
     End Sub
 
@@ -236,7 +236,7 @@ Partial Friend Class frmMain
 
                 ' The date is written directly here. A read failure is reported through the
                 ' general catch below, not through the IOException message in SetMapModifiedDate.
-                itmMap.SubItems(4).Text = FileSupport.GetFileDateModified(strMap)
+                itmMap.SubItems(enumMapsListColumn.trLastModified).Text = FileSupport.GetFileDateModified(strMap)
 
                 Select Case gProcessObjects.GetPNDocumentType(strMap)
                     Case ProcessNavigatorConstants.enumPNDocumentType.trMap
@@ -367,7 +367,7 @@ Partial Friend Class frmMain
                 String.Compare(strFileExtension, "VSDX", True) = 0) OrElse _
            (enuRegisteredVisioVersion < VisioSupport.enumVisioVersion.trVisio2013 AndAlso _
             String.Compare(strFileExtension, "VDX", True) <> 0) Then
-            itmMap.SubItems(1).ForeColor = Color.IndianRed
+            itmMap.SubItems(enumMapsListColumn.trFileName).ForeColor = Color.IndianRed
         End If
 
         'Adds the file extension
@@ -545,12 +545,12 @@ Partial Friend Class frmMain
             ' Column 7 holds the full path. For an item with fewer sub-items, the path is rebuilt
             ' from the root, the relative folder and the file name. The rebuilt path uses the
             ' registered Visio extension, not the one shown in column 2.
-            strFullPath = itmMap.SubItems(7).Text
+            strFullPath = itmMap.SubItems(enumMapsListColumn.trFullPathAndFileName).Text
 
         Catch ex As Exception
             'Sometimes the full path isn't explicit
             strFullPath = FileSupport.EnsurePathWithTrailingSlash(String.Concat(ProcessNavigatorSupport.MultiMapRoot, itmMap.Text)) _
-                & itmMap.SubItems(1).Text & VisioSupport.GetRegisteredVisioDocExtension(True)
+                & itmMap.SubItems(enumMapsListColumn.trFileName).Text & VisioSupport.GetRegisteredVisioDocExtension(True)
         End Try
 
         Return strFullPath

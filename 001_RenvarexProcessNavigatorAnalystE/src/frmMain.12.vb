@@ -255,7 +255,7 @@ Partial Friend Class frmMain
             For Each lviMap As ListViewItem In lvwMaps.Items
                 ' Column 7 of each row holds the map path used for saving, lock checks and
                 ' progress text.
-                strMapName = lviMap.SubItems(7).Text
+                strMapName = lviMap.SubItems(enumMapsListColumn.trFullPathAndFileName).Text
                 ' With blnSelectedOnly False every row is saved; with True only selected rows are
                 ' saved, and unselected rows are passed over without checking for cancellation.
                 If (blnSelectedOnly And lviMap.Selected) Or Not blnSelectedOnly Then

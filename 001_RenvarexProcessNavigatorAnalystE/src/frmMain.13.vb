@@ -82,7 +82,7 @@ Partial Friend Class frmMain
             Using frm = New frmVisio2013Upgrade(lvwMaps.
                 Items.AsEnumerable(Of ListViewItem).
                 Where(Function(lvi) CreateFileNameFromListView(lvi).ToLower.EndsWith("." & strVDX.ToLower)).
-                Select(Function(lvi) New MapForList With {.FullPathAndFileName = CreateFileNameFromListView(lvi), .Name = lvi.SubItems(1).Text, .Path = lvi.SubItems(0).Text}).ToArray)
+                Select(Function(lvi) New MapForList With {.FullPathAndFileName = CreateFileNameFromListView(lvi), .Name = lvi.SubItems(enumMapsListColumn.trFileName).Text, .Path = lvi.SubItems(enumMapsListColumn.trFileLocation).Text}).ToArray)
                 ' Returning here still runs the outer Finally, which re-enables interaction and
                 ' file-change processing.
                 If frm.ShowDialog <> DialogResult.OK OrElse frm.MapsToUpgrade.Count <= 0 Then Return

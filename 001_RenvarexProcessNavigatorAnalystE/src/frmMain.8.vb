@@ -99,7 +99,7 @@ Partial Friend Class frmMain
         gEventProgress.RaiseProgressBegin("Confirming load status....", lvwMaps.Items.Count, MessageStatus.trLow, False)
         For Each lstItem As ListViewItem In lvwMaps.Items
             ' Column index 7 supplies the name that is passed to IsLoaded.
-            strFileName = lstItem.SubItems(7).Text
+            strFileName = lstItem.SubItems(enumMapsListColumn.trFullPathAndFileName).Text
             ' A file with an incorrect extension counts as loaded, so it stays checked.
             blnLoaded = gProcessObjects.IsLoaded(strFileName) OrElse mIncorrectFileExtensions.Contains(strFileName.ToLower)
             lstItem.Checked = blnLoaded

@@ -416,7 +416,7 @@ Partial Friend Class frmMain
         ' path.
         Do While (i <> itmMaps.Count) And Not thisItemExists
             mapItem = itmMaps.Item(i)
-            Dim strMapStem As String = mapItem.SubItems(7).Text
+            Dim strMapStem As String = mapItem.SubItems(enumMapsListColumn.trFullPathAndFileName).Text
             Dim strMapEquivStem As String = FileSupport.GetEquivalentUNCPath(strMapStem)
 
             ' check if either the MM or UNC version of this file is already referenced
@@ -446,7 +446,7 @@ Partial Friend Class frmMain
         'Get the MultiMap root
         strRoot = ProcessNavigatorSupport.MultiMapRoot(True)
 
-        s = itmMap.SubItems(0).Text
+        s = itmMap.SubItems(enumMapsListColumn.trFileLocation).Text
 
         ' If column 0 already contains the Multi-Map root anywhere in it, ignoring case, it is
         ' used as the full path. Otherwise the root and the name are joined with exactly one
