@@ -84,8 +84,8 @@ Public Module System_IO_DirectoryInfo_Extensions
                 strLocalName = Left(strNative, lStartPos - 1)
                 ' The API writes the remote name into this preallocated 255-character buffer, and
                 ' lBufferSize tells it how much room there is.
-                strRemoteName = Space$(255)
-                lBufferSize = 255
+                strRemoteName = Space$(NativeMethods.lBUFFER_SIZE)
+                lBufferSize = NativeMethods.lBUFFER_SIZE
                 ' If the drive is not mapped or the call fails, the result stays empty.
                 ' Where MPR.DLL does not exist (not Windows) no drive is mapped.
                 Dim lResult As Integer = -1
