@@ -27,17 +27,17 @@ Namespace Diagram.Implementations
         Private Shared Function GetSaveFileFormat(fileName As String) As Aspose.Diagram.SaveFileFormat
             Select Case IO.Path.GetExtension(fileName).ToLower()
                 Case ".vdx"
-                    Return CType(0, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vdx
                 Case ".vtx"
-                    Return CType(2, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vtx
                 Case ".vsdm"
-                    Return CType(18, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vsdm
                 Case ".vstm"
-                    Return CType(20, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vstm
                 Case ".vsdx"
-                    Return CType(15, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vsdx
                 Case ".vstx"
-                    Return CType(16, Aspose.Diagram.SaveFileFormat)
+                    Return Aspose.Diagram.SaveFileFormat.Vstx
                 Case Else
                     Return Nothing
             End Select

@@ -85,9 +85,9 @@ Friend NotInheritable Class AsposeHyperlink
             ' A non-zero instance value overrides the master value. The result is -1 when the
             ' chosen value equals BOOL 2, and 0 otherwise. For example, instance 0 and master 2
             ' gives -1.
-            Dim instanceValue As Aspose.Diagram.BOOL = If(_hyperlinkInheritance.InstanceHyperlink?.NewWindow?.Value, CType(0, Aspose.Diagram.BOOL))
-            Dim masterValue As Aspose.Diagram.BOOL = If(_hyperlinkInheritance.MasterHyperlink?.NewWindow?.Value, CType(0, Aspose.Diagram.BOOL))
-            Return CShort(If(If(instanceValue <> 0, instanceValue, masterValue) = CType(2, Aspose.Diagram.BOOL), -1, 0))
+            Dim instanceValue As Aspose.Diagram.BOOL = If(_hyperlinkInheritance.InstanceHyperlink?.NewWindow?.Value, Aspose.Diagram.BOOL.Undefined)
+            Dim masterValue As Aspose.Diagram.BOOL = If(_hyperlinkInheritance.MasterHyperlink?.NewWindow?.Value, Aspose.Diagram.BOOL.Undefined)
+            Return CShort(If(If(instanceValue <> Aspose.Diagram.BOOL.Undefined, instanceValue, masterValue) = Aspose.Diagram.BOOL.TRUE, -1, 0))
         End Get
     End Property
 
@@ -107,7 +107,7 @@ Friend NotInheritable Class AsposeHyperlink
                 .ExtraInfo.Value = _hyperlinkInheritance.MasterHyperlink.ExtraInfo.Value
                 .Frame.Value = _hyperlinkInheritance.MasterHyperlink.Frame.Value
                 .[Default].Value = _hyperlinkInheritance.MasterHyperlink.[Default].Value
-                .Del = CType(1, Aspose.Diagram.BOOL)
+                .Del = Aspose.Diagram.BOOL.FALSE
 
                 .Description.Value = _hyperlinkInheritance.MasterHyperlink.Description.Value
                 .Invisible.Value = _hyperlinkInheritance.MasterHyperlink.Invisible.Value

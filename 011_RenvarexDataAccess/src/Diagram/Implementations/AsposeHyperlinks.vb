@@ -42,9 +42,9 @@ Namespace Diagram.Implementations
                 .Where(Function(hi)
                            ' A missing side counts as Del 0. A non-zero instance value overrides
                            ' the master's.
-                           Dim instanceDel As Aspose.Diagram.BOOL = If(hi.InstanceHyperlink?.Del, CType(0, Aspose.Diagram.BOOL))
-                           Dim masterDel As Aspose.Diagram.BOOL = If(hi.MasterHyperlink?.Del, CType(0, Aspose.Diagram.BOOL))
-                           Return If(instanceDel <> CType(0, Aspose.Diagram.BOOL), instanceDel, masterDel) <> CType(2, Aspose.Diagram.BOOL)
+                           Dim instanceDel As Aspose.Diagram.BOOL = If(hi.InstanceHyperlink?.Del, Aspose.Diagram.BOOL.Undefined)
+                           Dim masterDel As Aspose.Diagram.BOOL = If(hi.MasterHyperlink?.Del, Aspose.Diagram.BOOL.Undefined)
+                           Return If(instanceDel <> Aspose.Diagram.BOOL.Undefined, instanceDel, masterDel) <> Aspose.Diagram.BOOL.TRUE
                        End Function)
         End Sub
 

@@ -73,7 +73,7 @@ Friend NotInheritable Class AsposeImageCell
 
     Public Overrides ReadOnly Property Row As Short
         Get
-            Return 21
+            Return Entities.Diagram.RowIndices.RowImage
         End Get
     End Property
 

@@ -26,7 +26,7 @@ Namespace Diagram.Implementations
 					colIndex = EI.CellIndices.CustPropsInvis
 				Case EI.SectionIndices.SectionProp
 					colIndex = EI.CellIndices.CustPropsValue
-				Case 10 To 239
+				Case EI.SectionIndices.SectionFirstComponent To EI.SectionIndices.SectionLastComponent
 					colIndex = EI.CellIndices.CustPropsValue
 			End Select
 			' The name is read once, at construction. The cell must be an AsposeCell or CType

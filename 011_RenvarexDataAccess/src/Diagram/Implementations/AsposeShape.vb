@@ -32,8 +32,8 @@ Namespace Diagram.Implementations
         ''' </summary>
         Default Public Overrides ReadOnly Property CellsSRC(ByVal section As SectionIndices, ByVal row As RowIndices, ByVal column As CellIndices) As Renvarex.DataAccess.Entities.Diagram.Cell
             Get
-                If section >= 10 AndAlso section <= 239 Then
-                    Return GetGeometryCellByIndex(section - 10, row, column)
+                If section >= SectionIndices.SectionFirstComponent AndAlso section <= SectionIndices.SectionLastComponent Then
+                    Return GetGeometryCellByIndex(section - SectionIndices.SectionFirstComponent, row, column)
                 Else
                     Select Case section
                         Case SectionIndices.SectionUser
@@ -133,7 +133,7 @@ Namespace Diagram.Implementations
             End Try
             If geom Is Nothing Then
                 ' Reports the caller's section number (10 + index) rather than the internal index.
-                Throw New ArgumentOutOfRangeException("section", 10 + geometrySection, "section is not a valid Section index.")
+                Throw New ArgumentOutOfRangeException("section", SectionIndices.SectionFirstComponent + geometrySection, "section is not a valid Section index.")
             End If
             Return New AsposeGeomCell(geom, row, column)
         End Function
@@ -476,8 +476,8 @@ Namespace Diagram.Implementations
                     Case SectionIndices.SectionProp
                         Return MasterBackedShapeProps().Count()
                     Case Else
-                        If section >= 10 AndAlso section <= 239 Then
-                            Dim geometrySection = section - 10
+                        If section >= SectionIndices.SectionFirstComponent AndAlso section <= SectionIndices.SectionLastComponent Then
+                            Dim geometrySection = section - SectionIndices.SectionFirstComponent
                             If geometrySection < GeometryCount Then
                                 Return CType(MasterBackedShapeGeoms()(geometrySection).CoordinateCol.Count + 1, Short)
                             End If
@@ -594,7 +594,7 @@ Namespace Diagram.Implementations
             Return section = SectionIndices.SectionProp OrElse _
                 section = SectionIndices.SectionUser OrElse _
                 section = SectionIndices.SectionObject OrElse _
-                (section >= 10 AndAlso section <= 239) AndAlso section - 10 < GeometryCount
+                (section >= SectionIndices.SectionFirstComponent AndAlso section <= SectionIndices.SectionLastComponent) AndAlso section - SectionIndices.SectionFirstComponent < GeometryCount
         End Function
 
         ''' <summary>
