@@ -98,7 +98,7 @@ Friend NotInheritable Class AsposeHyperlink
     Private Sub EnsureInstancedEdit()
         If _hyperlinkInheritance.InstanceHyperlink Is Nothing Then
             Dim hyperlink As New Aspose.Diagram.Hyperlink
-            With CType(hyperlink, Aspose.Diagram.Hyperlink)
+            With hyperlink
                 .Name = _hyperlinkInheritance.MasterHyperlink.Name
                 .NameU = _hyperlinkInheritance.MasterHyperlink.NameU
 

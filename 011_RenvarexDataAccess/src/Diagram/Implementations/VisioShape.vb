@@ -152,7 +152,7 @@ Namespace Diagram.Implementations
 			Get
 				Try
 					' Only this error code is turned into Nothing; any other COM error propagates.
-					Return CType(New VisioHyperlink(_Shape.Hyperlink), Hyperlink)
+					Return New VisioHyperlink(_Shape.Hyperlink)
 				Catch ex As COMException When ex.ErrorCode = -2032465765
 					'Ignore the exception and return nothing.
 				End Try
