@@ -729,9 +729,7 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
                 If Not relSolutionXMLpart Is Nothing Then
 
                     ' get the solution xml part
-                    masterContentPart = _package.GetPart(relSolutionXMLpart.TargetUri, masterContentPart.Uri)
-
-                    Return masterContentPart
+                    Return _package.GetPart(relSolutionXMLpart.TargetUri, masterContentPart.Uri)
 
                 End If ' End if relationship found
 

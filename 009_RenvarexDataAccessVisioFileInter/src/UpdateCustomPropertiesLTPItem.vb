@@ -18,9 +18,7 @@ Public NotInheritable Class UpdateCustomPropertiesLTPItem
         ' Only children named UpdateCustomProperty are kept. Any other child element is
         ' dropped without error, so it is lost on the next save.
         For Each itemNode As Xml.XmlNode In xmlNode.ChildNodes
-            Dim nodeName As String = itemNode.Name
-
-            Select Case nodeName
+            Select Case itemNode.Name
                 Case UpdateCustomPropertyLTPItem.XML_TAG_NAME
                     Me._subItems.Add(New UpdateCustomPropertyLTPItem(itemNode, namespaceManager, solutionXmlInterface))
             End Select
