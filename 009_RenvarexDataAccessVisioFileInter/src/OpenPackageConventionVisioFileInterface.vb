@@ -470,11 +470,11 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
 
                             ' The property rows of every shape in the master are gathered into
                             ' one array under that master's ID.
-                            Dim propertySections As XmlNodeList = docMaster.DocumentElement.SelectNodes(String.Format("{0}:Shapes/{0}:Shape/{0}:Section[@N='Property']/{0}:Row", NAMESPACE_PREFIX_VISIO_MAIN), shapeNsManager)
+                            Dim propertyRows As XmlNodeList = docMaster.DocumentElement.SelectNodes(String.Format("{0}:Shapes/{0}:Shape/{0}:Section[@N='Property']/{0}:Row", NAMESPACE_PREFIX_VISIO_MAIN), shapeNsManager)
 
-                            For Each propertySection As XmlNode In propertySections
+                            For Each propertyRow As XmlNode In propertyRows
 
-                                props.Add(GetPropertyFromXmlNode(propertySection, shapeNsManager))
+                                props.Add(GetPropertyFromXmlNode(propertyRow, shapeNsManager))
 
                             Next
 
@@ -526,7 +526,7 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
                     ' The page's PageSheet UniqueID is paired with each shape's UniqueID.
                     ' Together they form the dictionary key, so the same shape id on two pages
                     ' gives two entries.
-                    Dim uniqueIDfromDocument As XmlAttribute = CType(pageNode.SelectSingleNode(String.Format("{0}:PageSheet/@UniqueID", NAMESPACE_PREFIX_VISIO_MAIN), nsManager), XmlAttribute)
+                    Dim pageUniqueID As XmlAttribute = CType(pageNode.SelectSingleNode(String.Format("{0}:PageSheet/@UniqueID", NAMESPACE_PREFIX_VISIO_MAIN), nsManager), XmlAttribute)
 
                     Dim relAttribute As XmlAttribute = CType(pageNode.SelectSingleNode(String.Format("{0}:Rel/@{1}:id", NAMESPACE_PREFIX_VISIO_MAIN, NAMESPACE_PREFIX_OFFICE_RELATIONSHIPS), nsManager), XmlAttribute)
 
@@ -567,17 +567,17 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
 
                                 Dim props As New List(Of [Property])
 
-                                Dim propertySections As XmlNodeList = shapeNode.SelectNodes(String.Format("{0}:Section[@N='Property']/{0}:Row", NAMESPACE_PREFIX_VISIO_MAIN), shapeNsManager)
+                                Dim propertyRows As XmlNodeList = shapeNode.SelectNodes(String.Format("{0}:Section[@N='Property']/{0}:Row", NAMESPACE_PREFIX_VISIO_MAIN), shapeNsManager)
 
-                                For Each propertySection As XmlNode In propertySections
+                                For Each propertyRow As XmlNode In propertyRows
 
-                                    props.Add(GetPropertyFromXmlNode(propertySection, shapeNsManager))
+                                    props.Add(GetPropertyFromXmlNode(propertyRow, shapeNsManager))
 
                                 Next
 
                                 ' Add throws when the same page and shape id pair is seen
                                 ' twice.
-                                shapeProperties.Add(New PageAndShapeUniqueIdReference With {.PageUniqueId = uniqueIDfromDocument.Value, .ShapeUniqueId = uniqueID.Value}, props.ToArray)
+                                shapeProperties.Add(New PageAndShapeUniqueIdReference With {.PageUniqueId = pageUniqueID.Value, .ShapeUniqueId = uniqueID.Value}, props.ToArray)
 
                             Next
 
@@ -702,34 +702,34 @@ Public NotInheritable Class OpenPackageConventionVisioFileInterface
     ''' </summary>
     Private Function GetSolutionXmlPart() As PackagePart
 
-        Dim masterstackContentPart As PackagePart = _package.GetPartByRelationshipType(RootRelationship.VisDocument)
+        Dim documentPart As PackagePart = _package.GetPartByRelationshipType(RootRelationship.VisDocument)
 
-        If Not masterstackContentPart Is Nothing Then
+        If Not documentPart Is Nothing Then
 
-            Dim masterContentPart As PackagePart = masterstackContentPart.GetPartByRelationshipType(RelativeRelationship.Solutions)
+            Dim solutionsPart As PackagePart = documentPart.GetPartByRelationshipType(RelativeRelationship.Solutions)
 
-            If Not masterContentPart Is Nothing Then
+            If Not solutionsPart Is Nothing Then
 
-                Dim masterSolutionsDocument As XmlDocument = masterContentPart.GetXMLDocumentFromPart
+                Dim solutionsDocument As XmlDocument = solutionsPart.GetXMLDocumentFromPart
 
                 '
                 ' set up a namespace manager
                 '
-                Dim solutionsDocumentNsManager As New XmlNamespaceManager(masterSolutionsDocument.NameTable)
+                Dim solutionsDocumentNsManager As New XmlNamespaceManager(solutionsDocument.NameTable)
 
                 solutionsDocumentNsManager.AddNamespace(NAMESPACE_PREFIX_VISIO_MAIN, NAMESPACE_VISIO_MAIN)
                 solutionsDocumentNsManager.AddNamespace(NAMESPACE_PREFIX_OFFICE_RELATIONSHIPS, NAMESPACE_OFFICE_RELATIONSHIPS)
 
                 ' get the solution relationship id for the Process Navigator solution
-                Dim relationshipIDAttribute As XmlAttribute = CType(masterSolutionsDocument.DocumentElement.SelectSingleNode(String.Format(XPATH_FORMATSTRING_SELECT_SOLUTION_RELATIONSHIP_ID, SOLUTIONXML_NAME_PROCESSNAVIGATOR), solutionsDocumentNsManager), XmlAttribute)
+                Dim relationshipIDAttribute As XmlAttribute = CType(solutionsDocument.DocumentElement.SelectSingleNode(String.Format(XPATH_FORMATSTRING_SELECT_SOLUTION_RELATIONSHIP_ID, SOLUTIONXML_NAME_PROCESSNAVIGATOR), solutionsDocumentNsManager), XmlAttribute)
 
                 ' use the relationship attribute to get a relationship object
-                Dim relSolutionXMLpart As PackageRelationship = masterContentPart.GetRelationship(relationshipIDAttribute.Value)
+                Dim relSolutionXMLpart As PackageRelationship = solutionsPart.GetRelationship(relationshipIDAttribute.Value)
 
                 If Not relSolutionXMLpart Is Nothing Then
 
                     ' get the solution xml part
-                    Return _package.GetPart(relSolutionXMLpart.TargetUri, masterContentPart.Uri)
+                    Return _package.GetPart(relSolutionXMLpart.TargetUri, solutionsPart.Uri)
 
                 End If ' End if relationship found
 

@@ -86,11 +86,11 @@ Public MustInherit Class SolutionXmlFileInterface
             ' value in the same namespace. value must be a valid XML name or CreateElement throws
             ' XmlException.
             Dim newElement As Xml.XmlElement = node.OwnerDocument.CreateElement(value, node.NamespaceURI)
-            Dim loadTimeProcessingXML As String = node.InnerXml
+            Dim typeNodeXml As String = node.InnerXml
             Me.SolutionXmlElement.ReplaceChild(newElement, node)
             ' Set after ReplaceChild so the content is parsed into the new element. Attributes of
             ' the old node are not carried over.
-            newElement.InnerXml = loadTimeProcessingXML
+            newElement.InnerXml = typeNodeXml
             node = Nothing
             ' Updated last because GetPNDocumentTypeNode finds the old node by this field. Nothing
             ' here saves the change.
