@@ -54,10 +54,10 @@ Namespace Diagram.Implementations
                 Select Case extension
                     Case ".html"
                         Dim pathName = Path.GetDirectoryName(fileName)
-                        Dim hyphenlessFileNameNoExt = Path.GetFileNameWithoutExtension(fileName)
+                        Dim fileNameNoExt = Path.GetFileNameWithoutExtension(fileName)
                         ' For example, "C:\out\report.html" gives the folder
                         ' "C:\out\report_files".
-                        Dim folderName = Path.Combine(pathName, String.Format("{0}_files", hyphenlessFileNameNoExt))
+                        Dim folderName = Path.Combine(pathName, String.Format("{0}_files", fileNameNoExt))
                         Try
                             If Not Directory.Exists(folderName) Then
                                 Directory.CreateDirectory(folderName)
@@ -79,7 +79,7 @@ Namespace Diagram.Implementations
                         Try
                             ' Written only after the _files folder is complete. A failure there
                             ' throws before this top-level file is created.
-                            File.WriteAllText(fileName, String.Format(GetFramesetHTMLFormatString(), hyphenlessFileNameNoExt))
+                            File.WriteAllText(fileName, String.Format(GetFramesetHTMLFormatString(), fileNameNoExt))
 
                         Catch ex As UnauthorizedAccessException
                             Throw New ExportDataAccessException($"The target of the HTML export {fileName} already exists And Is read-only. Check the folder permissions And read-only status.{Environment.NewLine}This condition can also occur In Visio 2003 When Track Markup Is turned On.", fileName)
@@ -135,15 +135,15 @@ Namespace Diagram.Implementations
         Protected Shared Function GetRegistryValue(Of T)(ByVal hive As RegistryKey, ByVal subKey As String, ByVal valueName As String, Optional ByVal defaultValue As T = Nothing) As T
             ' Returns defaultValue when neither key opens. GetValue also returns defaultValue when
             ' the key exists but has no such value name.
-            Dim moniker = hive.OpenSubKey(subKey)
+            Dim regKey = hive.OpenSubKey(subKey)
             ' Account for running under a 32-bit environment.
-            If moniker Is Nothing Then
+            If regKey Is Nothing Then
                 ' The Wow6432Node path is tried only when the direct subkey is missing.
-                moniker = hive.OpenSubKey(Strings.Replace(subKey, "SOFTWARE\", "SOFTWARE\Wow6432Node\", Compare:=CompareMethod.Text))
+                regKey = hive.OpenSubKey(Strings.Replace(subKey, "SOFTWARE\", "SOFTWARE\Wow6432Node\", Compare:=CompareMethod.Text))
             End If
-            If moniker IsNot Nothing Then
-                Using moniker
-                    Return CType(moniker.GetValue(valueName, defaultValue), T)
+            If regKey IsNot Nothing Then
+                Using regKey
+                    Return CType(regKey.GetValue(valueName, defaultValue), T)
                 End Using
             Else
                 Return defaultValue
@@ -179,9 +179,9 @@ Namespace Diagram.Implementations
             Dim allMasterBackedShapeElements = backgroundShapesContainerXElement.Elements(_svgNS + "a")
             ResetHyperlinks(allMasterBackedShapeElements, svgDoc.Root, directExport)
             'After aText stuff is updated, AddShapeData
-            For Each aElement In backgroundShapesContainerXElement.Elements(_svgNS + "g").Concat(
+            For Each groupElement In backgroundShapesContainerXElement.Elements(_svgNS + "g").Concat(
                                     allMasterBackedShapeElements.Elements(_svgNS + "g"))
-                Me.AddShapeData(aElement, CType(Shapes, AsposeShapes))
+                Me.AddShapeData(groupElement, CType(Shapes, AsposeShapes))
             Next
             svgDoc.Save(fileName)
         End Sub
@@ -252,23 +252,23 @@ Namespace Diagram.Implementations
 
         Private Sub ResetAnchorElement(ByVal aElement As XElement, ByVal hyperlink As Hyperlink, ByVal directExport As Boolean)
             ' An empty or Nothing address leaves any existing href untouched.
-            Dim h = hyperlink.Address
-            If Not String.IsNullOrEmpty(h) Then
+            Dim href = hyperlink.Address
+            If Not String.IsNullOrEmpty(href) Then
                 ' Unescaping first keeps already escaped addresses from being escaped twice. For
                 ' example, "a%20b.htm" and "a b.htm" both become "a%20b.htm".
-                h = System.Uri.UnescapeDataString(h)
-                h = System.Uri.EscapeUriString(h)
+                href = System.Uri.UnescapeDataString(href)
+                href = System.Uri.EscapeUriString(href)
                 ' Absolute URLs fail the relative check and stay unchanged. For example,
                 ' "docs/a.htm" becomes "../docs/a.htm" only in frameset export.
-                If Uri.IsWellFormedUriString(h, UriKind.Relative) AndAlso Not directExport Then
+                If Uri.IsWellFormedUriString(href, UriKind.Relative) AndAlso Not directExport Then
                     ' In HTML frameset export, relative links need ../ because the SVG is in the $HTMLExportName$_files subfolder.
-                    h = "../" + h
+                    href = "../" + href
                 End If
                 ' Add or set xlink:href - TEMPLATE: <a xlink:href="#xlinkMenu4" ...
                 If aElement.Attribute(_xlinkNS + "href") Is Nothing Then
-                    aElement.Add(New XAttribute(_xlinkNS + "href", h))
+                    aElement.Add(New XAttribute(_xlinkNS + "href", href))
                 Else
-                    aElement.Attribute(_xlinkNS + "href").Value = h
+                    aElement.Attribute(_xlinkNS + "href").Value = href
                 End If
             End If
 
