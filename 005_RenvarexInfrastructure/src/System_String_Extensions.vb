@@ -112,11 +112,11 @@ Public Module System_String_Extensions
             ' into "axxa".
             substringPosition = result.IndexOf(find, substringPosition, comparison)
             If substringPosition > -1 Then
-                Dim endsWithReplacementText As New StringBuilder()
-                endsWithReplacementText.Append(result.Substring(0, substringPosition))
-                endsWithReplacementText.Append(replaceWith)
-                endsWithReplacementText.Append(result.Substring(substringPosition + find.Length))
-                result = endsWithReplacementText.ToString()
+                Dim replacedText As New StringBuilder()
+                replacedText.Append(result.Substring(0, substringPosition))
+                replacedText.Append(replaceWith)
+                replacedText.Append(result.Substring(substringPosition + find.Length))
+                result = replacedText.ToString()
                 ' A Nothing replacement inserts nothing and advances the position by zero.
                 substringPosition = substringPosition + (If(replaceWith, String.Empty)).Length
             End If
