@@ -83,7 +83,7 @@ Public Class LoadTimeProcessingInterface : Inherits ContainerLTPItem
                         Me._subItems.Add(New UpdateToVSDMHyperlinksLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))
 
                     Case "Translate"
-                        Me._subItems.Add(New TranslateLTPItem(LoadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))
+                        Me._subItems.Add(New TranslateLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))
 
                 End Select
 

@@ -7,7 +7,7 @@ Public MustInherit Class Hyperlink
     Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink
 
     Public MustOverride Property Address As String Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.Address
-    Public MustOverride Property Description As String Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.description
+    Public MustOverride Property Description As String Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.Description
     Public MustOverride Property SubAddress As String Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.SubAddress
     Public MustOverride Property ExtraInfo As String Implements Renvarex.DataAccess.Diagram.Interfaces.IHyperlink.ExtraInfo
     ''' <summary>
