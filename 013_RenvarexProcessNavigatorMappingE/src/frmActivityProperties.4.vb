@@ -882,7 +882,7 @@ Partial Friend Class frmActivityProperties
 
             'See if the output was selected.
             'If it was remove it from the list of outputs.
-            If Me.listOutputs.GetSelected(CInt(intOutputCount)) Then
+            If Me.listOutputs.GetSelected(intOutputCount) Then
 
                 'See if the output was also in the IDEF0
                 'list of outputs, lstIDEFOutputs.

@@ -260,7 +260,7 @@ Partial Friend Class frmActivityProperties
         'we then have a list of linked Deliverables...
         'iterate through Deliverables linked to this activity to see if included in multiple input types
         For intRow = 1 To encDeliverables.Count
-            strGUID = CType(encDeliverables.Item(CInt(intRow)), String)
+            strGUID = CType(encDeliverables.Item(intRow), String)
             ' strType is not cleared per deliverable, but the first matching type overwrites it,
             ' so an earlier value never carries over.
             lngCount = 0

@@ -819,21 +819,21 @@ Partial Friend Class frmDeliverableProperties
     ''' zero-based table indices. The initialisers set no entry for a point number above the count.
     ''' </summary>
     Private Function GetTopPos(ByVal intNumberOfPoints As Integer, ByVal intPointNumber As Integer, ByVal intPosAttr As enumPosAttr) As Integer
-        GetTopPos = intTopPos(CInt(intNumberOfPoints) - 1, CInt(intPointNumber) - 1, intPosAttr)
+        GetTopPos = intTopPos(intNumberOfPoints - 1, intPointNumber - 1, intPosAttr)
     End Function
 
     ''' <summary>
     ''' Same one-based to zero-based shift as GetTopPos, applied to the left table.
     ''' </summary>
     Private Function GetLeftPos(ByVal intNumberOfPoints As Integer, ByVal intPointNumber As Integer, ByVal intPosAttr As enumPosAttr) As Integer
-        GetLeftPos = intLeftPos(CInt(intNumberOfPoints) - 1, CInt(intPointNumber) - 1, intPosAttr)
+        GetLeftPos = intLeftPos(intNumberOfPoints - 1, intPointNumber - 1, intPosAttr)
     End Function
 
     ''' <summary>
     ''' Same one-based to zero-based shift as GetTopPos, applied to the right table.
     ''' </summary>
     Private Function GetRightPos(ByVal intNumberOfPoints As Integer, ByVal intPointNumber As Integer, ByVal intPosAttr As enumPosAttr) As Integer
-        GetRightPos = intRightPos(CInt(intNumberOfPoints) - 1, CInt(intPointNumber) - 1, intPosAttr)
+        GetRightPos = intRightPos(intNumberOfPoints - 1, intPointNumber - 1, intPosAttr)
 
     End Function
 
@@ -841,7 +841,7 @@ Partial Friend Class frmDeliverableProperties
     ''' Same one-based to zero-based shift as GetTopPos, applied to the bottom table.
     ''' </summary>
     Private Function GetBottomPos(ByVal intNumberOfPoints As Integer, ByVal intPointNumber As Integer, ByVal intPosAttr As enumPosAttr) As Integer
-        GetBottomPos = intBottomPos(CInt(intNumberOfPoints) - 1, CInt(intPointNumber) - 1, intPosAttr)
+        GetBottomPos = intBottomPos(intNumberOfPoints - 1, intPointNumber - 1, intPosAttr)
 
     End Function
 

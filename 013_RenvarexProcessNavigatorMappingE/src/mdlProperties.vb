@@ -441,7 +441,7 @@ Module mdlProperties
 
         For Each mEntity In entityList
 
-            Dim gridRows As VGridRows = DirectCast(vgridProperties, VGridControlBase).Rows
+            Dim gridRows As VGridRows = vgridProperties.Rows
             Dim entity_ = mEntity
             AddXMLItem(entity_, gridRows)
 
