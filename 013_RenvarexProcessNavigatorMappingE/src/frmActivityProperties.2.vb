@@ -437,14 +437,14 @@ Partial Friend Class frmActivityProperties
         Select Case TabControlSelectedIndex
             ' Tab 4 holds the activity property grid and tab 5 the node property grid; any other
             ' tab index leaves every control as it is.
-            Case 4
+            Case ActivityTabs.tabProperties
                 Me.vgridProperties.Height = 321
                 Me.lblUserProperty.Enabled = False
                 Me.txtUserProperty.Enabled = False
                 Me.cmdAdd.Enabled = False
                 Me.cmdHide.Enabled = False
                 Me.txtUserProperty.Text = Nothing
-            Case 5
+            Case ActivityTabs.tabNodeProperties
                 Me.vgridNodeProperties.Height = 321
                 Me.lblNodeUserProperty.Enabled = False
                 Me.txtNodeUserProperty.Enabled = False

@@ -138,7 +138,7 @@ Partial Friend Class frmActivityProperties
         'Show the user property text box
         Select Case TabControlSelectedIndex
 
-            Case 5
+            Case ActivityTabs.tabNodeProperties
                 'Resize the vgrid
                 vgridNodeProperties.Height = 289
                 'Enable text box and label, then focus on text box
@@ -148,7 +148,7 @@ Partial Friend Class frmActivityProperties
                 cmdNodeHide.Enabled = True
                 txtNodeUserProperty.Focus()
 
-            Case 4
+            Case ActivityTabs.tabProperties
                 'Resize the vgrid
                 vgridProperties.Height = 289
                 'Enable text box and label, then focus on text box
@@ -174,11 +174,11 @@ Partial Friend Class frmActivityProperties
         'Use the tab control selected index in case the vgrid doesn't have the focus (i.e. in case the user right-clicks a row)
         Select Case TabControlSelectedIndex
 
-            Case 5
+            Case ActivityTabs.tabNodeProperties
                 'Delete User Properties from Nodes tab
                 DeleteUserProp(vgridNodeProperties, mcolNodeDeletedProperties)
 
-            Case 4
+            Case ActivityTabs.tabProperties
                 'Delete User Properties from Properties tab
                 DeleteUserProp(vgridProperties, mcolDeletedProperties)
 
@@ -536,7 +536,7 @@ Partial Friend Class frmActivityProperties
         'Perform any actions required before moving to the new tab page
         Try
             Select Case TabControlSelectedIndex
-                Case 1
+                Case ActivityTabs.tabIDEF0
                     ' The flag is set whether or not the registry setting allowed the checks, so
                     ' returning to this tab never runs them again.
                     If Not mblnIDEF0Checked Then
@@ -547,38 +547,38 @@ Partial Friend Class frmActivityProperties
                         End If
                         mblnIDEF0Checked = True
                     End If
-                    intPreviousTab = 1
+                    intPreviousTab = ActivityTabs.tabIDEF0
 
-                Case 2
+                Case ActivityTabs.tabConxPoints
                     'User is currently on "Connection Points" tab
                     If Not mblnLoadedConxPoints Then LoadConxPointsTab()
-                    intPreviousTab = 2
+                    intPreviousTab = ActivityTabs.tabConxPoints
 
-                Case 3
+                Case ActivityTabs.tabNavigation
                     'User is currently on "Navigation Bar" tab
                     If Not mblnLoadedNavigation Then LoadNavigationTab()
-                    intPreviousTab = 3
+                    intPreviousTab = ActivityTabs.tabNavigation
 
-                Case 4
+                Case ActivityTabs.tabProperties
                     'User is currently on "Properties" tab
                     If Not mblnLoadedProperties Then LoadPropertiesTab()
-                    intPreviousTab = 4
+                    intPreviousTab = ActivityTabs.tabProperties
 
-                Case 5
+                Case ActivityTabs.tabNodeProperties
                     'User is currently on "Constituents" tab
                     If CanLoadNodeProperties() Then
                         If Not mblnLoadedNodeProperties Then LoadNodePropertiesTab()
-                        intPreviousTab = 5
+                        intPreviousTab = ActivityTabs.tabNodeProperties
                     End If
 
-                Case 6
+                Case ActivityTabs.tabRoleClarity
                     'User is currently on "Role Clarity" tab
                     If mblnRACI0Checked Then
 
                         If Not mblnLoadRoleClarityProperties Then LoadRoleClarityTab()
                         mblnRACI0Checked = True
                     End If
-                    intPreviousTab = 6
+                    intPreviousTab = ActivityTabs.tabRoleClarity
 
             End Select
         Catch ex As System.Exception

@@ -18,13 +18,13 @@ Partial Friend Class frmDeliverableProperties
     Private Sub TabControl1_SelectedIndexChanged(eventSender As Object, eventArgs As EventArgs) Handles TabControl1.SelectedIndexChanged
 
         Select Case TabControl1.SelectedIndex
-            Case 1
+            Case DeliverableTabs.tabConxPoints
                 'connection points tab
                 If Me.mblnLoadedConXPoints = False Then LoadConxPointsTab()
-            Case 2
+            Case DeliverableTabs.tabNavigation
                 'navigation tab
                 If Me.mblnLoadedNavigation = False Then LoadNavigationTab()
-            Case 3
+            Case DeliverableTabs.tabProperties
                 'properties tab
                 If Me.mblnLoadedProperties = False Then LoadPropertiesTab()
         End Select
