@@ -101,12 +101,12 @@ Partial Public MustInherit Class clsDocEventSinkBase
 
 				' NOTE: If you add a VisEventProc event also add the event to the Initialise method
 
-				Case -32752 ' Page added
+				Case Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtPage ' Page added
 					If mdlMain.CheckRegistration Then
 						docObj_PageAdded(subjectObj)
 					End If
 
-				Case 500 ' Query cancel page delete
+				Case Visio.VisEventCodes.visEvtCodeQueryCancelPageDel ' Query cancel page delete
 					If mdlMain.CheckRegistration Then
 						' This is the only event whose result is returned, and Visio reads
 						' True as cancelling the page delete.
@@ -137,7 +137,7 @@ Partial Public MustInherit Class clsDocEventSinkBase
 					If Not IsSaveAsEventTemporary(moreInfo) Then
 						docObj_DocumentSavedAs(subjectObj)
 					End If
-				Case -32512 ' Connection between shapes added
+				Case Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtConnect ' Connection between shapes added
 					If mdlMain.CheckRegistration Then
 						' When copying and pasting a series of connectors, several connections are added at once
 						Try
@@ -150,7 +150,7 @@ Partial Public MustInherit Class clsDocEventSinkBase
 
 
 					End If
-				Case -32704 ' Shape added
+				Case Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtShape ' Shape added
 					If mdlMain.CheckRegistration Then
 						pagObj_ShapeAdded(subjectObj.containingpage, subjectObj)
 					End If
@@ -167,9 +167,9 @@ Partial Public MustInherit Class clsDocEventSinkBase
 					If Not subjectObj.shape Is Nothing Then
 						pagObj_CellChanged(subjectObj.shape.containingpage, subjectObj)
 					End If
-				Case 801 ' Shapes deleted
+				Case Visio.VisEventCodes.visEvtCodeShapeDelete ' Shapes deleted
 
-				Case -32760 ' Master added
+				Case Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtMaster ' Master added
 					docObj_MasterAdded(subjectObj)
 
 			End Select
@@ -243,12 +243,12 @@ Partial Public MustInherit Class clsDocEventSinkBase
 		Dim pnEventsDoc As Visio.EventList = docObj.EventList
 
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Page Added") Then
-			adv = pnEventsDoc.AddAdvise(CShort(-32752), Me, "", "PN Page Added")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtPage), Me, "", "PN Page Added")
 			mcolMyEvents.Add(adv)
 		End If
 
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Query Cancel Page Delete") Then
-			adv = pnEventsDoc.AddAdvise(CShort(500), Me, "", "PN Query Cancel Page Delete")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtCodeQueryCancelPageDel), Me, "", "PN Query Cancel Page Delete")
 			mcolMyEvents.Add(adv)
 		End If
 
@@ -283,7 +283,7 @@ Partial Public MustInherit Class clsDocEventSinkBase
 		End If
 
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Document Connection Added") Then
-			adv = pnEventsDoc.AddAdvise(CShort(-32512), Me, "", "PN Document Connection Added")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtConnect), Me, "", "PN Document Connection Added")
 			mcolMyEvents.Add(adv)
 		End If
 
@@ -293,7 +293,7 @@ Partial Public MustInherit Class clsDocEventSinkBase
 		End If
 
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Document Shape Added") Then
-			adv = pnEventsDoc.AddAdvise(CShort(-32704), Me, "", "PN Document Shape Added")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtShape), Me, "", "PN Document Shape Added")
 			mcolMyEvents.Add(adv)
 		End If
 
@@ -308,11 +308,11 @@ Partial Public MustInherit Class clsDocEventSinkBase
 		End If
 
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Shapes Deleted") Then
-			adv = pnEventsDoc.AddAdvise(CShort(801), Me, "", "PN Shapes Deleted")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtCodeShapeDelete), Me, "", "PN Shapes Deleted")
 			mcolMyEvents.Add(adv)
 		End If
 		If Not pnHelper.VisioSupport.EventExists(pnEventsDoc, "PN Master Added") Then
-			adv = pnEventsDoc.AddAdvise(CShort(-32760), Me, "", "PN Master Added")
+			adv = pnEventsDoc.AddAdvise(CShort(Visio.VisEventCodes.visEvtAdd + Visio.VisEventCodes.visEvtMaster), Me, "", "PN Master Added")
 			mcolMyEvents.Add(adv)
 		End If
 	End Sub

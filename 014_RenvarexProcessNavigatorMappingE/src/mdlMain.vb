@@ -49,9 +49,9 @@ Module mdlMain
             With objConnects
                 For intCount1 = 1 To .Count
                     ' Only connections whose FromPart is 12 are counted.
-                    If CType(.Item(intCount1), Microsoft.Office.Interop.Visio.IVConnect).FromPart = 12 Then
+                    If CType(.Item(intCount1), Microsoft.Office.Interop.Visio.IVConnect).FromPart = Microsoft.Office.Interop.Visio.VisFromParts.visEnd Then
                         ' ToPart minus 100 is passed as the side index, e.g. ToPart 103 gives 3.
-                        If objActivity.GetShapeSide(CType(.Item(intCount1), Microsoft.Office.Interop.Visio.IVConnect).ToPart - 100) <> lngSide Then
+                        If objActivity.GetShapeSide(CType(.Item(intCount1), Microsoft.Office.Interop.Visio.IVConnect).ToPart - Microsoft.Office.Interop.Visio.VisToParts.visConnectionPoint) <> lngSide Then
                             With CType(CType(.Item(intCount1), Microsoft.Office.Interop.Visio.IVConnect).FromSheet, Microsoft.Office.Interop.Visio.IVShape).Connects
                                 For intCount2 = 1 To .Count
                                     If Common.Helper.VisioSupport.GetShapeType(CType(.Item(intCount2), Microsoft.Office.Interop.Visio.IVConnect).ToSheet) = "Deliverable" Then
