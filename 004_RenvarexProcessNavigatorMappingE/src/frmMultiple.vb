@@ -42,17 +42,17 @@ Friend Class frmMultiple
         Try
             ' Any side value other than 1, 2 or 4 leaves the connector unchanged.
             Select Case mlngSide
-                Case 1
+                Case ShapeSides.sstop
                     With mshpConnector.Cells("EndY")
                         ' visNoCast reads the value in Visio's internal units (inches), so 0.25 is
                         ' a quarter inch.
                         .Formula = .Result(Visio.VisUnitCodes.visNoCast) + 0.25
                     End With
-                Case 2
+                Case ShapeSides.ssLeft
                     With mshpConnector.Cells("EndX")
                         .Formula = .Result(Visio.VisUnitCodes.visNoCast) - 0.25
                     End With
-                Case 4
+                Case ShapeSides.ssBottom
                     With mshpConnector.Cells("EndY")
                         .Formula = .Result(Visio.VisUnitCodes.visNoCast) - 0.25
                     End With
