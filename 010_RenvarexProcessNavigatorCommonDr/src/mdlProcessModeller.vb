@@ -19,11 +19,11 @@ Module mdlProcessModeller
 
         Dim objLinkedDeliverable As Deliverable
         Dim sngPageWidth As Single, sngPageHeight As Single
-        Dim sngDistanceInBetween As Single, sngDisplacementBetweenColumns As Single
+        Dim sngColumnX As Single, sngColumnY As Single
         Dim objColInputExceptions As Collection, objColOutputExceptions As Collection
         Dim intColumnCount As Int16, outputNode As Node, objOutputMapPage As MapPage
         Dim intDrillDownBehaviour As Integer
-        Dim tmpHyperlinkAddress As String
+        Dim strFollowHyperlink As String
 
         ' Both drill routines stop with an error message if there is no parent map or no element.
         If gobjParentMap Is Nothing Then
@@ -39,11 +39,11 @@ Module mdlProcessModeller
         End If
 
         ' //  Look for any backwards compatibility conversion from mapping to modelling
-        tmpHyperlinkAddress = objActivity.Properties("FollowHyperlink").Value
+        strFollowHyperlink = objActivity.Properties("FollowHyperlink").Value
         ' An empty FollowHyperlink value counts as False. Any value that CBool reads as True
         ' switches the activity to drilling down within the current map. The property is deleted
         ' straight after, so this conversion runs only once per activity.
-        If CBool(IIf(tmpHyperlinkAddress = String.Empty, 0, tmpHyperlinkAddress)) Then objActivity.Properties("DrillDownBehaviour").Value = CStr(CInt(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink))
+        If CBool(IIf(strFollowHyperlink = String.Empty, 0, strFollowHyperlink)) Then objActivity.Properties("DrillDownBehaviour").Value = CStr(CInt(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink))
         objActivity.Properties.DeleteProperty("FollowHyperlink")
 
         intDrillDownBehaviour = objActivity.DrillDownBehaviour
@@ -100,10 +100,10 @@ Module mdlProcessModeller
 
                 intColumnCount = 0
 
-                sngDistanceInBetween = 2
+                sngColumnX = 2
                 ' Positions come from the size of the activity's own page, not the new sub-map
                 ' page. Inputs start 2 in from the left edge at height H-2.
-                sngDisplacementBetweenColumns = sngPageHeight - 2
+                sngColumnY = sngPageHeight - 2
 
                 objOutputMapPage = .MapPage
 
@@ -114,14 +114,14 @@ Module mdlProcessModeller
                     ' inputs 1 to 7 sit at x=2, y=H-2 down to H-6.2, and input 8 sits at x=2.25,
                     ' y=H-2.25.
                     If intColumnCount = 7 Then
-                        sngDistanceInBetween = sngDistanceInBetween + 0.25
-                        sngDisplacementBetweenColumns = sngDisplacementBetweenColumns - 0.25
+                        sngColumnX = sngColumnX + 0.25
+                        sngColumnY = sngColumnY - 0.25
                         intColumnCount = 0 'Start a New Column
                     End If
                     ' //  Disable BeforeShapeDelete Event Processing
                     objOutputMapPage.DisabledWindowsCount += 1
 
-                    .AddDeliverable(objLinkedDeliverable.Name, sngDistanceInBetween, sngDisplacementBetweenColumns - intColumnCount * 0.7, "Input", objLinkedDeliverable)
+                    .AddDeliverable(objLinkedDeliverable.Name, sngColumnX, sngColumnY - intColumnCount * 0.7, "Input", objLinkedDeliverable)
                     intColumnCount += 1
                 Next
 
@@ -129,20 +129,20 @@ Module mdlProcessModeller
 
                 ' Outputs mirror the inputs. They start at x=W-2, y=2 and move upward, and each
                 ' new column shifts 0.25 toward the centre.
-                sngDistanceInBetween = sngPageWidth - 2
-                sngDisplacementBetweenColumns = 2
+                sngColumnX = sngPageWidth - 2
+                sngColumnY = 2
 
                 ' //  Attach any unattached Outputs
                 For Each objLinkedDeliverable In objColOutputExceptions
                     If intColumnCount = 7 Then
-                        sngDistanceInBetween = sngDistanceInBetween - 0.25
-                        sngDisplacementBetweenColumns = sngDisplacementBetweenColumns + 0.25
+                        sngColumnX = sngColumnX - 0.25
+                        sngColumnY = sngColumnY + 0.25
                         intColumnCount = 0 'Start a New Column
                     End If
                     ' //  Disable BeforeShapeDelete Event Processing
                     objOutputMapPage.DisabledWindowsCount += 1
 
-                    .AddDeliverable(objLinkedDeliverable.Name, sngDistanceInBetween, sngDisplacementBetweenColumns + intColumnCount * 0.7, "Output", objLinkedDeliverable)
+                    .AddDeliverable(objLinkedDeliverable.Name, sngColumnX, sngColumnY + intColumnCount * 0.7, "Output", objLinkedDeliverable)
                     intColumnCount += 1
                 Next
 
