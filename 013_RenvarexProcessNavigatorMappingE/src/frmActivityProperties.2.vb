@@ -689,8 +689,8 @@ Partial Friend Class frmActivityProperties
 
     End Sub
     Private Sub frmActivityProperties_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
-        If g = False Then
-            g = True
+        If mblnIsActivated = False Then
+            mblnIsActivated = True
             InitialiseActivityForm()
         End If
     End Sub

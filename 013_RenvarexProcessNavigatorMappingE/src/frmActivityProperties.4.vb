@@ -489,7 +489,7 @@ Partial Friend Class frmActivityProperties
         '       * Added initialization to real "DrillDownBehaviour" property
         '         reading the hidden "FollowHyperlink" property
         '------------------------------------------------
-        Dim dblValue_FollowHyperlink As String
+        Dim strFollowHyperlink As String
 
         '
         'Initialize progress bar
@@ -507,12 +507,12 @@ Partial Friend Class frmActivityProperties
             'Retrieve the value of the hidden FollowHyperlink property
             '(according to OYW05-033, 2009-12-04) and, if it is set,
             'switch the drill down behaviour to a sub page
-            dblValue_FollowHyperlink = .Item("FollowHyperlink").Value
+            strFollowHyperlink = .Item("FollowHyperlink").Value
             ' An empty FollowHyperlink is read as 0, which means False. Any other text goes
             ' through CBool, so it must be "True", "False" or a number; other text throws
             ' InvalidCastException. A True value switches DrillDownBehaviour in mcolProperties to
             ' the sub-page behaviour.
-            If CBool(IIf(dblValue_FollowHyperlink = String.Empty, 0, dblValue_FollowHyperlink)) Then
+            If CBool(IIf(strFollowHyperlink = String.Empty, 0, strFollowHyperlink)) Then
                 .Item("DrillDownBehaviour").Value = CType(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink, String)
             End If
 

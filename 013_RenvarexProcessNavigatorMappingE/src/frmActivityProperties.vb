@@ -162,7 +162,7 @@ Partial Friend Class frmActivityProperties
     Private mImgConx As Collection
     Private mblnInitialising As Boolean
     ' Set by the first Activated event, which initialises the form once.
-    Private g As Boolean
+    Private mblnIsActivated As Boolean
 
 #End Region
 

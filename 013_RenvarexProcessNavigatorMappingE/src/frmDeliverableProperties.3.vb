@@ -282,9 +282,9 @@ Partial Friend Class frmDeliverableProperties
 
         pbarDeliverable.Value += 1
 
-        Dim xyzDeliverable As Deliverable
-        xyzDeliverable = g_DeliverableObj
-        With xyzDeliverable
+        Dim objDeliverable As Deliverable
+        objDeliverable = g_DeliverableObj
+        With objDeliverable
             Select Case .DrillDownBehaviour
                 Case ElementBase.enumDrillDownBehaviour.trDrillDownDefault
                     optDDDefault.Checked = True
@@ -322,7 +322,7 @@ Partial Friend Class frmDeliverableProperties
         End With
         pbarDeliverable.Value += 1
 
-        xyzDeliverable = Nothing
+        objDeliverable = Nothing
         Me.mblnLoadedNavigation = True
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -602,36 +602,36 @@ Partial Friend Class frmDeliverableProperties
 
         'Purpose : Update navigation changes to Visio
 
-        Dim xyzDeliverable As Deliverable
-        xyzDeliverable = g_DeliverableObj
+        Dim objDeliverable As Deliverable
+        objDeliverable = g_DeliverableObj
 
         If optDDAdvanced.Checked = False Then
             'Set Standard
-            xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
+            objDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownDefault)
         Else
             ' When Advanced is checked but neither External nor Document is, no drill-down
             ' behaviour is written at all.
             If optDDExternal.Checked Then
-                xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, txtExternal.Text)
+                objDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal, txtExternal.Text)
             ElseIf optDDDocument.Checked Then
                 'Make a link to the document
                 If txtAddress.Text <> "" Or txtSubaddress.Text <> "" Then
-                    xyzDeliverable.HyperlinkAddress = txtAddress.Text
-                    xyzDeliverable.HyperlinkSubAddress = txtSubaddress.Text
-                    xyzDeliverable.Hyperlinks(1).NewWindow = chkNewWindow.Checked
+                    objDeliverable.HyperlinkAddress = txtAddress.Text
+                    objDeliverable.HyperlinkSubAddress = txtSubaddress.Text
+                    objDeliverable.Hyperlinks(1).NewWindow = chkNewWindow.Checked
                     ' Shadow is only ever switched on here, never cleared.
                     If RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Auto Add Shadow", True) Then
-                        xyzDeliverable.Shadow = True
+                        objDeliverable.Shadow = True
                     End If
-                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink)
+                    objDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownHyperlink)
                 Else
                     'Assume blank so set property drilldown on
-                    xyzDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal)
+                    objDeliverable.SetDrillDownBehaviour(ElementBase.enumDrillDownBehaviour.trDrillDownExternal)
                 End If
             End If
         End If
 
-        xyzDeliverable = Nothing
+        objDeliverable = Nothing
 
     End Sub
 

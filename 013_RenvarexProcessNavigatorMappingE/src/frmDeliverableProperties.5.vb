@@ -20,7 +20,7 @@ Partial Friend Class frmDeliverableProperties
     Private Sub sldLeft_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles sldLeft.ValueChanged
         If Not IsInitialising Then
             Dim i As Integer
-            Dim cnt As Integer
+            Dim intImage As Integer
 
             ' A count below the points already in use is refused: the slider goes back to the used
             ' count and a warning is shown, so attached shapes never lose their point.
@@ -29,28 +29,28 @@ Partial Friend Class frmDeliverableProperties
                 gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsLeft) & " connection points being used on the left side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 31 to 40 belong to the left side
-                cnt = 31
+                intImage = 31
                 Dim lngSliderValue As Integer = GetSliderValue(sldLeft)
 
                 'Show and position the points up to the slider value, hide the rest
                 For i = 1 To 10
                     If i > lngSliderValue Then
-                        mImgConx.Item(cnt).Visible = False
+                        mImgConx.Item(intImage).Visible = False
                     Else
-                        mImgConx.Item(cnt).Visible = True
+                        mImgConx.Item(intImage).Visible = True
                         If optExternal.Checked Then
-                            mImgConx.Item(cnt).Top = GetLeftPos(lngSliderValue, i, enumPosAttr.trTop)
-                            mImgConx.Item(cnt).Left = GetLeftPos(lngSliderValue, i, enumPosAttr.trLeft)
+                            mImgConx.Item(intImage).Top = GetLeftPos(lngSliderValue, i, enumPosAttr.trTop)
+                            mImgConx.Item(intImage).Left = GetLeftPos(lngSliderValue, i, enumPosAttr.trLeft)
                         Else
                             ' Spacing is 105/(n+1) from a top edge of 32, so points fall strictly
                             ' between 32 and 137 (c_lngDelBottom). For n = 2 the tops are 67 and
                             ' 102. The division is floating point and is rounded when assigned to
                             ' Top.
-                            mImgConx.Item(cnt).Top = 32 + 105 / (lngSliderValue + 1) * i
-                            mImgConx.Item(cnt).Left = c_lngDelLeft
+                            mImgConx.Item(intImage).Top = 32 + 105 / (lngSliderValue + 1) * i
+                            mImgConx.Item(intImage).Left = c_lngDelLeft
                         End If
                     End If
-                    cnt = cnt + 1
+                    intImage = intImage + 1
                 Next i
             End If
 
@@ -60,7 +60,7 @@ Partial Friend Class frmDeliverableProperties
     Private Sub sldRight_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles sldRight.ValueChanged
         If Not IsInitialising Then
             Dim i As Integer
-            Dim cnt As Integer
+            Dim intImage As Integer
 
             ' A count below the points already in use is refused and the slider goes back to the
             ' used count, just as on the left side.
@@ -69,26 +69,26 @@ Partial Friend Class frmDeliverableProperties
                 gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsRight) & " connection points being used on the right side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 11 to 20 belong to the right side
-                cnt = 11
+                intImage = 11
                 Dim lngSliderValue As Integer = GetSliderValue(sldRight)
 
                 'Show and position the points up to the slider value, hide the rest
                 For i = 1 To 10
                     If i > lngSliderValue Then
-                        mImgConx.Item(cnt).Visible = False
+                        mImgConx.Item(intImage).Visible = False
                     Else
-                        mImgConx.Item(cnt).Visible = True
+                        mImgConx.Item(intImage).Visible = True
                         If optExternal.Checked Then
-                            mImgConx.Item(cnt).Top = GetRightPos(lngSliderValue, i, enumPosAttr.trTop)
-                            mImgConx.Item(cnt).Left = GetRightPos(lngSliderValue, i, enumPosAttr.trLeft)
+                            mImgConx.Item(intImage).Top = GetRightPos(lngSliderValue, i, enumPosAttr.trTop)
+                            mImgConx.Item(intImage).Left = GetRightPos(lngSliderValue, i, enumPosAttr.trLeft)
                         Else
                             ' This uses the same vertical spacing as the left side, so left and
                             ' right points line up for equal counts.
-                            mImgConx.Item(cnt).Top = 32 + 105 / (lngSliderValue + 1) * i
-                            mImgConx.Item(cnt).Left = c_lngDelRight
+                            mImgConx.Item(intImage).Top = 32 + 105 / (lngSliderValue + 1) * i
+                            mImgConx.Item(intImage).Left = c_lngDelRight
                         End If
                     End If
-                    cnt = cnt + 1
+                    intImage = intImage + 1
                 Next i
             End If
 
@@ -98,7 +98,7 @@ Partial Friend Class frmDeliverableProperties
     Private Sub sldBottom_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles sldBottom.ValueChanged
         If Not IsInitialising Then
             Dim i As Integer
-            Dim cnt As Integer
+            Dim intImage As Integer
             ' A count below the points already in use is refused and the slider goes back to the
             ' used count, just as on the other sides.
             If GetSliderValue(sldBottom) < mlngUsedConnectionPointsBottom Then
@@ -106,27 +106,27 @@ Partial Friend Class frmDeliverableProperties
                 gEventProgress.ReportEvent("There are " & Trim(mlngUsedConnectionPointsBottom) & " connection points being used on the bottom side." & vbNewLine & "Remove the connecting shapes before trying to set the connection points on this side.", enumMessageType.trException)
             Else
                 'Connection points 21 to 30 belong to the bottom side
-                cnt = 21
+                intImage = 21
                 Dim lngSliderValue As Integer = GetSliderValue(sldBottom)
 
                 'Show and position the points up to the slider value, hide the rest
                 For i = 1 To 10
                     If i > lngSliderValue Then
-                        mImgConx.Item(cnt).Visible = False
+                        mImgConx.Item(intImage).Visible = False
                     Else
-                        mImgConx.Item(cnt).Visible = True
+                        mImgConx.Item(intImage).Visible = True
                         If optExternal.Checked Then
-                            mImgConx.Item(cnt).Top = GetBottomPos(lngSliderValue, i, enumPosAttr.trTop)
-                            mImgConx.Item(cnt).Left = GetBottomPos(lngSliderValue, i, enumPosAttr.trLeft)
+                            mImgConx.Item(intImage).Top = GetBottomPos(lngSliderValue, i, enumPosAttr.trTop)
+                            mImgConx.Item(intImage).Left = GetBottomPos(lngSliderValue, i, enumPosAttr.trLeft)
                         Else
-                            mImgConx.Item(cnt).Top = c_lngDelBottom
+                            mImgConx.Item(intImage).Top = c_lngDelBottom
                             ' Spacing is 126/(n+1) from a left edge of 74, so points fall strictly
                             ' between 74 and 200 (c_lngDelRight). For n = 2 the lefts are 116 and
                             ' 158.
-                            mImgConx.Item(cnt).Left = c_lngDelLeft + 126 / (lngSliderValue + 1) * i
+                            mImgConx.Item(intImage).Left = c_lngDelLeft + 126 / (lngSliderValue + 1) * i
                         End If
                     End If
-                    cnt = cnt + 1
+                    intImage = intImage + 1
                 Next i
             End If
         End If

@@ -229,7 +229,7 @@ Module mdlProperties
     ''' </summary>
     Public Sub AddRowOrSetValue(ByRef strPropName As String, ByRef strPropValue As String, ByRef blnFocused As Boolean, ByRef vgridProperties As VGridControl, Optional ByVal strPropDescription As String = "", Optional ByVal blnVisible As Boolean = True)
         Dim blnAddUserPropGroup As Boolean
-        Dim intLoop As Integer
+        Dim intRowIndex As Integer
         Dim vgridRow As BaseRow
 
         vgridRow = vgridProperties.Rows.Item(UCase(strPropName))
@@ -253,8 +253,8 @@ Module mdlProperties
                     End If
 
                     If blnAddUserPropGroup = True Then
-                        intLoop = vgridProperties.Rows.Add(New CategoryRow())
-                        vgridRow = vgridProperties.Rows(intLoop)
+                        intRowIndex = vgridProperties.Rows.Add(New CategoryRow())
+                        vgridRow = vgridProperties.Rows(intRowIndex)
 
                         With vgridRow
                             .Name = "UserProperties"
@@ -266,8 +266,8 @@ Module mdlProperties
                 Dim rowEdit As RepositoryItem = New RepositoryItemTextEdit()
                 vgridRow.Grid.RepositoryItems.Add(rowEdit)
 
-                intLoop = vgridRow.ChildRows.Add(New EditorRow())
-                vgridRow = vgridRow.ChildRows(intLoop)
+                intRowIndex = vgridRow.ChildRows.Add(New EditorRow())
+                vgridRow = vgridRow.ChildRows(intRowIndex)
                 vgridRow.Properties.RowEdit = rowEdit
 
                 With vgridRow
@@ -296,9 +296,9 @@ Module mdlProperties
                         ' so "3.000" shows as "3", while "3.5" is kept.
                         If strPropValue.Contains(".") And IsNumeric(strPropValue) Then
                             Dim dblValue As Double = CDbl(strPropValue)
-                            Dim sng As Double = Math.Round(dblValue)
+                            Dim dblRounded As Double = Math.Round(dblValue)
 
-                            If dblValue = sng Then strPropValue = strPropValue.Split(".".ToCharArray)(0)
+                            If dblValue = dblRounded Then strPropValue = strPropValue.Split(".".ToCharArray)(0)
                         End If
                         .Properties.Value = strPropValue
                     End If
