@@ -616,16 +616,16 @@ Partial Public Class clsAppEventSink
                 "PN App Before Document Close")
 
         Catch ex As System.Exception
-            Dim strTmp As String
+            Dim strMessage As String
             ' Builds "Exception in Namespace.Class.Method: message" followed by the call
             ' stack.
-            strTmp = "Exception in " & ex.TargetSite.ReflectedType.Namespace & "."
-            strTmp = strTmp & ex.TargetSite.ReflectedType.Name & "."
-            strTmp = strTmp & ex.TargetSite.Name & ": "
-            strTmp = strTmp & ex.Message & vbCrLf
-            strTmp = strTmp & vbCrLf & "Call stack contents: "
-            strTmp = strTmp & vbCrLf & ex.StackTrace
-            MsgBox(strTmp, vbOKOnly Or vbExclamation, "Process Navigator")
+            strMessage = "Exception in " & ex.TargetSite.ReflectedType.Namespace & "."
+            strMessage = strMessage & ex.TargetSite.ReflectedType.Name & "."
+            strMessage = strMessage & ex.TargetSite.Name & ": "
+            strMessage = strMessage & ex.Message & vbCrLf
+            strMessage = strMessage & vbCrLf & "Call stack contents: "
+            strMessage = strMessage & vbCrLf & ex.StackTrace
+            MsgBox(strMessage, vbOKOnly Or vbExclamation, "Process Navigator")
         End Try
 
     End Sub
@@ -680,14 +680,14 @@ Partial Public Class clsAppEventSink
             gobjEventProgress = Nothing
 
         Catch ex As System.Exception
-            Dim strTmp As String
-            strTmp = "Exception in " & ex.TargetSite.ReflectedType.Namespace & "."
-            strTmp = strTmp & ex.TargetSite.ReflectedType.Name & "."
-            strTmp = strTmp & ex.TargetSite.Name & ": "
-            strTmp = strTmp & ex.Message & vbCrLf
-            strTmp = strTmp & vbCrLf & "Call stack contents: "
-            strTmp = strTmp & vbCrLf & ex.StackTrace
-            MsgBox(strTmp, vbOKOnly Or vbExclamation, "Process Navigator")
+            Dim strMessage As String
+            strMessage = "Exception in " & ex.TargetSite.ReflectedType.Namespace & "."
+            strMessage = strMessage & ex.TargetSite.ReflectedType.Name & "."
+            strMessage = strMessage & ex.TargetSite.Name & ": "
+            strMessage = strMessage & ex.Message & vbCrLf
+            strMessage = strMessage & vbCrLf & "Call stack contents: "
+            strMessage = strMessage & vbCrLf & ex.StackTrace
+            MsgBox(strMessage, vbOKOnly Or vbExclamation, "Process Navigator")
         End Try
 
     End Sub

@@ -319,12 +319,12 @@ Partial Public MustInherit Class clsDocEventSinkBase
 
 	Public Sub Delete() Implements IEventSink.Delete
 		Dim adv As Visio.Event
-		Dim intP As Integer
+		Dim intEventCount As Integer
 
-		intP = mcolMyEvents.Count
+		intEventCount = mcolMyEvents.Count
 		' Walks backwards because removing from a 1-based Collection shifts the later items;
 		' going down keeps each index valid.
-		For i As Integer = intP To 1 Step -1
+		For i As Integer = intEventCount To 1 Step -1
 			adv = mcolMyEvents(i)
 			mcolMyEvents.Remove(i)
 			' Removes the advise from Visio's event list so VisEventProc is no longer called

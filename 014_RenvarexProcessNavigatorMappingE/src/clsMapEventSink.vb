@@ -1200,11 +1200,11 @@ Public Class clsMapEventSink
     Private Function CheckEventTime(ByVal strEvent As String) As Boolean
         Dim strKey As String
         Dim dtmTempDateTime As Date
-        Dim blnReturned As String
+        Dim strReturned As String
         Dim dtmCurrentDateTime As Date
 
         strKey = UCase(strEvent)
-        blnReturned = CStr(False)
+        strReturned = CStr(False)
         Try
             dtmTempDateTime = colEventTimeDelay.Item(strKey)
         Catch exArgument As System.ArgumentException
@@ -1216,7 +1216,7 @@ Public Class clsMapEventSink
         ' A missing key yields the FromOADate(0) sentinel, so an event never recorded always
         ' passes. Now is never expected to equal that sentinel.
         If dtmTempDateTime = Date.FromOADate(0) Then
-            blnReturned = CStr(True)
+            strReturned = CStr(True)
         Else
             ' DateDiff counts whole seconds, so the window is strictly more than one. Recorded
             ' at 10:00:00 and checked at 10:00:01 gives 1 and returns False. Checked at
@@ -1225,11 +1225,11 @@ Public Class clsMapEventSink
 
             'Compare date difference
             If DateDiff(DateInterval.Second, dtmTempDateTime, dtmCurrentDateTime) > 1 Then
-                blnReturned = CStr(True)
+                strReturned = CStr(True)
             End If
         End If
 
-        CheckEventTime = CBool(blnReturned)
+        CheckEventTime = CBool(strReturned)
     End Function
 
     Private Function ProcessMultipleConnection(ByRef objActivity As Renvarex.ProcessNavigator.Common.ProcessObjects.Activity, ByRef shpConnector As Visio.Shape, ByVal strDeliverableUniqueID As String, ByRef lngShapeSide As Renvarex.ProcessNavigator.Common.Helper.ProcessNavigatorConstants.ShapeSides, ByVal blnShowIDEFWarnings As Boolean) As Boolean
