@@ -453,10 +453,10 @@ Public Class frmConfigure
     Private Sub frmConfigure_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         'NB - All values have to be read in from the registry here so they can be cancelled.
-        Dim c_strStencilPath As String
-        Dim c_strTemplatePath As String
-        Dim c_strPropertiesXMLPath As String
-        Dim c_strServerPropertiesPath As String
+        Dim strStencilPath As String
+        Dim strTemplatePath As String
+        Dim strPropertiesXMLPath As String
+        Dim strServerPropertiesPath As String
 
         'First the 'Show Level' options.
         '-------------------------------
@@ -508,23 +508,23 @@ Public Class frmConfigure
         'Then the File Locations
         '-----------------------
 
-        c_strPropertiesXMLPath = CStr(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Properties XML File", FileSupport.EnsurePathWithTrailingSlash(ProcessNavigatorSupport.ProcessNavigatorFolder) & "Properties.xml"))
+        strPropertiesXMLPath = CStr(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Properties XML File", FileSupport.EnsurePathWithTrailingSlash(ProcessNavigatorSupport.ProcessNavigatorFolder) & "Properties.xml"))
         ' When no registry value exists, the properties path defaults to Properties.xml in the
         ' Process Navigator folder. The server path defaults to empty.
-        c_strServerPropertiesPath = CStr(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Server Properties File", ""))
+        strServerPropertiesPath = CStr(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Server Properties File", ""))
 
-        txtProperties.Text = c_strPropertiesXMLPath
-        txtServerPropertiesFile.Text = c_strServerPropertiesPath
+        txtProperties.Text = strPropertiesXMLPath
+        txtServerPropertiesFile.Text = strServerPropertiesPath
 
         'Template File.
-        c_strTemplatePath = ProcessNavigatorSupport.TemplateFileName
+        strTemplatePath = ProcessNavigatorSupport.TemplateFileName
         ' The template and stencil paths come from ProcessNavigatorSupport, not straight from the
         ' registry. cmdOK writes them back through the same properties.
-        txtTemplate.Text = c_strTemplatePath
+        txtTemplate.Text = strTemplatePath
 
         'Stencil File.
-        c_strStencilPath = ProcessNavigatorSupport.StencilFileName
-        txtStencil.Text = c_strStencilPath
+        strStencilPath = ProcessNavigatorSupport.StencilFileName
+        txtStencil.Text = strStencilPath
 
 
         'Fetch on start up
