@@ -402,7 +402,7 @@ Friend Class frmFlexilane
 	Private Sub txtLabelHeight_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtLabelHeight.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 		Select Case KeyAscii
-			Case 8, Keys.D0 To Keys.D9, Asc(".")
+			Case Keys.Back, Keys.D0 To Keys.D9, Asc(".")
 			Case Else
 				KeyAscii = 0
 		End Select
@@ -423,7 +423,7 @@ Friend Class frmFlexilane
 			' 8 is Backspace, and Keys.D0 to Keys.D9 share the character codes of '0' to '9',
 			' so only digits and Backspace are typed into the box. Pasted text can still bring
 			' in anything else.
-			Case 8, Keys.D0 To Keys.D9
+			Case Keys.Back, Keys.D0 To Keys.D9
 			Case Else
 				KeyAscii = 0
 		End Select
