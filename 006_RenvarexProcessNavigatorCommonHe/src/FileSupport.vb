@@ -103,7 +103,7 @@ Public Class FileSupport
   '''
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 101.0   2009-11-06  SF00002114 Design functionality in PN Step by Step and Online Help to handle duplicate file names in a common directory.
+  ''' 101.0   2009-11-06  Design functionality in PN Step by Step and Online Help to handle duplicate file names in a common directory.
   ''' </history>
   Public Shared Function RenameExtension(ByVal strFileAndPath As String, ByVal strNewExtension As String) As String
 
@@ -513,7 +513,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 112.0   2010-01-11  Add support for detection of locked files using a lock file
-  ''' 112.0   2010-01-12  SF00002013: Unique filename is not generated
+  ''' 112.0   2010-01-12  Unique filename is not generated
   ''' </history>
   Public Shared Function GenerateUniqueFilename(ByVal strDirectory As String, Optional ByVal [extension] As String = "tmp") As String
     Const c_strPrefix As String = "tr"
@@ -692,7 +692,7 @@ Public Class FileSupport
   ''' Ver.    Date        Reason
   ''' 110.0   2009-11-27  Correct GetEquivalentUNCPath() to Trim strings in WNETGetConnection
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
-  ''' 101.0   2009-11-02  SF00002208: UNC path translation "http://" file prefix representation
+  ''' 101.0   2009-11-02  UNC path translation "http://" file prefix representation
   ''' 113.0   2010-06-23  Remove trailing folder delimiter
   ''' </history>
   Public Shared Function GetEquivalentUNCPath(ByVal strLocalPath As String) As String
@@ -1174,7 +1174,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 113.0   2010-05-27  Relative paths not substituted properly in PN WebAccess shared  Package
-  ''' 113.0   2010-06-17  SF00002287 - ProcessNavigator.onmessage event is not being fired
+  ''' 113.0   2010-06-17  ProcessNavigator.onmessage event is not being fired
   ''' </history>
   Public Shared Function GetHTMLFileFromPath(ByRef strPath As String) As String
     Dim strReturn As String
@@ -1211,7 +1211,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
-  ''' 101.0   2009-11-06  SF00001810: Last working folder reset 
+  ''' 101.0   2009-11-06  Last working folder reset 
   ''' 117.0   2010-09-22  Previously opened file path returns error message: Parameter is not valid.
   ''' </history>
   Public Shared Function GetPath(ByVal strFileAndPath As String) As String
@@ -1273,7 +1273,7 @@ Public Class FileSupport
   ''' <summary>Gets the Process Navigator relative path, ignoring everything up to MultiMapRoot.</summary>
   ''' <param name="strFullPathAndFileName">The Full Path and filename</param>
   ''' <history>
-  ''' 117.0   2010-08-27  SF00002358 - Step By Step loads PNOr.vdx template into local \Microsoft\Visio\STENCIL folder and not a network deployment.
+  ''' 117.0   2010-08-27  Step By Step loads PNOr.vdx template into local \Microsoft\Visio\STENCIL folder and not a network deployment.
   ''' </history>
   ''' <returns>The appropriately formated PN Relative path and file.</returns>
   ''' <FunctionalArea><RequirementTraceability>RT2: Step by Step Guide</RequirementTraceability></FunctionalArea>
@@ -1406,7 +1406,7 @@ Public Class FileSupport
   '''<returns>String containing Temp folder path for the current user</returns>  
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 113.0   2010-05-21  SF00002282: Create a new Legacy PIMSystemSetup.vdx containing SessionsHighlightBookmark property
+  ''' 113.0   2010-05-21  Create a new Legacy PIMSystemSetup.vdx containing SessionsHighlightBookmark property
   ''' 291.0   2022-10-18  success return properly created
   ''' </history>
   Public Shared Function GetTempFolder() As String
@@ -1493,7 +1493,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 112.0   2010-01-11  Add support for detection of locked files using a lock file
-  ''' 112.0   2010-01-12  SF00002013: Unique filename is not generated
+  ''' 112.0   2010-01-12  Unique filename is not generated
   ''' </history>
   Public Shared Function GetUniqueFilename(Optional ByVal [extension] As String = "tmp") As String
     Dim strTemp As String
@@ -1774,7 +1774,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 101.0   2009-11-02  Performance enhancement - create methods IsHTTPPath, GetPathType
-  ''' 101.0   2009-11-02  SF00002220: Check whether PN Analyst is running under the LogicalDisplay folder before Uninstalling shared files.
+  ''' 101.0   2009-11-02  Check whether PN Analyst is running under the LogicalDisplay folder before Uninstalling shared files.
   ''' 113.0   2010-07-15  Modify IsPathWitable to use FileSupport.FileExist(), not File.Exists
   ''' 130.0   2011-09-01  Copying large files to a network collection-path can take several minutes to succeed.
   ''' </history>
@@ -1929,7 +1929,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 101.0   2009-11-02  SF00002208: UNC path translation "http://" file prefix representation
+  ''' 101.0   2009-11-02  UNC path translation "http://" file prefix representation
   ''' </history>
   Public Shared Function PathExists(ByVal strPath As String) As Boolean
 
@@ -2008,7 +2008,7 @@ Public Class FileSupport
   '''<history>
   ''' Ver.    Date        Reason
   ''' 130.0   2011-10-18  Some files incorrectly reported as Already exists. 
-  ''' 108.0   2010-01-09  SF00002014 AC00000047: Compare two file names 
+  ''' 108.0   2010-01-09  Compare two file names 
   ''' </history>
   Public Shared Function PathsMatch(ByVal strPath1 As String, ByVal strPath2 As String) As Boolean
     ' The same rule as FilesMatch applies, including the UNC comparison.
@@ -2021,12 +2021,12 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 101.0   2009-12-11  SF00002214: Do not update NewFileLayout file on PN sessions openup.
+  ''' 101.0   2009-12-11  Do not update NewFileLayout file on PN sessions openup.
   ''' 250.0   2015-02-23  Modified UpdateLocalFileFromServer() so that the remote file is checked to load okay into a xmlDocument. If not a BadPropertiesFileException exception is thrown
   ''' </history>
   Public Shared Sub UpdateLocalFileFromServer(ByVal strLocalFileFullPathAndFileName As String, ByVal strServerFileURI As String)
 
-    'Download Properties.xml from the server and save it in a backup location. AC00000470
+    'Download Properties.xml from the server and save it in a backup location.
     Dim strLocalBackupFilename As String = ""
     Dim strLiveLocalDownloadFilename As String = ""
     Dim strTimeStampFolder As String = Now.ToString("dd-MM-yy HHmmss")
@@ -2096,7 +2096,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 112.04  2010-01-12  SF00002012: Audit Log files are not structured document.
+  ''' 112.04  2010-01-12  Audit Log files are not structured document.
   ''' </history>
   Public Shared Sub OutputToAuditTrail(ByVal strMessage As String)
 
@@ -2149,7 +2149,7 @@ Public Class FileSupport
   '''
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 112.04  2010-01-12  SF00002012: Audit Log files are not structured document.
+  ''' 112.04  2010-01-12  Audit Log files are not structured document.
   ''' 113.0   2010-04-08  using Finally section to close the stream writer
   ''' 170.0   2018-07-26  Add parameter "prependNewLine" in order to consistently deliminate fatal exception error message information
   ''' </history>
@@ -2195,7 +2195,7 @@ Public Class FileSupport
   ''' 
   '''<history>
   ''' Ver.    Date        Reason
-  ''' 112.04  2010-01-12  SF00002012: Audit Log files are not structured document.
+  ''' 112.04  2010-01-12  Audit Log files are not structured document.
   ''' </history>
   Public Shared Function FormatAuditPacket(ByVal strUser As String, ByVal strSourceFile As String, ByVal strSourcePage As String, ByVal strSourceObjectName As String, ByVal strSourceObjectType As String, ByVal strDescription As String, ByVal enumEventType As ProcessNavigatorConstants.enumAuditEventType) As String
 
@@ -2298,7 +2298,7 @@ Public Class FileSupport
       ' The event fires before each copy, so a handler sees a file even when the following
       ' CopyTo fails.
       RaiseEvent CopyPathCopyingFile(osfiles(c).FullName, EnsurePathWithTrailingSlash(strDestination) & osfiles(c).Name)
-      ' Give the CPU a break (SF0002114, SF00001562)
+      ' Give the CPU a break
       ProcessNavigatorSupport.DoEvents()
       ' With blnOverwrite False, an existing target makes CopyTo throw. That stops the whole
       ' copy at that file, and files copied earlier stay.
