@@ -6,8 +6,8 @@ Imports Renvarex.ProcessNavigator.AnalystEdition
 Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Xunit
 
-' Part 001: start-up and its licence gate, the map list, the logging switches, and the jobs of
-' issue 12 through the classes as frmMain and clsTaskManager call them (behind the licence check).
+' Part 001: start-up and its licence gate, the map list, the logging switches, and the jobs
+' through the classes as frmMain and clsTaskManager call them (behind the licence check).
 <Collection("AnalystEdition")>
 Public Class AnalystEditionTests
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx001_" & Guid.NewGuid().ToString("N"))

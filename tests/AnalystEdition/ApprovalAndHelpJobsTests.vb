@@ -7,7 +7,7 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Part 001, jobs 26 (approval) and 27 (help menu), behind the licence check as frmMain runs them.
+' Part 001, approval and the help menu, behind the licence check as frmMain runs them.
 <Collection("AnalystEdition")>
 Public Class ApprovalAndHelpJobsTests
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rvx26_" & Guid.NewGuid().ToString("N"))

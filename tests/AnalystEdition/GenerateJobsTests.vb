@@ -7,7 +7,7 @@ Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 Imports Visio = Microsoft.Office.Interop.Visio
 
-' Part 001, jobs 9 to 11 (refresh inheritance, generate next level, generate process hierarchy):
+' Part 001, refresh inheritance, generate next level and generate process hierarchy:
 ' behind the licence check, each class called as clsTaskManager or its frmMain wizard calls it, on a
 ' two-level model drawn from the shipped template: "Sell" on the top map, drilled down into a map
 ' whose node is "Sell".

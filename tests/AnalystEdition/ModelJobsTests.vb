@@ -7,7 +7,7 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Part 001, jobs 19, 21, 22, 23 and 25 (import, process metrics, data managers, XSLT reports, options),
+' Part 001, import, process metrics, data managers, XSLT reports and options,
 ' behind the licence check, through the classes as frmMain and clsTaskManager call them, on maps drawn
 ' from the shipped template (MapFixture).
 <Collection("AnalystEdition")>

@@ -9,8 +9,8 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Part 001, issue 12: export to HTML through Aspose and through Visio (job 15), refresh levels (job 9),
-' re-attach stencils (job 26), generate from Excel and import properties (job 19), each through its class
+' Part 001: export to HTML through Aspose and through Visio, refresh levels,
+' re-attach stencils, generate from Excel and import properties, each through its class
 ' as frmMain or clsTaskManager calls it behind the licence check, on maps made from the shipped template
 ' (MapFixture).
 <Collection("AnalystEdition")>
@@ -35,11 +35,11 @@ Public Class PublishAndImportJobsTests
     ''' <summary>Tools > Run Task Set: the one task of the type given, with its attributes.</summary>
     Private Sub RunTask(ByVal strTask As String)
         Dim strTasks As String = Path.Combine(mOut, "tasks.xml")
-        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""Issue12"">" & strTask & "</TaskSet></TaskSets></ProcessNavigator>")
+        File.WriteAllText(strTasks, "<ProcessNavigator><TaskSets><TaskSet Name=""PublishAndImport"">" & strTask & "</TaskSet></TaskSets></ProcessNavigator>")
         Registry.CurrentUser.CreateSubKey("SOFTWARE\Renvarex\Process Navigator\Analyst Edition").SetValue("Task Definition File", strTasks)
         Try
             Dim objTaskManager As New clsTaskManager
-            objTaskManager.CommandLine = "/TaskSet:""Issue12"""
+            objTaskManager.CommandLine = "/TaskSet:""PublishAndImport"""
             objTaskManager.StartDateTime = Now
             objTaskManager.RunTasks()
         Finally

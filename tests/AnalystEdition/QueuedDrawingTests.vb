@@ -9,8 +9,8 @@ Imports Renvarex.DataAccess.VisioFileInterface
 Imports Xunit
 Imports Visio = Microsoft.Office.Interop.Visio
 
-' Part 001 jobs whose drawing the Mapping Edition does (job 19 generate from Excel, the same path as import from a
-' catalogue; job 7 replace shapes): behind the licence check the Analyst Edition writes the map with its queued
+' Part 001 jobs whose drawing the Mapping Edition does (generate from Excel, the same path as import from a
+' catalogue; replace shapes): behind the licence check the Analyst Edition writes the map with its queued
 ' load-time actions, then Visio opens the map with the add-in connected (as the host example stubs/VisioHost does)
 ' and the add-in applies the queue and clears it.
 <Collection("AnalystEdition")>

@@ -9,7 +9,7 @@ Imports Renvarex.ProcessNavigator.AnalystEdition
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Job 28 (issue 13): the Visio offloading service and its dead-letter service, started and stopped as mono-service
+' The Visio offloading service and its dead-letter service, started and stopped as mono-service
 ' does (OnStart, OnStop), on the Service Bus stand-in's folder that tests/App.config names, with the Azure Files
 ' replacement started on a free port of 127.0.0.1.
 <Collection("AnalystEdition")>

@@ -10,7 +10,7 @@ Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 Imports Visio = Microsoft.Office.Interop.Visio
 
-' Part 001, jobs 1 to 4: the logging switches of the start, the map list (load and unload by tick,
+' Part 001: the logging switches of the start, the map list (load and unload by tick,
 ' refresh, file watchers, context menu), new Visio and Excel processes, save and enable in Visio, and
 ' the default matching-rules and process-metrics files; behind the licence check, as frmMain runs them.
 <Collection("AnalystEdition")>

@@ -10,7 +10,7 @@ Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 Imports Visio = Microsoft.Office.Interop.Visio
 
-' Part 001, job 24 (task sets): Tools > Run Task Set and Repeat Run of Last Task Set as frmMain runs
+' Part 001, task sets: Tools > Run Task Set and Repeat Run of Last Task Set as frmMain runs
 ' them, then the task types that no other job test runs, a task file each through clsTaskManager
 ' behind the licence check, on maps drawn from the shipped template (MapFixture).
 <Collection("AnalystEdition")>

@@ -4,7 +4,7 @@ Imports Renvarex.ProcessNavigator.Common.Helper
 Imports Renvarex.ProcessNavigator.Common.ProcessObjects
 Imports Xunit
 
-' Part 001, jobs 5, 6 and 8 (replace hyperlinks, replace data, refresh off-page connectors):
+' Part 001, replace hyperlinks, replace data and refresh off-page connectors:
 ' behind the licence check, each class called as its frmMain menu handler calls it, on maps drawn
 ' from the shipped template. The Analyst Edition queues its changes in the files; the result is
 ' checked in the map as the Analyst Edition reads it from its file again.
