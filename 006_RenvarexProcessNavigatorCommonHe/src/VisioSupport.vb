@@ -563,7 +563,7 @@ Partial Public Class VisioSupport
         Next
 
         If boolFound Then
-            GetDocumentsWindow = CType(winThisWindow, Window)
+            GetDocumentsWindow = winThisWindow
         Else
             GetDocumentsWindow = Nothing
         End If
@@ -592,7 +592,7 @@ Partial Public Class VisioSupport
 
         If boolWindowFound Then
             'Return a reference to the current window
-            GetDrawingWindow = CType(winCurrentWindow, Visio.Window)
+            GetDrawingWindow = winCurrentWindow
         Else
             'Return null
             GetDrawingWindow = Nothing
@@ -634,7 +634,7 @@ Partial Public Class VisioSupport
         Catch objError As Exception
             Throw objError
         End Try
-        GetHyperlinkObject = CType(hlkThisLink, Hyperlink)
+        GetHyperlinkObject = hlkThisLink
     End Function
     ''' <summary>
     ''' Only hyperlink row 0 is read; a missing section or row gives an empty string.
@@ -1102,7 +1102,7 @@ ExitWithValue:
     <Obsolete>
     Public Shared Function GetShapeType(ByVal shpObj As Shape) As String
 
-        If CStr(shpObj.Name) = "ThePage" Then
+        If shpObj.Name = "ThePage" Then
             Return (c_strNotRenvarexShape)
         End If
 
@@ -1710,7 +1710,7 @@ ExitWithValue:
                 If docObj.Path = "" Then
                     IsProcessNavigatorDoc = True
                 Else
-                    Dim strFileExt As String = UCase(FileSupport.GetExtension(CStr(docObj.FullName)))
+                    Dim strFileExt As String = UCase(FileSupport.GetExtension(docObj.FullName))
                     If strFileExt = c_gstrVDXExtension _
                       Or strFileExt = c_gstrVTXExtension _
                       Or strFileExt = c_gstrVSDMExtension _
@@ -2381,7 +2381,7 @@ ExitWithValue:
             layers = page.Layers
         Else
             'In case the shape is on a master - e.g. as a component of another shape created in a stencil.
-            layers = CType(shape.ContainingMaster, Visio.Master).Layers
+            layers = shape.ContainingMaster.Layers
         End If
 
         Dim layer As Visio.Layer = Nothing
@@ -2505,7 +2505,7 @@ ExitWithValue:
         With shpObj
             If .CellExists("Prop.XAbsoluteOnce", 0) Then
                 'value
-                strTempVal = CType(.Cells("Prop.XAbsoluteOnce").ResultStr(""), String)
+                strTempVal = .Cells("Prop.XAbsoluteOnce").ResultStr("")
                 strTempVal = strTempVal.Trim()
                 ' The Once value is cleared with "=" right after use, so it moves the shape a
                 ' single time and later calls fall through to the other properties.
@@ -2518,7 +2518,7 @@ ExitWithValue:
             End If
             If strXAbsolute = "" Then
                 If .CellExists("Prop.XAbsolute", 0) Then
-                    strTempVal = CType(.Cells("Prop.XAbsolute").ResultStr(""), String)
+                    strTempVal = .Cells("Prop.XAbsolute").ResultStr("")
                     strTempVal = strTempVal.Trim()
                     If strTempVal <> "" And strTempVal <> VisioSupport.NoFormulaResult And strTempVal <> "0" Then
                         strXAbsolute = ("=" & strTempVal) & ""
@@ -2528,12 +2528,12 @@ ExitWithValue:
             End If
             If strXAbsolute = "" Then
                 If .CellExists("Prop.XRelative", 0) Then
-                    strTempVal = CType(.Cells("Prop.XRelative").ResultStr(""), String)
+                    strTempVal = .Cells("Prop.XRelative").ResultStr("")
                     strTempVal = strTempVal.Trim()
                     If strTempVal <> "" And strTempVal <> VisioSupport.NoFormulaResult And strTempVal <> "0" Then
                         If .CellExists("Prop.XAnchor", 0) Then
                             'anchors must have the name of the document and a page name
-                            strXAnchor = CType(.Cells("Prop.XAnchor").ResultStr(""), String)
+                            strXAnchor = .Cells("Prop.XAnchor").ResultStr("")
                             strXAnchor = strXAnchor.Trim()
                             'start the pageid and name replacement hack from here
                             If strXAnchor <> "" And strXAnchor <> VisioSupport.NoFormulaResult Then
@@ -2551,7 +2551,7 @@ ExitWithValue:
             'Once off absolutes take precedence over all
             'set the single use absolue
             If .CellExists("Prop.YAbsoluteOnce", 0) Then
-                strTempVal = CType(.Cells("Prop.YAbsoluteOnce").ResultStr(""), String)
+                strTempVal = .Cells("Prop.YAbsoluteOnce").ResultStr("")
                 strTempVal = strTempVal.Trim()
                 If strTempVal <> "" And strTempVal <> VisioSupport.NoFormulaResult And strTempVal <> "0" Then
                     strYAbsolute = "=" & strTempVal & ""
@@ -2563,7 +2563,7 @@ ExitWithValue:
 
             If strYAbsolute = "" Then
                 If .CellExists("Prop.YAbsolute", 0) Then
-                    strTempVal = CType(.Cells("Prop.YAbsolute").ResultStr(""), String)
+                    strTempVal = .Cells("Prop.YAbsolute").ResultStr("")
                     strTempVal = strTempVal.Trim()
                     If strTempVal <> "" And strTempVal <> VisioSupport.NoFormulaResult And strTempVal <> "0" Then
                         strYAbsolute = ("=" & strTempVal) & ""
@@ -2574,11 +2574,11 @@ ExitWithValue:
             End If
             If strYAbsolute = "" Then
                 If .CellExists("Prop.YRelative", 0) Then
-                    strTempVal = CType(.Cells("Prop.YRelative").ResultStr(""), String)
+                    strTempVal = .Cells("Prop.YRelative").ResultStr("")
                     strTempVal = strTempVal.Trim()
                     If strTempVal <> "" And strTempVal <> VisioSupport.NoFormulaResult And strTempVal <> "0" Then
                         If .CellExists("Prop.YAnchor", 0) Then
-                            strYAnchor = CType(.Cells("Prop.YAnchor").ResultStr(""), String)
+                            strYAnchor = .Cells("Prop.YAnchor").ResultStr("")
                             strYAnchor = strYAnchor.Trim()
                             'start the pageid and name replacement hack from here
                             If strYAnchor <> "" And strYAnchor <> VisioSupport.NoFormulaResult Then
@@ -2728,8 +2728,8 @@ ExitWithValue:
     Public Shared Sub NullAndRelease(Of T As Class)(ByRef runtimeObject As T)
         If runtimeObject IsNot Nothing Then
             'Release the interface here as is the final chance
-            If Marshal.IsComObject(CType(runtimeObject, Object)) Then
-                Marshal.FinalReleaseComObject(CType(runtimeObject, Object))
+            If Marshal.IsComObject(runtimeObject) Then
+                Marshal.FinalReleaseComObject(runtimeObject)
             End If
             runtimeObject = Nothing
             GC.Collect()
@@ -2747,8 +2747,8 @@ ExitWithValue:
         'Used when visio app server kept alive but unused.
         If runtimeObject IsNot Nothing Then
             'Release the interface here as is the final chance
-            If Marshal.IsComObject(CType(runtimeObject, Object)) Then
-                Marshal.FinalReleaseComObject(CType(runtimeObject, Object))
+            If Marshal.IsComObject(runtimeObject) Then
+                Marshal.FinalReleaseComObject(runtimeObject)
             End If
             runtimeObject = Nothing
             GC.Collect()
