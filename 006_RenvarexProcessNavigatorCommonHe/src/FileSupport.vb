@@ -1042,8 +1042,8 @@ Public Class FileSupport
     Dim strPathType As enumPathType
     Dim lngPathDelimPosition As Int64
     Dim lngFileDelimPosition As Int64
-    Dim s As Char = Path.DirectorySeparatorChar
-    Dim f As Char = Path.AltDirectorySeparatorChar
+    Dim chrSeparator As Char = Path.DirectorySeparatorChar
+    Dim chrAltSeparator As Char = Path.AltDirectorySeparatorChar
     Dim blnContainsFile As Boolean = False
 
     strPathType = GetPathType(strPath)
@@ -1052,22 +1052,22 @@ Public Class FileSupport
     Else
       ' For a path of no known type, whichever separator comes first wins. Example: a/b\c gives
       ' /, a\b gives \, and a name with neither gives Nothing.
-      lngPathDelimPosition = strPath.IndexOf(s)
-      lngFileDelimPosition = strPath.IndexOf(f)
-      Dim blnContainsPath As Boolean = strPath.Contains(s)
-      blnContainsFile = strPath.Contains(f)
+      lngPathDelimPosition = strPath.IndexOf(chrSeparator)
+      lngFileDelimPosition = strPath.IndexOf(chrAltSeparator)
+      Dim blnContainsPath As Boolean = strPath.Contains(chrSeparator)
+      blnContainsFile = strPath.Contains(chrAltSeparator)
       If blnContainsPath Then
         If Not blnContainsFile Then
-          strDelimiter = s
+          strDelimiter = chrSeparator
         Else
           If lngPathDelimPosition < lngFileDelimPosition Then
-            strDelimiter = s
+            strDelimiter = chrSeparator
           Else
-            strDelimiter = f
+            strDelimiter = chrAltSeparator
           End If
         End If
       ElseIf blnContainsFile Then
-        strDelimiter = f
+        strDelimiter = chrAltSeparator
       End If
     End If
     Return strDelimiter
@@ -2035,7 +2035,7 @@ Public Class FileSupport
     Dim srSourceStreamReader As StreamReader
     Dim wcWebRequest As System.Net.WebClient
 
-    Dim sowBackupStreamWriter As StreamWriter
+    Dim swDownloadStreamWriter As StreamWriter
 
     wcWebRequest = New System.Net.WebClient
     ' The remote file is opened before anything on disk is touched. An unreachable URI therefore
@@ -2052,9 +2052,9 @@ Public Class FileSupport
 
     ' Download Properties.xml to local Temp Folder
     strLiveLocalDownloadFilename = GetTempFolder() & "\" & strTimeStampFolder & " download of " & FileSupport.GetFileName(strLocalFileFullPathAndFileName)
-    sowBackupStreamWriter = New StreamWriter(strLiveLocalDownloadFilename)
-    sowBackupStreamWriter.Write(srSourceStreamReader.ReadToEnd())
-    sowBackupStreamWriter.Close()
+    swDownloadStreamWriter = New StreamWriter(strLiveLocalDownloadFilename)
+    swDownloadStreamWriter.Write(srSourceStreamReader.ReadToEnd())
+    swDownloadStreamWriter.Close()
     srSourceStreamReader.Close()
     srSourceStream.Close()
 

@@ -451,19 +451,19 @@ Public Class ProcessNavigatorSupport
         'This folder takes the multi map root and gets the folder immediately above the library designator i.e. terminates with the back slash
         Dim strLibraryDesignator As String
         Dim strSiteDesignator As String
-        Dim listHowManySlashesToThreeOrFour As Integer
+        Dim intSlashCount As Integer
         strMultiMapRoot = FileSupport.EnsurePathWithTrailingSlash(strMultiMapRoot)
         strLibraryDesignator = GetLibraryDesignator(strMultiMapRoot)
         strSiteDesignator = GetSiteDesignator(strMultiMapRoot)
         Dim strServerMapStore As String
-        listHowManySlashesToThreeOrFour = 0
-        If strLibraryDesignator.Length > 0 Then listHowManySlashesToThreeOrFour = listHowManySlashesToThreeOrFour + 1
-        If strSiteDesignator.Length > 0 Then listHowManySlashesToThreeOrFour = listHowManySlashesToThreeOrFour + 1
+        intSlashCount = 0
+        If strLibraryDesignator.Length > 0 Then intSlashCount = intSlashCount + 1
+        If strSiteDesignator.Length > 0 Then intSlashCount = intSlashCount + 1
         ' This strips the site and library names plus one backslash for each name found. For
         ' C:\Maps\Lib\Site\ (17 characters) that removes 3 + 4 + 2, leaving C:\Maps\ (8
         ' characters). The designators must come from this same path, or the lengths will not line
         ' up.
-        strServerMapStore = strMultiMapRoot.Substring(0, strMultiMapRoot.Length - strLibraryDesignator.Length - strSiteDesignator.Length - listHowManySlashesToThreeOrFour)
+        strServerMapStore = strMultiMapRoot.Substring(0, strMultiMapRoot.Length - strLibraryDesignator.Length - strSiteDesignator.Length - intSlashCount)
         Return strServerMapStore
     End Function
 
@@ -925,15 +925,15 @@ Public Class ProcessNavigatorSupport
 
     Private Shared Function GetResourceString(
     ByVal intID As Integer) As String
-        Dim strScrap As String
+        Dim strResource As String
         ' Resources are looked up as "str" plus the number in ProjectResources of this assembly. A
         ' new ResourceManager is created on every call.
-        strScrap = New System.Resources.ResourceManager _
+        strResource = New System.Resources.ResourceManager _
         (ResourceBaseName, System.Reflection.Assembly.GetExecutingAssembly()).GetString( _
         "str" & intID)
         'Make CRLF and TAB resource constants 
-        strScrap = Replace(Replace(strScrap, "\n", vbCrLf, 1, -1, CompareMethod.Binary), "\t", vbTab, 1, -1, CompareMethod.Binary)
-        Return strScrap
+        strResource = Replace(Replace(strResource, "\n", vbCrLf, 1, -1, CompareMethod.Binary), "\t", vbTab, 1, -1, CompareMethod.Binary)
+        Return strResource
     End Function
 
     ''' <summary>

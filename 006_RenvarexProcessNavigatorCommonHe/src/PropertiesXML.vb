@@ -11,31 +11,31 @@ Public Class PropertiesXML
     Public Property ProcessMetrics As List(Of PropertiesXMLProperty)
 
     Public Sub New()
-        Dim ats As New Renvarex.DataAccess.Properties
+        Dim objProperties As New Renvarex.DataAccess.Properties
 
         ' The predicate accepts everything, so all activity, deliverable and node properties
         ' are kept, in that order, each tagged with its shape type.
-        PropertiesXMLProperties = ats.ActivityProperties.FindProperties(Function(p)
+        PropertiesXMLProperties = objProperties.ActivityProperties.FindProperties(Function(p)
                                                                             Return True
                                                                         End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trActivity)).ToList
-        PropertiesXMLProperties.AddRange(ats.DeliverableProperties.FindProperties(Function(p)
+        PropertiesXMLProperties.AddRange(objProperties.DeliverableProperties.FindProperties(Function(p)
                                                                                       Return True
                                                                                   End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trDeliverable)))
-        PropertiesXMLProperties.AddRange(ats.NodeProperties.FindProperties(Function(p)
+        PropertiesXMLProperties.AddRange(objProperties.NodeProperties.FindProperties(Function(p)
                                                                                Return True
                                                                            End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trNode)))
 
-        Dim proc As New Renvarex.DataAccess.ProcessMetrics
+        Dim objProcessMetrics As New Renvarex.DataAccess.ProcessMetrics
 
         ' Process metrics are gathered the same way but kept in a separate list, so they can
         ' override same-named properties in the display and aggregable lists.
-        ProcessMetrics = proc.ActivityProperties.FindProperties(Function(p)
+        ProcessMetrics = objProcessMetrics.ActivityProperties.FindProperties(Function(p)
                                                                     Return True
                                                                 End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trActivity)).ToList
-        ProcessMetrics.AddRange(proc.DeliverableProperties.FindProperties(Function(p)
+        ProcessMetrics.AddRange(objProcessMetrics.DeliverableProperties.FindProperties(Function(p)
                                                                               Return True
                                                                           End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trDeliverable)))
-        ProcessMetrics.AddRange(proc.NodeProperties.FindProperties(Function(p)
+        ProcessMetrics.AddRange(objProcessMetrics.NodeProperties.FindProperties(Function(p)
                                                                        Return True
                                                                    End Function).Select(Function(p) TransformXMLProperty(p, ProcessNavigatorConstants.ShapeType.trNode)))
     End Sub

@@ -149,9 +149,9 @@ Friend Class ShapeSource
         Dim strDocFullName As String
         Dim idx As Short
         Dim strStencils() As String = Nothing
-        Dim docstn As Visio.Document = Nothing
+        Dim docStencil As Visio.Document = Nothing
         Dim found As Boolean = False
-        Dim OpenStencil As Integer
+        Dim intOpenFlags As Integer
         Dim fNameToCompare As String
         Dim vwnd As Visio.Window
 
@@ -174,17 +174,17 @@ Friend Class ShapeSource
                 If Not VisioSupport.DocumentIsOpen(strDocFullName, appvisio) Then
                     ' Opens the stencil as a read-only copy that is not listed among Visio's
                     ' open documents.
-                    OpenStencil = Visio.VisOpenSaveArgs.visOpenCopy + Visio.VisOpenSaveArgs.visOpenRO + Visio.VisOpenSaveArgs.visOpenDontList
-                    docstn = appvisio.Documents.OpenEx(strDocFullName, CShort(OpenStencil))
+                    intOpenFlags = Visio.VisOpenSaveArgs.visOpenCopy + Visio.VisOpenSaveArgs.visOpenRO + Visio.VisOpenSaveArgs.visOpenDontList
+                    docStencil = appvisio.Documents.OpenEx(strDocFullName, CShort(intOpenFlags))
                 Else
-                    docstn = appvisio.Documents.Item(strStencil)
+                    docStencil = appvisio.Documents.Item(strStencil)
                 End If
 
                 found = True
                 Exit For
             End If
         Next idx
-        Return docstn
+        Return docStencil
     End Function
 
 

@@ -513,22 +513,22 @@ Partial Public Class VisioSupport
     ''' </summary>
     Public Shared Function GetCellValue(ByVal shpObj As Shape, ByVal strCellName As String, ByVal intType As Short) As Object
         'Purpose:   Return the cell value
-        Dim ojnValue As Object = Nothing
-        Dim ceTemp As Microsoft.Office.Interop.Visio.Cell
+        Dim objValue As Object = Nothing
+        Dim cllThisCell As Microsoft.Office.Interop.Visio.Cell
 
         If shpObj.CellExists(strCellName, 0) Then
-            ceTemp = shpObj.Cells(strCellName)
+            cllThisCell = shpObj.Cells(strCellName)
             Select Case intType
                 Case trNumeric
-                    ojnValue = ceTemp.Result(Microsoft.Office.Interop.Visio.VisUnitCodes.visNumber)
+                    objValue = cllThisCell.Result(Microsoft.Office.Interop.Visio.VisUnitCodes.visNumber)
                 Case trString
-                    ojnValue = ceTemp.ResultStr("")
+                    objValue = cllThisCell.ResultStr("")
             End Select
         Else
-            ojnValue = Nothing
+            objValue = Nothing
         End If
 
-        Return ojnValue
+        Return objValue
     End Function
 
     ''' <summary>
