@@ -472,13 +472,13 @@ Public Class ProcessNavigatorSupport
             Dim lngActivityAdditionalInfo As Integer
             Dim blnBackwardsCompatibilityShowLevelAndID As Boolean
 
-            lngActivityAdditionalInfo = 1
+            lngActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trInfoBox
             ' This is a one-off migration. When the newer value is absent, the old ShowLevelAndID
             ' setting is converted (True gives 0, otherwise 1) and written, so later reads skip
             ' this block.
             If RegistryInterface.KeyValueExists(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Activity Additional Info Box") = False Then
                 blnBackwardsCompatibilityShowLevelAndID = CBool(RegistryInterface.ReadValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "ShowLevelAndID", False))
-                If blnBackwardsCompatibilityShowLevelAndID = True Then lngActivityAdditionalInfo = 0
+                If blnBackwardsCompatibilityShowLevelAndID = True Then lngActivityAdditionalInfo = ProcessNavigatorConstants.enumActivityAdditionalInfo.trIDAndLevel
                 RegistryInterface.WriteValue(Microsoft.Win32.Registry.CurrentUser, "SOFTWARE\Renvarex\Process Navigator\Mapping Edition", "Activity Additional Info Box", lngActivityAdditionalInfo)
             End If
 
