@@ -1541,14 +1541,14 @@ Public Class FileSupport
   ''' is not locked by another process.
   '''</example>   
   Public Shared Function IsFileReadable(ByVal strFullPathAndFileName As String) As Boolean
-    Dim ffFileExists As FileInfo
+    Dim fiFile As FileInfo
     Dim ssStreamIn As Stream
     Dim blnLocalReturnValue As Boolean
     Try
-      ffFileExists = New System.IO.FileInfo(strFullPathAndFileName)
+      fiFile = New System.IO.FileInfo(strFullPathAndFileName)
       ' A missing file, a denied read and a file locked against reading all throw from OpenRead
       ' and give False.
-      ssStreamIn = ffFileExists.OpenRead
+      ssStreamIn = fiFile.OpenRead
       blnLocalReturnValue = ssStreamIn.CanRead
       ssStreamIn.Close()
     Catch ex As Exception
@@ -1589,12 +1589,12 @@ Public Class FileSupport
 
     ' Determine whether the file is writable
     Try
-      Dim ffFileExists As FileInfo
+      Dim fiFile As FileInfo
 
-      ffFileExists = New System.IO.FileInfo(strFullPathAndFileName)
+      fiFile = New System.IO.FileInfo(strFullPathAndFileName)
       ' OpenWrite opens an existing file without truncating it, so testing an existing file
       ' leaves its contents as they were.
-      ssStreamOut = ffFileExists.OpenWrite
+      ssStreamOut = fiFile.OpenWrite
       blnLocalReturnValue = ssStreamOut.CanWrite
 
     Catch ex As Exception
