@@ -10,15 +10,12 @@ Public Class ProcessNavigatorSupport
     ''' </summary>
     Public Shared Property RunMode() As ProcessNavigatorConstants.enumRunMode
         Get
-            Dim lngMode As ProcessNavigatorConstants.enumRunMode
-
             ' Mono reports every process as not user-interactive, so a display (DISPLAY) counts too.
             If System.Windows.Forms.SystemInformation.UserInteractive = False AndAlso Environment.GetEnvironmentVariable("DISPLAY") = "" Then
                 mlngRunMode = ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive
             End If
 
-            lngMode = mlngRunMode
-            Return lngMode
+            Return mlngRunMode
         End Get
         Set(ByVal Value As ProcessNavigatorConstants.enumRunMode)
             mlngRunMode = Value

@@ -246,8 +246,7 @@ Partial Public Class VisioSupport
     ''' Nothing.
     ''' </summary>
     Public Shared Function GetSubShapeByName(ByVal shpObj As Diagram.Shape, ByVal subShapeName As String) As Diagram.Shape
-        Dim subShape As Diagram.Shape = shpObj.Shapes.FirstOrDefault(Function(s) String.Compare(s.Name, subShapeName, True) = 0)
-        Return subShape
+        Return shpObj.Shapes.FirstOrDefault(Function(s) String.Compare(s.Name, subShapeName, True) = 0)
     End Function
 
     ''' <summary>
