@@ -157,7 +157,7 @@ Public MustInherit Class DocumentsBase
             ' BEGIN ISSUE #65: Ensure the Visio file object is being used
             objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
-            If objPOBJCollectionWrapper = 7 Then
+            If objPOBJCollectionWrapper = visOK Then
                 ' END ISSUE #65
                 ' BEGIN ISSUE #68: Only look for an existing one
                 If Me.IsLoaded(strFullPathAndFileName) Then docDoc = Me.Item(strFullPathAndFileName)
@@ -527,7 +527,7 @@ Public MustInherit Class DocumentsBase
         ' BEGIN ISSUE #65: Ensures the Visio object is being used
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
-        If objPOBJCollectionWrapper = 7 Then
+        If objPOBJCollectionWrapper = visOK Then
 
             ' Records the stencil windows that are open before the document is opened
             mencAlreadyOpenStencilIDs = BuildStencilWindowIDCollection(g_appVisio)
@@ -798,7 +798,7 @@ Public MustInherit Class DocumentsBase
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trHigh)
 
-        If objPOBJCollectionWrapper = 7 Then
+        If objPOBJCollectionWrapper = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new process map in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -829,7 +829,7 @@ Public MustInherit Class DocumentsBase
         ' END ISSUE #65
 
 
-        If objPOBJCollectionWrapper = 7 Then
+        If objPOBJCollectionWrapper = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -859,7 +859,7 @@ Public MustInherit Class DocumentsBase
         ' END ISSUE #65
 
 
-        If objPOBJCollectionWrapper = 7 Then
+        If objPOBJCollectionWrapper = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -884,7 +884,7 @@ Public MustInherit Class DocumentsBase
     ''' </summary>
     Public ReadOnly Property CurrentFileName As String
         Get
-            If vaoGetObject() = 7 Then
+            If vaoGetObject() = visOK Then
 
                 CurrentFileName = CType(CType(g_appVisio, Visio.IVApplication).ActiveDocument, Visio.IVDocument).FullName
 

@@ -1383,7 +1383,7 @@ Public Class ProcessModel : Implements System.IDisposable
     ''' </summary>
     Public Sub SaveAsWithSolutionXML(ByVal sourceFileName As String, ByVal targetFileName As String, ByVal solutionXML As String, Optional ByVal cleanStaleFormulas As Boolean = True)
 
-        If mdlMain.vaoGetObjectWrapper() = 7 Then
+        If mdlMain.vaoGetObjectWrapper() = visOK Then
             Dim objPreviousAlertResponse As Short = DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).AlertResponse
             Try
                 DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).AlertResponse = 1
@@ -1616,7 +1616,7 @@ Public Class ProcessModel : Implements System.IDisposable
         Dim res As VisioReportingHandler = Nothing
 
         ctr = vaoGetObjectWrapper()
-        If ctr = 7 Then
+        If ctr = visOK Then
             app = DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application)
             res = New VisioReportingHandler(app)
         End If
