@@ -3529,7 +3529,6 @@ ExitDrillDownSub:
 
     Private Function UpgradeActivityTo2_11_0() As Boolean
         'Function Description:-
-        'As per CAS-232
 
         'the return value of this function
         'UpgradeSuccessful is *False* by default
@@ -3548,7 +3547,6 @@ ExitDrillDownSub:
 
     Private Function UpgradeActivityTo2_11_1() As Boolean
         'Function Description:-
-        'As per CAS-232
 
         'the return value of this function
         'UpgradeSuccessful is *False* by default
@@ -3567,7 +3565,6 @@ ExitDrillDownSub:
 
     Private Function UpgradeActivityTo2_11_2() As Boolean
         'Function Description:-
-        'As per CAS-232
 
         'the return value of this function
         'UpgradeSuccessful is *False* by default

@@ -1,6 +1,6 @@
 Imports Renvarex.ProcessNavigator.Common.Helper
 
-''' <summary> 'TFS Bug #2480 - Plans disappear</summary>
+''' <summary>Plans disappear</summary>
 ''' <remarks>Drill-down may result in Visio's CurrentObject property being set to a empty 
 ''' or un-initiated Element. When this happens, the Renvarex Shell is no longer able to infer context and 
 ''' accordingly grays-out plans. This class ensures that the correct shape is retained in context.</remarks>

@@ -108,11 +108,10 @@ Public MustInherit Class DocumentsBase
         End If
 
 
-        ' 14/03/06 -  ISSUE #7
         gProcessModel.FireVDXDeleted(strDocumentFileName)
 
 
-        ' 20131129 - #68 Ensures the Calculation cycle is run following a deletion of an object
+        ' 20131129 - Ensures the Calculation cycle is run following a deletion of an object
         gProcessModel.gLastCalcFlag = gProcessModel.gobjRand.NextDouble()
 
 
@@ -154,12 +153,11 @@ Public MustInherit Class DocumentsBase
 
 
         Try
-            ' BEGIN ISSUE #65: Ensure the Visio file object is being used
+            ' Ensure the Visio file object is being used
             objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
             If objPOBJCollectionWrapper = visOK Then
-                ' END ISSUE #65
-                ' BEGIN ISSUE #68: Only look for an existing one
+                ' Only look for an existing one
                 If Me.IsLoaded(strFullPathAndFileName) Then docDoc = Me.Item(strFullPathAndFileName)
 
                 ' An entry already loaded from Visio is returned as it is. Only a missing entry or
@@ -275,13 +273,13 @@ Public MustInherit Class DocumentsBase
                                 ' put back once the document has been created or opened.
                                 intFormat = CInt(g_appVisio.alertresponse)
                                 Try
-                                    ' 20110523 - #195 When the user declines a save of a Visio document, the ThisDocument_Before_close event is raised.
-                                    ' #196:  "System is in read only" is not shown
+                                    ' 20110523 - When the user declines a save of a Visio document, the ThisDocument_Before_close event is raised.
+                                    ' "System is in read only" is not shown
                                     ' Turns the alert off
                                     g_appVisio.alertresponse = 1
 
-                                    ' #153: "Missing Filename or Location" popup dialog
-                                    ' #161: remove msgbox prompt during loading of *.vdx files
+                                    ' "Missing Filename or Location" popup dialog
+                                    ' remove msgbox prompt during loading of *.vdx files
                                     If FileSupport.FileExists(strFullPathAndFileName) = False Then
 
                                         ' Creates a new file
@@ -470,7 +468,7 @@ Public MustInherit Class DocumentsBase
         If Not FileExists(templateFileName) Then Throw New TemplateNotFoundException(templateFileName)
 
         ' Copies the template into the target location
-        ' ISSUE #316: Allows the target path to be created if it is not found (assume the user has permissions to create the required path)
+        ' Allows the target path to be created if it is not found (assume the user has permissions to create the required path)
         If Not PathExists(GetPath(targetFileName)) Then CreatePath(GetPath(targetFileName))
         CopyFile(templateFileName, targetFileName)
 
@@ -524,7 +522,7 @@ Public MustInherit Class DocumentsBase
         Dim objDocument As DocumentBase
 
 
-        ' BEGIN ISSUE #65: Ensures the Visio object is being used
+        ' Ensures the Visio object is being used
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
         If objPOBJCollectionWrapper = visOK Then
@@ -542,13 +540,13 @@ Public MustInherit Class DocumentsBase
 
             If objDocument Is Nothing = False Then
 
-                ' 20131019 - #14 - ISSUE #65: Ensures the Visio AutoRecover is disabled
+                ' 20131019 - Ensures the Visio AutoRecover is disabled
 
 
                 objDocument.Document.AutoRecover = False
 
 
-                ' 20130916 - ISSUE #59: Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
+                ' 20130916 - Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
                 If Not objDocument.Document.Saved Then
 
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("File has changed. Saving ...", ProcessNavigatorConstants.MessageStatus.trLow)
@@ -602,8 +600,8 @@ Public MustInherit Class DocumentsBase
 
                 blnExitRoutine = True
 
-                '' 20160923 #116 Replace repeated MSGBOX with a proper error message in the Visio Connect backoffice scenario 
-                ' Issue #574: Need to provide a MsgBox for the GUI scenarios to increase the visibility of the problem to the user
+                '' 20160923 Replace repeated MSGBOX with a proper error message in the Visio Connect backoffice scenario 
+                ' Need to provide a MsgBox for the GUI scenarios to increase the visibility of the problem to the user
             Catch COMEx As System.Runtime.InteropServices.COMException
                 ' intAttempts is raised on the first failure, so every later failure takes the
                 ' Else branch and is rethrown.
@@ -678,7 +676,7 @@ Public MustInherit Class DocumentsBase
             ' Saves the drawing
             If blnAllowSave Then
 
-                ' 20130916 - ISSUE #59: Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
+                ' 20130916 - Adds a check to see if the file requires saving, initiated following the opening of a store & reports file
                 If Not objDoc.Document.Saved Then
 
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage("Saving ...", ProcessNavigatorConstants.MessageStatus.trHigh)
@@ -793,7 +791,7 @@ Public MustInherit Class DocumentsBase
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.trHigh)
 
-        ' BEGIN ISSUE #65: Use error proofed process for accessor to the Visio object
+        ' Use error proofed process for accessor to the Visio object
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trHigh)
@@ -824,9 +822,8 @@ Public MustInherit Class DocumentsBase
         Dim objPOBJCollectionWrapper As Short
 
 
-        ' BEGIN ISSUE #65: Use error proofed process for accessor to the Visio object
+        ' Use error proofed process for accessor to the Visio object
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
-        ' END ISSUE #65
 
 
         If objPOBJCollectionWrapper = visOK Then
@@ -854,9 +851,8 @@ Public MustInherit Class DocumentsBase
         Dim docDoc As Visio.Document
 
 
-        ' BEGIN ISSUE #65: Use error proofed process for accessor to the Visio object
+        ' Use error proofed process for accessor to the Visio object
         objPOBJCollectionWrapper = vaoGetObjectWrapper()
-        ' END ISSUE #65
 
 
         If objPOBJCollectionWrapper = visOK Then
@@ -919,7 +915,7 @@ Public MustInherit Class DocumentsBase
 
         End If
 
-        ' 20180219-STARMODEL-713-The FileName property addressed via the FileInterface stuck
+        ' 20180219-The FileName property addressed via the FileInterface stuck
         '                           - The change made simply gets the new name into the accessor
         mencStore(strNewFileName).SavedAs()
 

@@ -963,7 +963,7 @@ Public MustInherit Class PageBase
                                      blnUseSubFolders As Boolean,
                                      blnUseVisio2002MouseOver As Boolean,
                                      blnUseDescriptionMouseOver As Boolean,
-                                     blnConvertHyperlinkCircleLinks As Boolean, ' #196
+                                     blnConvertHyperlinkCircleLinks As Boolean,
                                      strHTMLMapName As String,
                                      reexportSVG As Boolean,
                                      svgConvertImageTransparencyToOpacity As Boolean,
@@ -1217,7 +1217,7 @@ Public MustInherit Class PageBase
                             End If
                             ' The row is added only after CellExists was False above, so the name
                             ' is not yet taken.
-                            .AddNamedRow(DataAccess.Entities.Diagram.SectionIndices.visSectionUser, "visEquivTitle", DataAccess.Entities.Diagram.RowTags.visTagDefault) ' fix #224
+                            .AddNamedRow(DataAccess.Entities.Diagram.SectionIndices.visSectionUser, "visEquivTitle", DataAccess.Entities.Diagram.RowTags.visTagDefault)
                             celVisioCell = .Cells("User.visEquivTitle")
                             '
                             Try
