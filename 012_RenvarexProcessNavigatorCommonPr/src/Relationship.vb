@@ -127,16 +127,16 @@ Public Class Relationship
         Dim strElementName As String = ""
 
         Try
-            Dim vletonnectStartElement As VariableConnectionPointsElementBase = SourceElement
-            If vletonnectStartElement IsNot Nothing Then
+            Dim objStartElement As VariableConnectionPointsElementBase = SourceElement
+            If objStartElement IsNot Nothing Then
                 ' This refreshes the glued rows and IDs of both ends before GetShapeSide reads
                 ' mintSourceRow. If no source element is found, it is skipped, and the target
                 ' uses the values read in the constructor.
                 CalculateConnectPoints()
 
                 strElementName = SourceElement.Name
-                enumShapeSidesSource = vletonnectStartElement.GetShapeSide(mintSourceRow)
-                Dim intaryConnectionPoints As Integer() = vletonnectStartElement.ConnectionPoints(enumShapeSidesSource)
+                enumShapeSidesSource = objStartElement.GetShapeSide(mintSourceRow)
+                Dim intaryConnectionPoints As Integer() = objStartElement.ConnectionPoints(enumShapeSidesSource)
 
                 If intaryConnectionPoints IsNot Nothing Then
                     ' Number of connection points on the side the connector is glued to.
@@ -150,7 +150,7 @@ Public Class Relationship
                         intSourceConnectPointIndex = intSourceConnectPointIndexPlus1
                     End If
 
-                    mobjSourceConnectedElement = New RelationshipConnection(vletonnectStartElement, enumShapeSidesSource, intSourceConnectPointIndex, intNumSourceConnectPoints, Me.MapPage)
+                    mobjSourceConnectedElement = New RelationshipConnection(objStartElement, enumShapeSidesSource, intSourceConnectPointIndex, intNumSourceConnectPoints, Me.MapPage)
                 Else
                     ' A Nothing array is reported to the user, and the existing source
                     ' connection is kept.
@@ -158,11 +158,11 @@ Public Class Relationship
                 End If
             End If
 
-            Dim vletonnectEndElement As VariableConnectionPointsElementBase = TargetElement
-            If vletonnectEndElement IsNot Nothing Then
+            Dim objEndElement As VariableConnectionPointsElementBase = TargetElement
+            If objEndElement IsNot Nothing Then
                 strElementName = TargetElement.Name
-                enumShapeSidesTarget = vletonnectEndElement.GetShapeSide(mintTargetRow)
-                Dim intaryConnectionPoints As Integer() = vletonnectEndElement.ConnectionPoints(enumShapeSidesTarget)
+                enumShapeSidesTarget = objEndElement.GetShapeSide(mintTargetRow)
+                Dim intaryConnectionPoints As Integer() = objEndElement.ConnectionPoints(enumShapeSidesTarget)
 
                 If intaryConnectionPoints IsNot Nothing Then
                     intNumTargetConnectPoints = intaryConnectionPoints.GetLength(0)
@@ -173,7 +173,7 @@ Public Class Relationship
                         intTargetConnectPointIndex = intTargetConnectPointIndexPlus1
                     End If
 
-                    mobjTargetConnectedElement = New RelationshipConnection(vletonnectEndElement, enumShapeSidesTarget, intTargetConnectPointIndex, intNumTargetConnectPoints, Me.MapPage)
+                    mobjTargetConnectedElement = New RelationshipConnection(objEndElement, enumShapeSidesTarget, intTargetConnectPointIndex, intNumTargetConnectPoints, Me.MapPage)
                 Else
                     gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString("There is a problem with one or more connection points on the shape " & strElementName & ". Please see the following knowledgebase article for help." & Environment.NewLine & "http://www.vendor.example/support/invalid_connection_points.php", "")
                 End If
@@ -207,7 +207,7 @@ Public Class Relationship
 #Region " Connected Elements "
     Private ReadOnly Property SourceElement() As VariableConnectionPointsElementBase
         Get
-            Dim vgbshapeConnectStartElement As VariableConnectionPointsElementBase = Nothing
+            Dim objStartElement As VariableConnectionPointsElementBase = Nothing
             Dim strSourceUniqueID As String = mstrSourceUniqueID
             Dim strSourceShapeType As String = mstrSourceShapeType
             Try
@@ -217,44 +217,44 @@ Public Class Relationship
                     ' Any shape type other than these three yields Nothing.
                     Select Case strSourceShapeType
                         Case c_strActivityTagName
-                            vgbshapeConnectStartElement = CType(Me.MapPage.Activities(strSourceUniqueID), VariableConnectionPointsElementBase)
+                            objStartElement = CType(Me.MapPage.Activities(strSourceUniqueID), VariableConnectionPointsElementBase)
                         Case c_strDeliverableTagName
-                            vgbshapeConnectStartElement = CType(Me.MapPage.Deliverables(strSourceUniqueID), VariableConnectionPointsElementBase)
+                            objStartElement = CType(Me.MapPage.Deliverables(strSourceUniqueID), VariableConnectionPointsElementBase)
                         Case c_strUnknownShapePlaceholderTagName
-                            vgbshapeConnectStartElement = CType(Me.MapPage.UnknownShapePlaceholders(strSourceUniqueID), VariableConnectionPointsElementBase)
+                            objStartElement = CType(Me.MapPage.UnknownShapePlaceholders(strSourceUniqueID), VariableConnectionPointsElementBase)
                     End Select
                 End If
             Catch exArgument As ArgumentException
                 ' A failed lookup by unique ID is treated as "not connected" rather than
                 ' raised.
-                vgbshapeConnectStartElement = Nothing
+                objStartElement = Nothing
             End Try
 
-            Return vgbshapeConnectStartElement
+            Return objStartElement
         End Get
     End Property
 
     Private ReadOnly Property TargetElement() As VariableConnectionPointsElementBase
         Get
-            Dim vgbshapeConnectEndElement As VariableConnectionPointsElementBase = Nothing
+            Dim objEndElement As VariableConnectionPointsElementBase = Nothing
             Dim strTargetUniqueID As String = mstrTargetUniqueID
             Dim strTargetShapeType As String = mstrTargetShapeType
             Try
                 If strTargetShapeType = String.Empty = False AndAlso strTargetUniqueID = String.Empty = False Then
                     Select Case strTargetShapeType
                         Case c_strActivityTagName
-                            vgbshapeConnectEndElement = CType(Me.MapPage.Activities(strTargetUniqueID), VariableConnectionPointsElementBase)
+                            objEndElement = CType(Me.MapPage.Activities(strTargetUniqueID), VariableConnectionPointsElementBase)
                         Case c_strDeliverableTagName
-                            vgbshapeConnectEndElement = CType(Me.MapPage.Deliverables(strTargetUniqueID), VariableConnectionPointsElementBase)
+                            objEndElement = CType(Me.MapPage.Deliverables(strTargetUniqueID), VariableConnectionPointsElementBase)
                         Case c_strUnknownShapePlaceholderTagName
-                            vgbshapeConnectEndElement = CType(Me.MapPage.UnknownShapePlaceholders(strTargetUniqueID), VariableConnectionPointsElementBase)
+                            objEndElement = CType(Me.MapPage.UnknownShapePlaceholders(strTargetUniqueID), VariableConnectionPointsElementBase)
                     End Select
                 End If
             Catch exArgument As ArgumentException
-                vgbshapeConnectEndElement = Nothing
+                objEndElement = Nothing
             End Try
 
-            Return vgbshapeConnectEndElement
+            Return objEndElement
         End Get
     End Property
 #End Region
