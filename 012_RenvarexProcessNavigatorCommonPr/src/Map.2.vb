@@ -717,7 +717,7 @@ Public Class Map
     Public Sub AddMapPage(ByVal pagObj As Page,
                           ByVal blnEnableUpgrade As Boolean)
         Dim mppMapPage As MapPage
-        Dim zzzintIndex As Short
+        Dim intIndex As Short
         Dim shpShape As Shape
 
         If MapPageExists((pagObj.Name)) = False Then
@@ -729,13 +729,13 @@ Public Class Map
 
             ' Shapes are handed to the page from the highest index to the lowest. CShort
             ' throws on pages with more than 32767 shapes.
-            For zzzintIndex = CShort(pagObj.Shapes.Count) To 1 Step -1
-                shpShape = pagObj.Shapes.Item(zzzintIndex)
+            For intIndex = CShort(pagObj.Shapes.Count) To 1 Step -1
+                shpShape = pagObj.Shapes.Item(intIndex)
                 mppMapPage.Add(shpShape, blnEnableUpgrade)
 
                 'Let the user know the shape that we are processing.
                 gProcessModel.EventProgress.RaiseDisplayProgressMessage(shpShape.Name.ToString, MessageStatus.trMedium)
-            Next zzzintIndex
+            Next intIndex
 
             '*** Add relationship information
             gProcessModel.EventProgress.RaiseDisplayProgressMessage(" Relationships - " & mppMapPage.Relationships.Count.ToString, MessageStatus.trMedium)
@@ -1528,17 +1528,17 @@ Public Class Map
     Public Function MapPageExists(ByRef strMapPageName As String) As Boolean
         'Returns True if page exists.
         Dim mppMapPageTemp As MapPage
-        Dim zzzintPageCount As Integer
+        Dim intPageCount As Integer
 
         MapPageExists = False
-        zzzintPageCount = 1
-        Do Until zzzintPageCount > Me.MapPages.Count Or MapPageExists
-            mppMapPageTemp = Me.MapPages.Item(zzzintPageCount)
+        intPageCount = 1
+        Do Until intPageCount > Me.MapPages.Count Or MapPageExists
+            mppMapPageTemp = Me.MapPages.Item(intPageCount)
             ' Names are compared case-insensitively; the first match stops the loop.
             If UCase(mppMapPageTemp.Name) = UCase(strMapPageName) Then
                 MapPageExists = True
             End If
-            zzzintPageCount = zzzintPageCount + 1
+            intPageCount = intPageCount + 1
         Loop
     End Function
 
@@ -2986,22 +2986,22 @@ Public Class Map
 
     Public Function GetMapPageByName(ByVal strMapPageName As String) As MapPage
 
-        Dim zzzintPageCount As Integer
-        Dim zzzblnPageFound As Boolean
+        Dim intPageCount As Integer
+        Dim blnPageFound As Boolean
         Dim mppMapPage As MapPage = Nothing
 
-        zzzintPageCount = 1
-        zzzblnPageFound = False
+        intPageCount = 1
+        blnPageFound = False
         ' Matches case-insensitively and returns the first page found, or Nothing.
-        Do Until zzzintPageCount > Me.MapPages.Count Or zzzblnPageFound = True
-            mppMapPage = Me.MapPages.Item(zzzintPageCount)
+        Do Until intPageCount > Me.MapPages.Count Or blnPageFound = True
+            mppMapPage = Me.MapPages.Item(intPageCount)
             If mppMapPage.Name.ToUpper = strMapPageName.ToUpper Then
-                zzzblnPageFound = True
+                blnPageFound = True
             End If
-            zzzintPageCount = zzzintPageCount + 1
+            intPageCount = intPageCount + 1
         Loop
 
-        If zzzblnPageFound Then
+        If blnPageFound Then
             GetMapPageByName = mppMapPage
         Else
             GetMapPageByName = Nothing
