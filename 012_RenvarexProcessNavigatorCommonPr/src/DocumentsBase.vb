@@ -146,7 +146,7 @@ Public MustInherit Class DocumentsBase
         Dim strPath As String
         Dim strExistingPath As String
         Dim strFileName As String
-        Dim objPOBJCollectionWrapper As Short
+        Dim intVisioStatus As Short
         Dim intFormat As Integer
         Dim vrVisioVersion As VisioSupport.enumVisioVersion = VisioSupport.GetRegisteredVisioVersion()
         Dim strVisioDocExtension As String = VisioSupport.GetRegisteredVisioDocExtension(False, strTemplateFileName)
@@ -154,9 +154,9 @@ Public MustInherit Class DocumentsBase
 
         Try
             ' Ensure the Visio file object is being used
-            objPOBJCollectionWrapper = vaoGetObjectWrapper()
+            intVisioStatus = vaoGetObjectWrapper()
 
-            If objPOBJCollectionWrapper = visOK Then
+            If intVisioStatus = visOK Then
                 ' Only look for an existing one
                 If Me.IsLoaded(strFullPathAndFileName) Then docDoc = Me.Item(strFullPathAndFileName)
 
@@ -518,14 +518,14 @@ Public MustInherit Class DocumentsBase
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("Initialising Visio scope for " & strFullPathAndFilename, ProcessNavigatorConstants.MessageStatus.trLow)
 
-        Dim objPOBJCollectionWrapper As Short
+        Dim intVisioStatus As Short
         Dim objDocument As DocumentBase
 
 
         ' Ensures the Visio object is being used
-        objPOBJCollectionWrapper = vaoGetObjectWrapper()
+        intVisioStatus = vaoGetObjectWrapper()
 
-        If objPOBJCollectionWrapper = visOK Then
+        If intVisioStatus = visOK Then
 
             ' Records the stencil windows that are open before the document is opened
             mencAlreadyOpenStencilIDs = BuildStencilWindowIDCollection(g_appVisio)
@@ -786,17 +786,17 @@ Public MustInherit Class DocumentsBase
     Public Sub NewDocInVisio(strFullPathAndFileName As String)
 
 
-        Dim objPOBJCollectionWrapper As Short
+        Dim intVisioStatus As Short
 
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC11", ProcessNavigatorConstants.MessageStatus.trHigh)
 
         ' Use error proofed process for accessor to the Visio object
-        objPOBJCollectionWrapper = vaoGetObjectWrapper()
+        intVisioStatus = vaoGetObjectWrapper()
 
         gProcessModel.EventProgress.RaiseDisplayProgressMessage("SCC12", ProcessNavigatorConstants.MessageStatus.trHigh)
 
-        If objPOBJCollectionWrapper = visOK Then
+        If intVisioStatus = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Creating new process map in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -819,14 +819,14 @@ Public MustInherit Class DocumentsBase
     ''' </summary>
     Public Sub LoadInVisio(strFullPathAndFileName As String)
 
-        Dim objPOBJCollectionWrapper As Short
+        Dim intVisioStatus As Short
 
 
         ' Use error proofed process for accessor to the Visio object
-        objPOBJCollectionWrapper = vaoGetObjectWrapper()
+        intVisioStatus = vaoGetObjectWrapper()
 
 
-        If objPOBJCollectionWrapper = visOK Then
+        If intVisioStatus = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
@@ -847,15 +847,15 @@ Public MustInherit Class DocumentsBase
     Public Sub PrintInVisio(strFullPathAndFileName As String)
 
 
-        Dim objPOBJCollectionWrapper As Short
+        Dim intVisioStatus As Short
         Dim docDoc As Visio.Document
 
 
         ' Use error proofed process for accessor to the Visio object
-        objPOBJCollectionWrapper = vaoGetObjectWrapper()
+        intVisioStatus = vaoGetObjectWrapper()
 
 
-        If objPOBJCollectionWrapper = visOK Then
+        If intVisioStatus = visOK Then
 
             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Loading " & strFullPathAndFileName & " in Visio", ProcessNavigatorConstants.MessageStatus.trLow)
 
