@@ -909,7 +909,7 @@ Partial Public MustInherit Class ElementBase
     Public Overridable ReadOnly Property SimCanPassToken As Boolean
         Get
             Dim bolReturn As Boolean = True
-            SimCountdownToFire = CType(0, Integer)
+            SimCountdownToFire = 0
 
             ' While waiting for a drill-down to return, the element may always pass, whatever
             ' its inputs.
@@ -942,7 +942,7 @@ Partial Public MustInherit Class ElementBase
             Next
             If bolReturn Then
                 If SimMandatoryInputs().Count > 0 Then
-                    SimCountdownToFire = CType(0, Integer)
+                    SimCountdownToFire = 0
                     gProcessModel.EventProgress.RaiseDisplayProgressMessage(Me.Name & " is an And Gate and has received all " & SimMandatoryInputs().Count & " tokens.",
                                                     ProcessNavigatorConstants.MessageStatus.trHigh)
                 End If
@@ -1038,8 +1038,8 @@ Partial Public MustInherit Class ElementBase
     Public SimCountdownToFire As Integer = 0
     Public SimPassCountThisRun As Integer = 0
 
-    Public Property SimFrequencyOfOccurrence() As Double = CType(0, Double)
-    Public Property SimPathRank() As Integer = CType(0, Integer)
+    Public Property SimFrequencyOfOccurrence() As Double = 0
+    Public Property SimPathRank() As Integer = 0
 #End Region
 
 #Region "Methods"
@@ -1061,7 +1061,7 @@ Partial Public MustInherit Class ElementBase
         SimReceivedTokensLastPassOnly.Clear()
         SimIncomingBranchesCovered.Clear()
         SimCumulativeReceivedTokensThisRunOnly.Clear()
-        SimPassCountThisRun = CType(0, Integer)
+        SimPassCountThisRun = 0
         SimSimulated = False
         If Me.ContainingNode IsNot Nothing Then
             Me.ContainingNode.SimTouchedBySimulation = False
@@ -1078,7 +1078,7 @@ Partial Public MustInherit Class ElementBase
     Public Function SimProcessTokens(ByRef colTokensGeneratedLastSweep As Collection(Of TokenPass), Optional ByVal bolForcePass As Boolean = False) As Integer
 
         ' Always returns 1; the value carries no outcome.
-        Dim intReturn As Integer = CType(1, Integer)
+        Dim intReturn As Integer = 1
 
         If bolForcePass Then
             SimGenerateNewTokens(Me.SimCumulativeReceivedTokensThisRunOnly(Me.SimCumulativeReceivedTokensThisRunOnly.Count - 1), colTokensGeneratedLastSweep)
@@ -1451,7 +1451,7 @@ Partial Public MustInherit Class ElementBase
     ''' SimInitialiseRun does not reset this flag. It is cleared only when a token is sent back
     ''' to a parent.
     ''' </summary>
-    Private Property SimWaitForTokenReturnOnDrillDown() As Boolean = CType(False, Boolean)
+    Private Property SimWaitForTokenReturnOnDrillDown() As Boolean = False
 
     ''' <summary>
     ''' Built once and cached. Connectors added to the page later are not seen, and
@@ -1494,18 +1494,18 @@ Partial Public MustInherit Class ElementBase
     ''' 1. A missing or non-numeric value gives 0.
     ''' </summary>
     Public Function SimRelativeWeighting() As Double
-        Static dblReturn As Double = CType(-1, Double)
+        Static dblReturn As Double = -1
 
         If dblReturn = -1 Then
             Try
 
-                dblReturn = CType(0, Double)
+                dblReturn = 0
 
                 If Me.Properties.Contains("RelativeWeighting") Then
                     Dim strValue As String = Me.Properties.Item("RelativeWeighting").Value
 
                     If strValue.Contains("%") Then
-                        strValue = strValue.Split("%")(CType(0, Integer))
+                        strValue = strValue.Split("%")(0)
                     End If
 
                     If IsNumeric(strValue) Then
@@ -1513,8 +1513,8 @@ Partial Public MustInherit Class ElementBase
                         dblReturn = CType(strValue, Double)
                         ' Any value above 1 is taken as a percentage; exactly 1 is kept as a
                         ' fraction.
-                        If dblReturn > CType(1, Double) Then 'ASSUMES THE DATA CONTRIBUTOR IS ENTERING A PERCENTAGE
-                            dblReturn = dblReturn / CType(100, Double)
+                        If dblReturn > 1 Then 'ASSUMES THE DATA CONTRIBUTOR IS ENTERING A PERCENTAGE
+                            dblReturn = dblReturn / 100
                         End If
                     End If
                 End If
@@ -1536,37 +1536,37 @@ Partial Public MustInherit Class ElementBase
 
         ' An empty collection throws "No Branches". Both callers check Count first, so this is
         ' never reached from within this class.
-        If colRelationships.Count = CType(0, Integer) Then Throw New Exception("No Branches")
+        If colRelationships.Count = 0 Then Throw New Exception("No Branches")
         Dim dblPick As Double = gProcessModel.gobjRand.NextDouble
         ' Fallback result. If the probabilities sum to less than the draw, the first branch in
         ' the caller's order, not the sorted order, is returned.
-        Dim objBranch As Relationship = colRelationships.Item(CType(0, Integer))
+        Dim objBranch As Relationship = colRelationships.Item(0)
 
-        Dim dblCumulativePercentage As Double = CType(0, Double)
+        Dim dblCumulativePercentage As Double = 0
         Dim colSortedRelationships As Collection(Of Relationship) = New Collection(Of Relationship)
 
         'Sort the collection
-        colSortedRelationships.Add(CType(colRelationships.Item(CType(0, Integer)), Relationship))
+        colSortedRelationships.Add(colRelationships.Item(0))
         For intOn As Integer = 1 To colRelationships.Count - 1
             For intInnerOn As Integer = 0 To colSortedRelationships.Count - 1
                 ' Insertion sort. A branch equal to one already placed goes in front of it,
                 ' and one larger than every placed branch is appended at the end.
-                If colRelationships.Item(CType(intOn, Integer)).SimProbability <= colSortedRelationships.Item(CType(intInnerOn, Integer)).SimProbability Then
-                    colSortedRelationships.Insert(CType(intInnerOn, Integer), colRelationships.Item(CType(intOn, Integer)))
+                If colRelationships.Item(intOn).SimProbability <= colSortedRelationships.Item(intInnerOn).SimProbability Then
+                    colSortedRelationships.Insert(intInnerOn, colRelationships.Item(intOn))
                     Exit For
                 Else
                     If intInnerOn = colSortedRelationships.Count - 1 Then
-                        colSortedRelationships.Insert(CType(intInnerOn + CType(1, Integer), Integer), colRelationships.Item(CType(intOn, Integer)))
+                        colSortedRelationships.Insert(intInnerOn + 1, colRelationships.Item(intOn))
                     End If
                 End If
             Next
         Next
 
         For intOn As Integer = 0 To colSortedRelationships.Count - 1
-            dblCumulativePercentage += colSortedRelationships.Item(CType(intOn, Integer)).SimProbability
+            dblCumulativePercentage += colSortedRelationships.Item(intOn).SimProbability
 
             If dblPick <= dblCumulativePercentage Then
-                objBranch = CType(colSortedRelationships.Item(CType(intOn, Integer)), Relationship)
+                objBranch = colSortedRelationships.Item(intOn)
                 Exit For
             End If
         Next

@@ -1012,12 +1012,12 @@ Public MustInherit Class PageBase
             gProcessModel.EventProgress.RaiseUnanticipatedException(e.Message, w)
         Catch e As UnauthorizedAccessException
             Dim w As New HTMLTargetCannotBeWrittenToException
-            gProcessModel.EventProgress.RaiseUnanticipatedException("The target Of the HTML export " & CStr(strHTMLMapName) & " cannot be written To. Check the folder permissions And read-only status.", w)
+            gProcessModel.EventProgress.RaiseUnanticipatedException("The target Of the HTML export " & strHTMLMapName & " cannot be written To. Check the folder permissions And read-only status.", w)
         Catch e As IO.IOException
             Dim w As New HTMLTargetCannotBeWrittenToException
-            gProcessModel.EventProgress.RaiseUnanticipatedException("The target Of the HTML export " & CStr(strHTMLMapName) & " cannot be written To. Check the folder permissions And read-only status.", w)
+            gProcessModel.EventProgress.RaiseUnanticipatedException("The target Of the HTML export " & strHTMLMapName & " cannot be written To. Check the folder permissions And read-only status.", w)
         Catch e As Exception
-            gProcessModel.EventProgress.RaiseUnanticipatedException("Visio has reported an unanticipated exception When exporting To " & CStr(strHTMLMapName), e)
+            gProcessModel.EventProgress.RaiseUnanticipatedException("Visio has reported an unanticipated exception When exporting To " & strHTMLMapName, e)
         End Try
 
     End Function
@@ -1225,7 +1225,7 @@ Public MustInherit Class PageBase
                                 celVisioCell.SetValueAsString(strMouseOver)
                             Catch s As Exception
                                 Dim strMsg As String
-                                strMsg = "The pop-up text for '" & CStr(strBaseMouseOver) & "' could not be displayed. This may contain invalid characters."
+                                strMsg = "The pop-up text for '" & strBaseMouseOver & "' could not be displayed. This may contain invalid characters."
                                 gProcessModel.EventProgress.RaiseAnticipatedExceptionFromString(strMsg, "")
                                 ' Falls back to a fixed text so the shape still gets a title.
                                 celVisioCell.SetValueAsString("Pop-up text cannot be displayed.")
