@@ -1387,15 +1387,15 @@ Public Class ProcessModel : Implements System.IDisposable
             Dim objPreviousAlertResponse As Short = DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).AlertResponse
             Try
                 DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).AlertResponse = 1
-                Dim disobjDoc As Microsoft.Office.Interop.Visio.Document = DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).Documents.Open(sourceFileName)
-                disobjDoc.SolutionXMLElement("Process Navigator") = solutionXML
+                Dim docSource As Microsoft.Office.Interop.Visio.Document = DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).Documents.Open(sourceFileName)
+                docSource.SolutionXMLElement("Process Navigator") = solutionXML
                 If cleanStaleFormulas Then
                     'All this command does is invoke the triggers which check lengths of textboxes and regenerate formulae.
-                    disobjDoc.Clean(CType(255, Microsoft.Office.Interop.Visio.VisDocCleanTargets), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions))
+                    docSource.Clean(CType(255, Microsoft.Office.Interop.Visio.VisDocCleanTargets), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions), CType(8, Microsoft.Office.Interop.Visio.VisDocCleanActions))
                 End If
-                disobjDoc.SaveAsEx(targetFileName, 2)
-                disobjDoc.Close()
-                VisioSupport.NullAndRelease(disobjDoc)
+                docSource.SaveAsEx(targetFileName, 2)
+                docSource.Close()
+                VisioSupport.NullAndRelease(docSource)
             Finally
                 DirectCast(g_appVisio, Microsoft.Office.Interop.Visio.Application).AlertResponse = objPreviousAlertResponse
             End Try

@@ -65,7 +65,7 @@ Public Class SVGPostProcessor
       ' exported page.
       shape = shapes.ItemFromID(mastershapeID)
       Dim rowCount As Integer = shape.RowCount(VisSectionIndices.visSectionProp)
-      Dim propsasCHSharp As New List(Of PropertyData)
+      Dim propertyDataItems As New List(Of PropertyData)
       For row As Integer = 0 To rowCount - 1
         cell = shape.CellsSRC(VisSectionIndices.visSectionProp, row, VisCellIndices.visCustPropsValue)
         Dim pd As New PropertyData
@@ -96,13 +96,13 @@ Public Class SVGPostProcessor
         pd.LangID = cell.ResultInt(VisUnitCodes.visUnitsString, 0)
         cell = shape.CellsSRC(VisSectionIndices.visSectionProp, row, VisCellIndices.visCustPropsCalendar)
         pd.Calendar = cell.ResultInt(VisUnitCodes.visUnitsString, 0)
-        propsasCHSharp.Add(pd)
+        propertyDataItems.Add(pd)
       Next
       Dim props = svgShape.Element(_visioNS + "custProps")
       ' New cp elements reuse the namespace bound to the existing "v" prefix.
       Dim fw = props.GetNamespaceOfPrefix("v")
       ' All existing property nodes are replaced by values read from the live drawing.
-      props.ReplaceNodes(propsasCHSharp.Select(Function(p) p.AsXElement(fw)))
+      props.ReplaceNodes(propertyDataItems.Select(Function(p) p.AsXElement(fw)))
     Next
   End Sub
   Private Function CellResultStr(cell As Visio.Cell) As String

@@ -953,7 +953,7 @@ Friend Module mdlMain
         Dim strDeclarationLines As String = Nothing
         Dim oRM As ResourceManager
         Dim strCurrentVersion As String
-        Dim obgProjectObject As Object
+        Dim objProjectObject As Object
         Dim colVBComps As Object
         Dim objModule As Object
         Dim intLineNumber As Integer
@@ -982,8 +982,8 @@ Friend Module mdlMain
         blnDocumentSavedState = docObj.Saved
 
         'Add the code
-        obgProjectObject = docObj.VBProject
-        colVBComps = obgProjectObject.VBComponents("ThisDocument")
+        objProjectObject = docObj.VBProject
+        colVBComps = objProjectObject.VBComponents("ThisDocument")
         objModule = colVBComps.CodeModule
 
         'Find the '''Key=ThisDocument''' comment
@@ -1050,7 +1050,7 @@ Friend Module mdlMain
     'Check the current vba Version
     Private Function VBAVersion(ByVal docObj As Visio.Document) As String
         Const VXEOL_STRING As String = vbCrLf
-        Dim obgProjectObject As Object
+        Dim objProjectObject As Object
         Dim colVBComps As Object
         Dim objModule As Object
         Dim strTmp As String
@@ -1064,8 +1064,8 @@ Friend Module mdlMain
         ' upgrades.
         Try
 
-            obgProjectObject = docObj.VBProject
-            colVBComps = obgProjectObject.VBComponents("ThisDocument")
+            objProjectObject = docObj.VBProject
+            colVBComps = objProjectObject.VBComponents("ThisDocument")
             objModule = colVBComps.CodeModule
             intLineNumber = 1
 
