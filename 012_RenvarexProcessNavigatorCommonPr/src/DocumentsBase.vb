@@ -459,7 +459,6 @@ Public MustInherit Class DocumentsBase
     ''' </summary>
     Private Function CopyTemplateAndReturnVisioFileInterface(templateFileName As String, targetFileName As String) As VisioFileInterface
 
-        Dim ivfLocal As VisioFileInterface = Nothing
 
 
         If templateFileName = vbNullString Then Throw New TemplateNotSpecifiedException()

@@ -111,7 +111,6 @@ Public Class E2EDiagram : Inherits DocumentBase
             strLayoutStyle = generateMMoaPageFromCatalogue.LayoutStyle
 
             ' record the files now in the model before we start adding catalogue items.
-            Dim asngFilePath As New List(Of String)
             ' The snapshot is taken before the catalogue maps are added, so the Finally block
             ' can return the model to only the files loaded before this action. If this call
             ' throws, snapshots stays Nothing and no revert happens.
