@@ -11,7 +11,7 @@ cd "$(dirname "$0")"
 here="$(pwd)"
 export MONO_IOMAP=all
 export PATH="$here/stubs/Opener:$PATH"   # the desktop opener stand-in (xdg-open)
-aebin="$here/001_RenvarexProcessNavigatorAnalystE/src/bin/Debug/net48"
+aebin="$here/Renvarex.ProcessNavigator.AnalystEdition/bin/Debug/net48"
 hostbin="$here/stubs/VisioHost/bin/Debug/net48"
 afbin="$here/stubs/AzureFiles/bin/Debug/net48"
 [ -f "$aebin/Renvarex.ProcessNavigator.AnalystEdition.exe" ] && [ -f "$hostbin/VISIO.exe" ] && [ -f "$afbin/AzureFilesServer.exe" ] || dotnet build build.proj -nologo -v:q -clp:ErrorsOnly

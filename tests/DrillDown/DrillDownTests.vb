@@ -66,7 +66,7 @@ Public Class DrillDownTests
 
     ''' <summary>A file of the shipped templates and stencils, found in the source tree beside this test.</summary>
     Private Shared Function Shipped(ByVal strFile As String, <CallerFilePath> Optional ByVal strThisFile As String = "") As String
-        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(strThisFile), "..", "..", "001_RenvarexProcessNavigatorAnalystE", "src", "Templates and Stencils", "Renvarex", strFile))
+        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(strThisFile), "..", "..", "Renvarex.ProcessNavigator.AnalystEdition", "Templates and Stencils", "Renvarex", strFile))
     End Function
 
     Private Function AddInModel() As ProcessModel
