@@ -215,7 +215,6 @@ Public Class Hyperlinks
         Dim intNeutralArray() As Integer = Nothing
         Dim intNegativeArray() As Integer = Nothing
         Dim intIndex As Integer
-        Dim strExtraInfoArray(mhlinksSource.Count - 1) As String
         Dim shtNewWindowArray(mhlinksSource.Count - 1) As Short
 
         For intCount As Integer = 0 To mhlinksSource.Count - 1
@@ -225,7 +224,6 @@ Public Class Hyperlinks
                 ' mhlinksSource are overwritten in place below and would otherwise be read
                 ' back already changed.
                 encTEmpHyperlinkStore.Add(objHlink, CStr(intCount))
-                strExtraInfoArray(intCount) = .ExtraInfo
                 shtNewWindowArray(intCount) = .NewWindow
                 Select Case objHlink.Description.Substring(0, 1)
                     Case "+"
@@ -270,7 +268,7 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
-                    .ExtraInfo = strExtraInfoArray(intPositiveArray(intCounter))
+                    .ExtraInfo = objStoredHlink.ExtraInfo
                     .NewWindow = shtNewWindowArray(intPositiveArray(intCounter))
                 End With
                 intIndex += 1
@@ -284,7 +282,7 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
-                    .ExtraInfo = strExtraInfoArray(intNeutralArray(intCounter))
+                    .ExtraInfo = objStoredHlink.ExtraInfo
                     .NewWindow = shtNewWindowArray(intNeutralArray(intCounter))
                 End With
                 intIndex += 1
@@ -299,7 +297,7 @@ Public Class Hyperlinks
                     .Address = objStoredHlink.Address
                     .SubAddress = objStoredHlink.SubAddress
                     .Description = objStoredHlink.Description
-                    .ExtraInfo = strExtraInfoArray(intNegativeArray(intCounter))
+                    .ExtraInfo = objStoredHlink.ExtraInfo
                     .NewWindow = shtNewWindowArray(intNegativeArray(intCounter))
                 End With
                 intIndex += 1
