@@ -59,6 +59,23 @@ Public Class ProcessModelTests
         Return strFile
     End Function
 
+    ''' <summary>
+    ''' Data Manager > Create on a folder holding the order map (a .VSDM, as generated maps are named with
+    ''' Visio 2013 or later registered, as an install leaves it), with the multi-map root chosen and an
+    ''' activity property ticked, as frmMain.DisplayDM runs it.
+    ''' </summary>
+    Private Sub CreateDataManagerOnTheFolder(ByVal strFile As String, ByVal blnOpen As Boolean)
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
+        MakeMapFile("order.VSDM", OrderMap)
+        NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
+        ProcessNavigatorSupport.MultiMapRoot = mFolder
+        Dim objDM As New DataManager(strFile)
+        objDM.ChosenFolders.Add(mFolder)
+        objDM.AddObject("Activity:Owner:String", False)
+        objDM.Create(blnOpen)
+    End Sub
+
     Private Function LoadFolder(ByVal objModel As ProcessModel) As Map
         For Each strFile As String In Directory.GetFiles(mFolder, "*.vsdx")
             objModel.Maps.Add(strFile)
@@ -131,20 +148,10 @@ Public Class ProcessModelTests
 
     <Fact>
     Public Sub DataManagerCreateOnAFolderSyncsItsVsdmMapAndHandsTheWorkbookToTheOpener()
-        ' Visio 2013 or later registered, as an install leaves it; generated maps are named *.VSDM.
-        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
-        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
-        MakeMapFile("order.VSDM", OrderMap)
-        NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
         Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
         OpenerLog.Clear()
 
-        ' Data Manager > Create with the multi-map root chosen and an activity property ticked, as frmMain.DisplayDM runs it.
-        ProcessNavigatorSupport.MultiMapRoot = mFolder
-        Dim objDM As New DataManager(strFile)
-        objDM.ChosenFolders.Add(mFolder)
-        objDM.AddObject("Activity:Owner:String", False)
-        objDM.Create(True)
+        CreateDataManagerOnTheFolder(strFile, True)
 
         Assert.NotNull(New Aspose.Cells.Workbook(strFile).Worksheets("Activity").Cells.FindString("Approve order", Nothing))
         Assert.Equal({strFile}, OpenerLog.Opened(1))
@@ -153,16 +160,8 @@ Public Class ProcessModelTests
 
     <Fact>
     Public Sub ADataManagerSyncWhileItsFolderIsAwayKeepsTheFoldersRows()
-        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".vsd").SetValue("", "Visio.Drawing.15")
-        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Visio.Drawing\CurVer").SetValue("", "Visio.Drawing.15")
-        MakeMapFile("order.VSDM", OrderMap)
-        NewModel(ProcessNavigatorConstants.enumCallingApplication.trAnalystEdition)
         Dim strFile As String = mFolder & " Order Data.xlsx"
-        ProcessNavigatorSupport.MultiMapRoot = mFolder
-        Dim objCreate As New DataManager(strFile)
-        objCreate.ChosenFolders.Add(mFolder)
-        objCreate.AddObject("Activity:Owner:String", False)
-        objCreate.Create(False)
+        CreateDataManagerOnTheFolder(strFile, False)
 
         ' The maps' folder cannot be reached (a share that is offline) when Synchronise runs, as frmMain runs it.
         Directory.Move(mFolder, mFolder & ".away")
