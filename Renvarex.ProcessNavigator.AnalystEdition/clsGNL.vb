@@ -205,12 +205,14 @@ Public Class clsGNL
                                     Dim colDeliverables As Collection
                                     Dim lngDeliverableCount As Integer
 
-                                    ' The source map file is opened read-write, because the back
-                                    ' button and the deliverable cells are written into the source
+                                    ' The source map file is opened read-write once per map, because the
+                                    ' back button and the deliverable cells are written into the source
                                     ' map itself. The changes are saved at 323 after all of that
                                     ' map's pages are processed.
-                                    vsi = VisioFileInterface.GetVisioFileInterface(objGNLMap.FullPathAndFileName, IO.FileAccess.ReadWrite, False)
-                                    vtpi = New LoadTimeProcessingInterface(CType(vsi, SolutionXmlFileInterface))
+                                    If vsi Is Nothing Then
+                                        vsi = VisioFileInterface.GetVisioFileInterface(objGNLMap.FullPathAndFileName, IO.FileAccess.ReadWrite, False)
+                                        vtpi = New LoadTimeProcessingInterface(CType(vsi, SolutionXmlFileInterface))
+                                    End If
 
                                     gEventProgress.RaiseDisplayProgressMessage(objGNLMap.FullPathAndFileName & ":" & objMapPage.Name, ProcessNavigatorConstants.MessageStatus.trLow)
                                     'create a link back to the map page on the original map
@@ -386,6 +388,9 @@ Public Class clsGNL
                     Catch exIO As IO.IOException
                         ProcessLockedFileException(gProcessObjects.Maps.Item(objGNLMap.FullPathAndFileName), AssemblyConstants.enumAEFunctionality.trGenerateNextLevel, exIO)
                     Finally
+                        If vsi IsNot Nothing Then vsi.Dispose()
+                        vsi = Nothing
+                        vtpi = Nothing
                         ' Tops the progress bar up to this map's full share of pages times 7, so
                         ' the bar stays in step with the total set at 131 even when pages were
                         ' skipped by validation or an IOException ended the map early. For

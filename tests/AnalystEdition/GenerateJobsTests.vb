@@ -90,6 +90,40 @@ Public Class GenerateJobsTests
     End Sub
 
     <Fact>
+    Public Sub GenerateNextLevelQueuesABackButtonOnEverySelectedPageOfAMap()
+        Dim strBuy As String = MakeMap(mFolder, "buy.vsdx", {"Order stock"}, {}, strNode:="Buy", onPage:=Sub(p) p.ParentMap.CreatePage("Page-2").CreateNode("Pay"))
+        LoadMaps(mFolder)
+        Dim colPages As MapPages = gProcessObjects.Maps.Item(strBuy).MapPages
+        Dim strNodeIds As String() = {colPages(1).Node.UniqueID, colPages(2).Node.UniqueID}
+
+        Dim objGNL As New clsGNL
+        objGNL.MapPages = New Collection From {colPages(1), colPages(2)}
+        objGNL.FullPathAndFileName = Path.Combine(mFolder, "next", "level.vsdm")
+        objGNL.PageName = "Map Page-1"
+        objGNL.GenerateNextLevel()
+
+        Using objFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(strBuy, FileAccess.Read, False)
+            Assert.Equal(strNodeIds, New LoadTimeProcessingInterface(objFile).Children.OfType(Of AddBackButtonLTPItem)().Select(Function(b) b.NodeUniqueId))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenerateNextLevelGoesOnPastALaterMapWhosePageHasNoNode()
+        Dim strSell As String = MakeMap(mFolder, "sell.vsdx", {"Take order"}, {}, strNode:="Sell")
+        Dim strPack As String = MakeMap(mFolder, "pack.vsdx", {"Pack goods"}, {})
+        LoadMaps(mFolder)
+        Dim strTarget As String = Path.Combine(mFolder, "next", "level.vsdm")
+
+        Dim objGNL As New clsGNL
+        objGNL.MapPages = New Collection From {gProcessObjects.Maps.Item(strSell).MapPages(1), gProcessObjects.Maps.Item(strPack).MapPages(1)}
+        objGNL.FullPathAndFileName = strTarget
+        objGNL.PageName = "Map Page-1"
+        objGNL.GenerateNextLevel()
+
+        Assert.Contains("Sell", ShapeTexts(strTarget))
+    End Sub
+
+    <Fact>
     Public Sub GenerateProcessHierarchyDrawsEveryProcessLevel()
         MakeTwoLevels()
         LoadMaps(mFolder)
