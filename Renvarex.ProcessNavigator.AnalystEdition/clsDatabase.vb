@@ -157,7 +157,7 @@ Friend Class clsDatabase
 					Select Case objException.ErrorCode
 						' These error codes from the column lookup are taken to mean that the
 						' column does not exist yet, so a new one is built below.
-						Case &H80020005, &H80004005
+						Case &H80020005, &H80004005, &H800A0CC1
 							'Do not redeclare error. Just will be interpreted as
 							'table not found.
 						Case Else
@@ -933,10 +933,13 @@ Friend Class clsDatabase
 					End If
 					Try
 						' FileName is replaced only after the whole export ran. Errors from single
-						' items only change the final message to "uncompleted".
+						' items only change the final message to "uncompleted". When the copy
+						' fails, the temp file is kept and the message names it.
 						CopyFile(mstrTempFileName, FileName)
 						DeleteFile(mstrTempFileName)
 					Catch objException As Exception
+						fErrorWhileUpdating = True
+						strMessage = "The database " & FileName & " could not be replaced. The exported database is kept in " & mstrTempFileName & "."
 						gEventProgress.RaiseUnanticipatedException(strMessage, objException)
 					End Try
 					If fErrorWhileUpdating Then
