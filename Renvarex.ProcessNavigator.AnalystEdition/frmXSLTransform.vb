@@ -67,7 +67,7 @@ Public Class frmXSLTransform
             Else
                 Dim sXSLFile As String = Me.txtXSLFile.Text
                 Try
-                    Dim xsltSettings As New XsltSettings(True, True)
+                    Dim xsltSettings As XsltSettings = XsltSettings.Default
                     xslt.Load(sXSLFile, xsltSettings, New XmlUrlResolver())
                 Catch exXml As XmlException
                     gEventProgress.RaiseAnticipatedExceptionFromString("It was not possible to use the specified report definition file." & Environment.NewLine & _

@@ -229,6 +229,33 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub UserDefinedReportReadsNoDocumentTheReportDefinitionNames()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order"})
+        LoadMaps(strRoot)
+        Dim strReports As String = Path.Combine(mFolder, "Reports")
+        Directory.CreateDirectory(strReports)
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Reports", strReports)
+        File.WriteAllText(Path.Combine(mFolder, "Notes.xml"), "<Notes><Note>Kept apart</Note></Notes>")
+        Dim strTransform As String = Path.Combine(mFolder, "Notes.xsl")
+        File.WriteAllText(strTransform, "<xsl:stylesheet version=""1.0"" xmlns:xsl=""http://www.w3.org/1999/XSL/Transform""><xsl:template match=""/""><html><body>" &
+                          "<p><xsl:value-of select=""document('Notes.xml')//Note""/></p></body></html></xsl:template></xsl:stylesheet>")
+
+        ' A report definition from elsewhere runs on the catalogue alone: the document it names is not read.
+        Using tmrYes As Timer = Answer(Of Form)(Sub(frm) frm.DialogResult = DialogResult.Yes, "MessageBoxForm")
+            Using tmrReport As Timer = Answer(Of frmXSLTransform)(Sub(frm)
+                                                                      frm.txtXSLFile.Text = strTransform
+                                                                      frm.Button4.PerformClick()
+                                                                  End Sub)
+                gfrmMainMDI.mnuReports.PerformClick()
+            End Using
+        End Using
+
+        Assert.DoesNotContain(Directory.GetFiles(strReports), Function(f) File.ReadAllText(f).Contains("Kept apart"))
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub OptionsAndMappingOptionsDialogsSaveWhatTheUserSets()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         Dim strOther As String = Path.Combine(mFolder, "Other Library")
