@@ -26,7 +26,7 @@ Friend Module visreg
   Public Const visUserDeclined As Short = 8
   Public Const visNoVisio As Short = 9
 
-  Private Function GetHWND() As Short
+  Private Function GetHWND() As Integer
     VisWindowHandle(REG_GET_HWND, GetHWND)
   End Function
 
@@ -34,7 +34,7 @@ Friend Module visreg
     Registered = GetHWND() <> 0
   End Function
 
-  Private Sub SetHWND(iNewHWND As Short)
+  Private Sub SetHWND(iNewHWND As Integer)
     VisWindowHandle(REG_SET_HWND, iNewHWND)
   End Sub
 
@@ -186,8 +186,8 @@ Errhand:
     vaoReleaseGIO()
   End Sub
 
-  Private Sub VisWindowHandle(ByVal iAction As Short, ByRef iArg As Short)
-    Static sDefault As Short
+  Private Sub VisWindowHandle(ByVal iAction As Short, ByRef iArg As Integer)
+    Static sDefault As Integer
     Select Case iAction
       Case REG_GET_HWND
         iArg = sDefault
