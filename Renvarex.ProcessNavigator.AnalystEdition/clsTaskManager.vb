@@ -1149,9 +1149,8 @@ Friend Class clsTaskManager
 
     ''' <summary>
     ''' The target folder is created before the transform writes the output file.
-    ''' XsltSettings(True, True) enables the document() function and embedded script in the
-    ''' stylesheet, and XmlUrlResolver resolves the stylesheet's includes, imports and
-    ''' document() references.
+    ''' XsltSettings.Default leaves the document() function and embedded script in the
+    ''' stylesheet off, and XmlUrlResolver resolves the stylesheet's includes and imports.
     ''' </summary>
     Private Sub ProcessApplyTransformTask(ByRef encTaskAttributes As Renvarex.ProcessNavigator.Common.Helper.Encyclopaedia)
         Dim blnArgumentDefinitionsValid As Boolean
@@ -1177,7 +1176,7 @@ Friend Class clsTaskManager
                 gEventProgress.ReportEvent("Transform File: " & strTransformFile)
                 gEventProgress.ReportEvent("Target File: " & strTargetFile)
                 FileSupport.CreatePath(FileSupport.GetPath(strTargetFile))
-                xmlReaderSettings = New XsltSettings(True, True)
+                xmlReaderSettings = XsltSettings.Default
                 xmlTransform.Load(strTransformFile, xmlReaderSettings, New XmlUrlResolver)
                 ' Transform(String, String) creates or overwrites the target file.
                 xmlTransform.Transform(strSourceFile, strTargetFile)

@@ -162,6 +162,21 @@ Public Class TaskSetTests
     End Sub
 
     <Fact>
+    Public Sub ApplyTransformTaskReadsNoDocumentTheTransformNames()
+        LoadMaps(mOut)
+        Dim strSource As String = Path.Combine(mOut, "Notes.xml")
+        File.WriteAllText(strSource, "<Notes><Note>Kept apart</Note></Notes>")
+        Dim strTransform As String = Path.Combine(mOut, "Notes.xsl")
+        File.WriteAllText(strTransform, "<xsl:stylesheet version=""1.0"" xmlns:xsl=""http://www.w3.org/1999/XSL/Transform""><xsl:template match=""/"">" &
+                          "<p><xsl:value-of select=""document('Notes.xml')//Note""/></p></xsl:template></xsl:stylesheet>")
+        Dim strReport As String = Path.Combine(mOut, "notes.html")
+
+        ' The task refuses the transform's document() call and reports it, so no other file's text reaches the report.
+        Assert.Throws(Of Xunit.Sdk.FalseException)(Sub() RunTaskSet("<Task Type=""APPLYTRANSFORM"" Source=""" & strSource & """ Transform=""" & strTransform & """ Target=""" & strReport & """/>"))
+        Assert.False(File.Exists(strReport) AndAlso File.ReadAllText(strReport).Contains("Kept apart"))
+    End Sub
+
+    <Fact>
     Public Sub MapUpdateTasksQueueTheirChangesInTheMaps()
         Dim strMap As String = MakeOrderMap(mFolder)
         LoadMaps(mFolder)
