@@ -214,8 +214,9 @@ Public Class frmDataManager
     Private Sub RecurseCheckedFolders(ByVal objTreeNode As TreeNode, ByVal bolIncludeFolders As Boolean, ByVal bolIncludeFiles As Boolean)
         If objTreeNode.Checked Then
             ' Files and folders are told apart only by the node text ending in the registered
-            ' extension, ignoring case. Any other node is treated as a folder.
-            If objTreeNode.Text.ToLower.EndsWith(String.Format(".{0}", VisioSupport.GetRegisteredVisioDocExtension(False, "").ToLower)) Then
+            ' extension, or in VSDX beside VSDM maps as PopulateFolderAndFileList lists them,
+            ' ignoring case. Any other node is treated as a folder.
+            If objTreeNode.Text.ToLower.EndsWith(String.Format(".{0}", VisioSupport.GetRegisteredVisioDocExtension(False, "").ToLower)) OrElse (VisioSupport.GetRegisteredVisioDocExtension(False, "") = "VSDM" AndAlso objTreeNode.Text.ToLower.EndsWith(".vsdx")) Then
                 If bolIncludeFiles Then
                     colChosenFoldersAndFiles.Add(objTreeNode.Name)
                 End If

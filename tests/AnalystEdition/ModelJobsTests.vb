@@ -202,6 +202,29 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub CreateDataManagerCountsAVsdxBesideTheVsdmMapsAsAFile()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        Dim strMap As String = MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order"})
+        LoadMaps(strRoot)
+
+        ' Data Manager > Create with only the drawing ticked; with VSDM maps registered the root lists .vsdx drawings too.
+        Dim frmDM As New frmDataManager
+        frmDM.Create()
+        Using tmrDM As Timer = Answer(Of frmDataManager)(Sub(frm)
+                                                             frm.tvFolders.Nodes(0).Nodes(strMap).Checked = True
+                                                             frm.tvwProperties.Nodes("Loaded Properties").Nodes("Activity").Nodes(0).Checked = True
+                                                             frm.cmdOK.PerformClick()
+                                                         End Sub)
+            frmDM.ShowDialog(gfrmMainMDI)
+        End Using
+
+        Assert.True(frmDM.bolOK, String.Join(Environment.NewLine, mcolProblems))
+        Assert.Equal({strMap}, frmDM.ChosenFoldersAndFiles(False, True))
+        Assert.Empty(frmDM.ChosenFoldersAndFiles(True, False))
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub UserDefinedReportTransformsTheLoadedMapsIntoTheReportsFolder()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
