@@ -277,8 +277,8 @@ Public Class frmDataManager
         End Select
     End Sub
     ''' <summary>
-    ''' Key format is "Name:Form:PropertyType". Missing parts stay empty, and any type that does not
-    ''' equal the numeric form of one of the five enum values is shown as "String". For example,
+    ''' Key format is "Name:Form:PropertyType". Missing parts stay empty, and any type other than
+    ''' the five display names that ChosenProperties saves is shown as "String". For example,
     ''' "Activity:Cost" becomes the node "Activity:Cost:String" under "Activity". The "Loaded
     ''' Properties" root must exist.
     ''' </summary>
@@ -302,11 +302,11 @@ Public Class frmDataManager
         objPropertyTypeNode = objPropertyNode.Nodes(strObjectName)
         Dim strDisplayType As String = "String"
         Select Case strPropertyType
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trBool) : strDisplayType = "Boolean"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trCurrency) : strDisplayType = "Currency"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trDate) : strDisplayType = "Date"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trDuration) : strDisplayType = "Duration"
-            Case CStr(ProcessNavigatorConstants.enumVisioDataTypes.trNumber) : strDisplayType = "Number"
+            Case "Boolean" : strDisplayType = "Boolean"
+            Case "Currency" : strDisplayType = "Currency"
+            Case "Date" : strDisplayType = "Date"
+            Case "Duration" : strDisplayType = "Duration"
+            Case "Number" : strDisplayType = "Number"
         End Select
         If Not objPropertyTypeNode.Nodes.ContainsKey(strObjectName & ":" & strForm & ":" & strDisplayType) Then objPropertyTypeNode.Nodes.Add(strObjectName & ":" & strForm & ":" & strDisplayType, strForm & ":" & strDisplayType)
         tvwProperties.Sort()

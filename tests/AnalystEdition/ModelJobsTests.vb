@@ -225,6 +225,30 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub EditDataManagerKeepsTheTypeOfAChosenPropertyNoLoadedElementHas()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order"})
+        LoadMaps(strRoot)
+        Dim strFile As String = Path.Combine(mFolder, "Order Data.xlsx")
+        ' A set on the library that chose an activity Number property the loaded activities do not have.
+        Dim objDM As New DataManager(strFile)
+        objDM.ChosenFolders.Add(ProcessNavigatorSupport.MultiMapRoot(True))
+        objDM.AddObject("Activity:Budget:Number", False)
+        objDM.Create(False)
+
+        ' Data Manager > Edit on that file, then OK: the form's properties are what frmMain saves again.
+        Dim frmDM As New frmDataManager
+        Assert.True(frmDM.Edit(strFile))
+        Using tmrDM As Timer = Answer(Of frmDataManager)(Sub(frm) frm.cmdOK.PerformClick())
+            frmDM.ShowDialog(gfrmMainMDI)
+        End Using
+
+        Assert.True(frmDM.bolOK, String.Join(Environment.NewLine, mcolProblems))
+        Assert.Equal({"Activity:Budget:Number"}, frmDM.ChosenProperties())
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub UserDefinedReportTransformsTheLoadedMapsIntoTheReportsFolder()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order", "Invoice"}, {"Order>Approve order", "Approve order>Invoice"}, "Sell")
