@@ -534,6 +534,8 @@ Public Class GenerateFilesFromExcel
 
             End If
 
+            mlngLevel2 -= 1
+
             If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then
                 gfrmMainMDI.ProcessFileChanges = True
             End If

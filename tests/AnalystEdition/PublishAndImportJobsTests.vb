@@ -255,6 +255,27 @@ Public Class PublishAndImportJobsTests
         Assert.Equal("7", CType(Reloaded(strMap).Activities(1), Activity).Properties("Version").Value.ToString())
     End Sub
 
+    <Fact>
+    Public Sub ImportPropertiesTaskSuspendsFileChangesForEachWorkbookOfTheFolder()
+        MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order"}, Nothing, "Sell")
+        MakeMap(mFolder, "ship.vsdx", {"Ship goods"}, {"Goods"}, Nothing, "Deliver")
+        LoadMaps(mFolder)
+        RunTask("<Task Type=""EXPORTTOMULTIPLEEXCEL""/>")
+        mdlMain.gfrmMainMDI.ProcessFileChanges = True
+        ' Whether the map list leaves file changes alone as each workbook is read.
+        Dim colSuspended As New List(Of Boolean)
+        Dim onMessage As HelperEventProgress.ProgressDisplayMessageEventHandler = Sub(s, l) If s.StartsWith("Parsing ") Then colSuspended.Add(Not mdlMain.gfrmMainMDI.ProcessFileChanges)
+        AddHandler gEventProgress.ProgressDisplayMessage, onMessage
+        Try
+            RunTask("<Task Type=""IMPORTPROPERTIES"" ExcelFilePath=""" & mFolder & """/>")
+        Finally
+            RemoveHandler gEventProgress.ProgressDisplayMessage, onMessage
+        End Try
+
+        Assert.Equal({True, True}, colSuspended)
+        Assert.True(mdlMain.gfrmMainMDI.ProcessFileChanges)
+    End Sub
+
     Private Shared Function ReadPart(ByVal strFile As String, ByVal strPart As String) As String
         Using pkg As Package = Package.Open(strFile, FileMode.Open, FileAccess.Read)
             Using sr As New StreamReader(pkg.GetPart(New Uri(strPart, UriKind.Relative)).GetStream())
