@@ -127,8 +127,8 @@ Friend Class clsUpgradeMaps
 
         ' Ensure prompts not generated.
         enumRunMode = ProcessNavigatorSupport.RunMode
-        ' RunMode is restored only after the loop completes, not in a Finally block, so an
-        ' exception escaping this method leaves it set to WebPublishingService.
+        ' RunMode is restored after the loop completes, or before a Visio that isn't responding
+        ' is passed up to Upgrade.
         ProcessNavigatorSupport.RunMode = ProcessNavigatorConstants.enumRunMode.trUnattended
 
         ' The paths are copied first, so the loop walks a fixed list rather than the collections
@@ -264,10 +264,14 @@ Friend Class clsUpgradeMaps
                 Else
                     Exit For
                 End If
+            Catch exCOM As System.Runtime.InteropServices.COMException When exCOM.ErrorCode = CInt(&H80010001)
+                ' Visio isn't responding: the batch stops here, and Upgrade reports it.
+                ProcessNavigatorSupport.RunMode = enumRunMode
+                Throw
             Catch ex As Exception
 
-                ' Any error reaching this level is reported, and the loop moves on to the next
-                ' file.
+                ' Any other error reaching this level is reported, and the loop moves on to the
+                ' next file.
                 gEventProgress.RaiseUnanticipatedException("Failure Saving " & strFileName, ex)
 
             End Try
