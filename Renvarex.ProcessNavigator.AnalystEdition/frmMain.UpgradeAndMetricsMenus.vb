@@ -445,6 +445,7 @@ Partial Friend Class frmMain
 
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("Unanticipated Exception in Simulation", ex)
+            ProcessFileChanges = True
 
         End Try
         EnableInteraction(True)
@@ -474,15 +475,15 @@ Partial Friend Class frmMain
         'For each Folder
         For Each diSubFolder In arrSubFolders
 
-            'Load Maps based on folder
-            MultiMapRoot(True) = diSubFolder.FullName
-            ' The map list and documents are reloaded for the current subfolder before simulating
-            ' it.
-            InitialiseMapsList()
-            LoadDocuments()
-
-            'Sim on Folder
             Try
+                'Load Maps based on folder
+                MultiMapRoot(True) = diSubFolder.FullName
+                ' The map list and documents are reloaded for the current subfolder before
+                ' simulating it.
+                InitialiseMapsList()
+                LoadDocuments()
+
+                'Sim on Folder
                 Dim sim2 As New SimulateAndAggregate
                 ' Per-folder runs only collect results. They neither produce their own report nor
                 ' write back into the maps.
@@ -493,8 +494,8 @@ Partial Friend Class frmMain
                 'Add Sim to collection
                 colSimulators.Add(sim2)
             Catch ex As Exception
-                ' A folder whose simulation fails is reported and left out of the comparison, and
-                ' the remaining folders still run.
+                ' A folder whose maps cannot be loaded or whose simulation fails is reported and
+                ' left out of the comparison, and the remaining folders still run.
                 gEventProgress.RaiseUnanticipatedException("Unanticipated Exception in As-Is to To-Be Comparison", ex)
             End Try
 

@@ -150,6 +150,24 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub ProcessSimulationReportThatFailsTurnsFileChangesBackOn()
+        Dim strRoot As String = Path.Combine(mFolder, "Library")
+        ' A decision without branches on a page without a node: the simulation fails as it checks the decision.
+        MakeMap(strRoot, "order.vsdx", {"Approve order"}, {"Order"}, {"Order>Approve order"},
+                onPage:=Sub(objPage) CType(objPage.Activities(1), Activity).Properties("Decision", True, True).Value = "True")
+        Registry.CurrentUser.CreateSubKey(c_strAE).SetValue("Process Metrics Output Path", Path.Combine(mFolder, "Metrics"))
+        Registry.CurrentUser.CreateSubKey(c_strAE).DeleteValue("Process Metrics File", False)
+        LoadMaps(strRoot)
+        mdlMain.gfrmMainMDI.ProcessFileChanges = True
+
+        mdlMain.gfrmMainMDI.mnuPMPSR.PerformClick()
+
+        Assert.Contains(mcolProblems, Function(s) s.StartsWith("Unanticipated Exception in Simulation"))
+        Assert.True(mdlMain.gfrmMainMDI.ProcessFileChanges)
+        UnloadMaps()
+    End Sub
+
+    <Fact>
     Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         ' The node has a Cost with no value yet.
