@@ -39,8 +39,8 @@ Public NotInheritable Class GenerateFileFromCatalogueLTPItem
     ''' The literal "GeneratePageFromCatalogue" has to stay equal to
     ''' GeneratePageFromCatalogueLTPItem.XML_TAG_NAME, which each page item writes.
     ''' </summary>
-    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager)
-        Me.FileRef = Me.GetChildValue(itemNode, namespaceManager, "FileRef")
+    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager, ByVal solutionXmlInterface As SolutionXmlFileInterface)
+        Me.FileRef = solutionXmlInterface.XmlDecodeString(Me.GetChildValue(itemNode, namespaceManager, "FileRef"))
 
         For Each pageNode As XmlNode In Me.GetChildNodes(itemNode, namespaceManager, "GeneratePageFromCatalogue")
             Me._subItems.Add(New GeneratePageFromCatalogueLTPItem(pageNode, namespaceManager))

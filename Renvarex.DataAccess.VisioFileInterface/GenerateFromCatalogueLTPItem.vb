@@ -38,11 +38,11 @@ Public NotInheritable Class GenerateFromCatalogueLTPItem
     ''' The child element name here is a literal. It has to stay equal to
     ''' GenerateFileFromCatalogueLTPItem.XML_TAG_NAME, which each file item writes.
     ''' </summary>
-    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager)
-        Me.CatalogueFileName = Me.GetChildValue(itemNode, namespaceManager, "CatalogueFileName")
+    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager, ByVal solutionXmlInterface As SolutionXmlFileInterface)
+        Me.CatalogueFileName = solutionXmlInterface.XmlDecodeString(Me.GetChildValue(itemNode, namespaceManager, "CatalogueFileName"))
 
         For Each fileNode As XmlNode In Me.GetChildNodes(itemNode, namespaceManager, "GenerateFileFromCatalogue")
-            Me._subItems.Add(New GenerateFileFromCatalogueLTPItem(fileNode, namespaceManager))
+            Me._subItems.Add(New GenerateFileFromCatalogueLTPItem(fileNode, namespaceManager, solutionXmlInterface))
         Next
     End Sub
 

@@ -45,7 +45,7 @@ Public Class LoadTimeProcessingInterface : Inherits ContainerLTPItem
                         Me._subItems.Add(New ChangeOverallApprovalStatusLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))
 
                     Case "GenerateFromCatalogue"
-                        Me._subItems.Add(New GenerateFromCatalogueLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager))
+                        Me._subItems.Add(New GenerateFromCatalogueLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))
 
                     Case "RefreshPropertiesFromCatalogue"
                         Me._subItems.Add(New RefreshPropertiesFromCatalogueLTPItem(loadTimeProcessorItem, visioFileInterface.SolutionXmlNamespaceManager, visioFileInterface))

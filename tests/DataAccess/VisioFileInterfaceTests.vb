@@ -88,6 +88,23 @@ Public Class VisioFileInterfaceTests
     End Sub
 
     <Fact>
+    Public Sub AQueuedCatalogueKeepsItsFileNameAndFileReference()
+        Dim file As String = Path.Combine(mFolder, "catalogue.vsdx")
+        WritePackage(file, "application/vnd.ms-visio.drawing.main+xml", Shape, MasterShape)
+
+        Using visioFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(file, FileAccess.ReadWrite, False)
+            Dim ltp As New LoadTimeProcessingInterface(visioFile)
+            ltp.AddGeneratePageFromCatalogue("/maps/Café catalogue.xml", "Übersicht", "P1")
+            ltp.Save(visioFile)
+        End Using
+        Using visioFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(file, FileAccess.Read, False)
+            Dim catalogue = New LoadTimeProcessingInterface(visioFile).ReadGenerateFromCatalogue().Single()
+            Assert.Equal("/maps/Café catalogue.xml", catalogue.CatalogueFileName)
+            Assert.Equal("Übersicht", catalogue.ReadGenerateFileFromCatalogue().Single().FileRef)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ADrawingCopiedAsATemplateKeepsItsContentType()
         Dim file As String = Path.Combine(mFolder, "copy.vsdx")
         WritePackage(file, "application/vnd.ms-visio.drawing.main+xml", Shape, MasterShape)
