@@ -49,4 +49,22 @@ Public Class DiagramTests
             Assert.Equal("Zoe ""Z""", document.Pages(1).Shapes(1).Cells("Prop.Owner").ResultStr(""))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AFractionalPercentageKeepsItsDecimalsThroughTheFileEngine()
+        Dim file As String = Path.Combine(mFolder, "percent.vsdx")
+        Dim app As New Visio.Application
+        Dim visioDocument As Visio.Document = app.Documents.Add("")
+        Dim shape As Visio.Shape = visioDocument.Pages(1).DrawRectangle(0, 0, 1, 1)
+        shape.AddNamedRow(SectionIndices.SectionProp, "Share", RowTags.Default)
+        shape.Cells("Prop.Share").Formula = "12.5%"
+        visioDocument.SaveAs(file)
+        visioDocument.Close()
+
+        Using document As Document = Document.CreateInstance(file)
+            Dim cell As Cell = document.Pages(1).Shapes(1).Cells("Prop.Share")
+            Assert.Equal("12.5000%", cell.ResultStr(""))
+            Assert.Equal(0.125, cell.Result(UnitCodes.Number))
+        End Using
+    End Sub
 End Class

@@ -55,12 +55,12 @@ Namespace Diagram.Implementations
 					'Value is a value/message content.
 					Return CellValue.Substring(0, CellValue.Length - 1)
 				ElseIf IsValueCell AndAlso Unit = Aspose.Diagram.MeasureConst.PERCENT Then
-					' Value cells store percentages as fractions, so "0.5" is shown as "50". F0
-					' rounds to a whole percent. Text that does not parse falls through unchanged.
+					' Value cells store percentages as fractions, so "0.5" is shown as "50" and
+					' "0.125" as "12.5". Text that does not parse falls through unchanged.
 					Dim percentValue As Double
 					If Double.TryParse(CellValue, percentValue) Then
 						percentValue = percentValue * 100.0
-						Return percentValue.ToString("F0")
+						Return percentValue.ToString()
 					End If
 				End If
 				Return CellValue
