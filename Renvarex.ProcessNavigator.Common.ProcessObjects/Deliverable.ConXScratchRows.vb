@@ -140,9 +140,9 @@ Partial Public Class Deliverable
                     End If
                 Else
                     If doubleX >= 1 - doubleY Then
-                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssLeft
-                    Else
                         ssTempSide = ProcessNavigatorConstants.ShapeSides.sstop
+                    Else
+                        ssTempSide = ProcessNavigatorConstants.ShapeSides.ssLeft
                     End If
                 End If
 

@@ -277,4 +277,17 @@ Public Class ProcessModelTests
         Assert.Equal({2.0, 1.0, 6.0}, {"PlaceStyle", "PlaceDepth", "RouteStyle"}.Select(Function(c) objPage.Source.PageSheet.Cells(c).ResultIU).ToArray())
         Assert.Empty(mErrors)
     End Sub
+
+    <Fact>
+    Public Sub AnActivitysOutputIsGluedToTheDeliverablesLeftSide()
+        Dim app As New Visio.Application
+        Dim objMap As Map = DrawMapInVisio(NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition), app, Path.Combine(mFolder, "sides.vsdx"))
+        Dim objInvoice As Deliverable = objMap.MapPages(1).CreateDeliverable("Invoice", "Deliverable", 4.0, 3.0)
+
+        objMap.Activities.Cast(Of Activity)().Single().ConnectOutput(objInvoice)
+
+        ' The connection point the connector's end is glued to lies on the left edge.
+        Dim intRow As Integer = objInvoice.Source.FromConnects(1).ToPart - Visio.VisToParts.visConnectionPoint
+        Assert.Equal(0.0, objInvoice.Source.CellsSRC(Visio.VisSectionIndices.visSectionConnectionPts, intRow, Visio.VisCellIndices.visX).ResultIU)
+    End Sub
 End Class
