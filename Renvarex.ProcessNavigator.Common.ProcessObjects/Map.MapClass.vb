@@ -274,7 +274,7 @@ Public Class Map
                 ' Any entry that Add rejects is skipped silently, so the list can hold fewer
                 ' entries than there are properties.
                 Try
-                    PropertiesIndexedByMatchingReference.Add(prpProperty, elmElement.MatchingReference & "#" & prpProperty.Name)
+                    PropertiesIndexedByMatchingReference.Add(elmElement.MatchingReference & "#" & prpProperty.Name, prpProperty)
                 Catch
                 End Try
 

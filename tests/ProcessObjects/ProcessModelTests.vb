@@ -290,4 +290,16 @@ Public Class ProcessModelTests
         Dim intRow As Integer = objInvoice.Source.FromConnects(1).ToPart - Visio.VisToParts.visConnectionPoint
         Assert.Equal(0.0, objInvoice.Source.CellsSRC(Visio.VisSectionIndices.visSectionConnectionPts, intRow, Visio.VisCellIndices.visX).ResultIU)
     End Sub
+
+    <Fact>
+    Public Sub ThePropertyIndexHoldsEachPropertyOfTheMapsElements()
+        Dim app As New Visio.Application
+        Dim objMap As Map = DrawMapInVisio(NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition), app, Path.Combine(mFolder, "index.vsdx"))
+        Dim objOrder As Deliverable = objMap.Deliverables.Cast(Of Deliverable)().Single()
+
+        Dim colIndex As SortedList = objMap.PropertiesIndexedByMatchingReference()
+
+        Assert.Same(objOrder.Properties.Item("Description"), colIndex(objOrder.MatchingReference & "#Description"))
+        Assert.True(colIndex.Count > objOrder.Properties.Count)
+    End Sub
 End Class
