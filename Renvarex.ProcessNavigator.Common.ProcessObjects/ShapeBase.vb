@@ -268,11 +268,10 @@ Public MustInherit Class ShapeBase
 
 	Public ReadOnly Property PageYAsDouble As Double
 		Get
-			' VB keeps a Static local per instance. With -1.0 as the "not yet computed"
-			' marker, the value is worked out once and later changes to PageY are not
-			' reflected. Only the number before the first space is used, e.g. "85 mm" gives
-			' 85. With no space, or a failed conversion, the cached value stays 0.
-			Static dblPageYAsDouble As Double = -1.0
+			' Worked out from PageY on every read, so a moved shape gives its new position.
+			' Only the number before the first space is used, e.g. "85 mm" gives 85. With no
+			' space, or a failed conversion, the value is 0.
+			Dim dblPageYAsDouble As Double = -1.0
 			If dblPageYAsDouble = -1.0 Then
 				Try
 					dblPageYAsDouble = 0.0
@@ -290,9 +289,9 @@ Public MustInherit Class ShapeBase
 
 	Public ReadOnly Property PageXAsDouble As Double
 		Get
-			' Same once-per-instance caching and parsing as PageYAsDouble, e.g. "40 mm" gives
-			' 40.
-			Static dblPageXAsDouble As Double = -1.0
+			' Worked out on every read with the same parsing as PageYAsDouble, e.g. "40 mm"
+			' gives 40.
+			Dim dblPageXAsDouble As Double = -1.0
 			If dblPageXAsDouble = -1.0 Then
 				Try
 					dblPageXAsDouble = 0.0

@@ -302,4 +302,18 @@ Public Class ProcessModelTests
         Assert.Same(objOrder.Properties.Item("Description"), colIndex(objOrder.MatchingReference & "#Description"))
         Assert.True(colIndex.Count > objOrder.Properties.Count)
     End Sub
+
+    <Fact>
+    Public Sub APageRankFollowsItsShapeWhenTheShapeMoves()
+        Dim app As New Visio.Application
+        Dim objPage As MapPage = DrawMapInVisio(NewModel(ProcessNavigatorConstants.enumCallingApplication.trMappingEdition), app, Path.Combine(mFolder, "rank.vsdx")).MapPages(1)
+        Dim objShip As Activity = objPage.CreateActivity("Ship", 2.0, 4.0)
+        Assert.Equal("001", objShip.PageRankUnique)
+
+        ' The user drags "Ship" below the other shapes, then to their left.
+        objShip.Source.Cells("PinY").ResultIU = 1.0
+        Assert.Equal("003", objShip.PageRankUnique)
+        objShip.Source.Cells("PinX").ResultIU = 1.0
+        Assert.Equal("001", objShip.PageRankUnique)
+    End Sub
 End Class
