@@ -205,7 +205,10 @@ Public Class SVGPostProcessor
   Private Function ReadHyperlinksFromDataXML(dataXmlFilename As String) As Dictionary(Of String, HyperlinkData())
     Dim xDoc As XDocument = XDocument.Load(dataXmlFilename)
     Dim dghlinkextNS As XNamespace = "urn:schemas-microsoft-com:office:visio:dghlinkext"
-    Return xDoc.Root.Element("Pages").Elements("Page").Elements("Shapes").Elements("Shape").
+    ' Shape IDs are unique only within a page, so only the page this SVG shows is read; its
+    ' foreground page group carries the page's ID as its mID.
+    Dim pageID As String = _svgXDocument.Root.Elements(_svgNS + "g").First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage").Attribute(_visioNS + "mID").Value
+    Return xDoc.Root.Element("Pages").Elements("Page").Where(Function(p) p.Attribute("ID").Value = pageID).Elements("Shapes").Elements("Shape").
                      Where(Function(s) s.Element("Scratch") IsNot Nothing AndAlso s.Element("Scratch").Elements("B").Elements("SolutionXML").Elements(dghlinkextNS + "Hyperlinks").Any()).
                      Select(Function(s)
                               Dim mastershapeID As String = s.Attribute("ID").Value

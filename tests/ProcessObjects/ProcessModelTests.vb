@@ -316,4 +316,24 @@ Public Class ProcessModelTests
         objShip.Source.Cells("PinX").ResultIU = 1.0
         Assert.Equal("001", objShip.PageRankUnique)
     End Sub
+
+    <Fact>
+    Public Sub ResettingSvgHyperlinksReadsOnlyThePageTheSvgShows()
+        ' Save as Web's data.xml, listing both pages of the drawing; shape IDs repeat from page to page.
+        Dim strPage As String = "<Page ID=""{0}""><Shapes><Shape ID=""1""><Scratch><B><SolutionXML><Hyperlinks xmlns=""urn:schemas-microsoft-com:office:visio:dghlinkext"">" &
+            "<Hyperlink ID=""1""><Description></Description><Address>{1}</Address><NewWindow>0</NewWindow></Hyperlink></Hyperlinks></SolutionXML></B></Scratch></Shape></Shapes></Page>"
+        Dim strData As String = Path.Combine(mFolder, "data.xml")
+        File.WriteAllText(strData, "<VisioDocument><Pages>" & String.Format(strPage, 0, "order.htm") & String.Format(strPage, 4, "invoice.htm") & "</Pages></VisioDocument>")
+        ' The second page's SVG as Visio exports it.
+        Dim strSvg As String = Path.Combine(mFolder, "svg_2.svg")
+        File.WriteAllText(strSvg, "<svg xmlns=""http://www.w3.org/2000/svg"" xmlns:xlink=""http://www.w3.org/1999/xlink"" xmlns:v=""http://schemas.microsoft.com/visio/2003/SVGExtensions/"">" &
+            "<g v:mID=""4"" v:index=""2"" v:groupContext=""foregroundPage""><a xlink:href=""Page-2""><g v:mID=""1"" v:groupContext=""shape""/></a></g></svg>")
+
+        ' As Export to HTML post-processes the page's SVG.
+        Dim svgPp As New SVGPostProcessor(strSvg)
+        svgPp.ResetSVGHyperlinks(strData)
+        svgPp.Save()
+
+        Assert.Equal("invoice.htm", XDocument.Load(strSvg).Descendants("{http://www.w3.org/2000/svg}a").Single().Attribute("{http://www.w3.org/1999/xlink}href").Value)
+    End Sub
 End Class
