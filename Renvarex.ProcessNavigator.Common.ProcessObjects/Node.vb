@@ -62,6 +62,7 @@ Public Class Node
     Private mE2EShape As Shape
     Private bolE2EInstancedHorizontally As Boolean = False
     Private mbolInPageRankCalculation As Boolean = False
+    Private mbolInProcessChainCheck As Boolean = False
     ''' <summary>
     ''' -1 marks the page rank as not yet computed.
     ''' </summary>
@@ -2682,34 +2683,41 @@ Public Class Node
     ''' <summary>
     ''' A top-level node belongs to a chain when it has at most one input node and at most one
     ''' output node; a single output is followed to the end. An end node with one input and no
-    ''' outputs is True; one with neither inputs nor outputs is False. A child node takes its
-    ''' parent's answer.
+    ''' outputs is True; one with neither inputs nor outputs is False, and so is a ring of nodes
+    ''' feeding each other, which has no end. A child node takes its parent's answer.
     ''' </summary>
     Public ReadOnly Property IsProcessChain As Boolean
         Get
             If Me.Parent Is Nothing Then
-                If Me.InputNodes.Count = 0 Then
-                    Select Case Me.OutputNodes.Count
-                        Case 0
-                            'Island
-                            Return False
-                        Case 1
-                            Return CType(OutputNodes.Item(1), Node).IsProcessChain
-                        Case Else
-                            Return False
-                    End Select
-                ElseIf Me.InputNodes.Count = 1 Then
-                    Select Case Me.OutputNodes.Count
-                        Case 0
-                            Return True
-                        Case 1
-                            Return CType(OutputNodes.Item(1), Node).IsProcessChain
-                        Case Else
-                            Return False
-                    End Select
-                Else
-                    Return False
-                End If
+                ' Met again while its own output is being followed: the nodes form a ring.
+                If mbolInProcessChainCheck Then Return False
+                mbolInProcessChainCheck = True
+                Try
+                    If Me.InputNodes.Count = 0 Then
+                        Select Case Me.OutputNodes.Count
+                            Case 0
+                                'Island
+                                Return False
+                            Case 1
+                                Return CType(OutputNodes.Item(1), Node).IsProcessChain
+                            Case Else
+                                Return False
+                        End Select
+                    ElseIf Me.InputNodes.Count = 1 Then
+                        Select Case Me.OutputNodes.Count
+                            Case 0
+                                Return True
+                            Case 1
+                                Return CType(OutputNodes.Item(1), Node).IsProcessChain
+                            Case Else
+                                Return False
+                        End Select
+                    Else
+                        Return False
+                    End If
+                Finally
+                    mbolInProcessChainCheck = False
+                End Try
             Else
                 Return Parent.IsProcessChain
             End If

@@ -139,4 +139,25 @@ Public Class GenerateJobsTests
         Assert.Contains("Take order", colTexts)
     End Sub
 
+    <Fact>
+    Public Sub GenerateSinglePageModelEndsOnTwoMapsThatFeedEachOther()
+        ' Goods and Cash pass between the two maps, as deliverables internal to the process.
+        Dim Internal As Action(Of MapPage) = Sub(p) p.Deliverables.Cast(Of Deliverable)().ToList().ForEach(Sub(d) d.InternalStatus = Deliverable.trInternalStatus.trInternal)
+        MakeMap(mFolder, "buy.vsdx", {"Buy goods"}, {"Cash", "Goods"}, {"Cash>Buy goods", "Buy goods>Goods"}, "Buy", Internal)
+        MakeMap(mFolder, "sell.vsdx", {"Sell goods"}, {"Goods", "Cash"}, {"Goods>Sell goods", "Sell goods>Cash"}, "Sell", Internal)
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        Dim strTarget As String = Path.Combine(mFolder, "model", "model.vsdx")
+        Directory.CreateDirectory(Path.GetDirectoryName(strTarget))
+
+        Dim e2eGD As New E2EGenerator
+        e2eGD.FullPathAndFileName = strTarget
+        e2eGD.GenerateE2EDiagram(False)
+
+        ' The two nodes form a ring, with no root node to grow a tree from and no end to make a chain.
+        Dim doc As Visio.Document = New Visio.Application().Documents.Open(strTarget)
+        Assert.Equal({"Complex Flows", "Process Islands", "Process Chains"}, doc.Pages.Cast(Of Visio.Page)().Select(Function(p) p.Name))
+        doc.Close()
+    End Sub
+
 End Class
