@@ -43,7 +43,7 @@ Public NotInheritable Class GenerateFileFromCatalogueLTPItem
         Me.FileRef = solutionXmlInterface.XmlDecodeString(Me.GetChildValue(itemNode, namespaceManager, "FileRef"))
 
         For Each pageNode As XmlNode In Me.GetChildNodes(itemNode, namespaceManager, "GeneratePageFromCatalogue")
-            Me._subItems.Add(New GeneratePageFromCatalogueLTPItem(pageNode, namespaceManager))
+            Me._subItems.Add(New GeneratePageFromCatalogueLTPItem(pageNode, namespaceManager, solutionXmlInterface))
         Next
 
     End Sub

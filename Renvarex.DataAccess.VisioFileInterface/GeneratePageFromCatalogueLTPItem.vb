@@ -37,8 +37,8 @@ Public NotInheritable Class GeneratePageFromCatalogueLTPItem
         Me.PageRef = pageRef
     End Sub
 
-    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager)
-        Me.PageRef = Me.GetChildValue(itemNode, namespaceManager, "PageRef")
+    Public Sub New(ByVal itemNode As XmlNode, ByVal namespaceManager As XmlNamespaceManager, ByVal solutionXmlInterface As SolutionXmlFileInterface)
+        Me.PageRef = solutionXmlInterface.XmlDecodeString(Me.GetChildValue(itemNode, namespaceManager, "PageRef"))
     End Sub
 
 #End Region

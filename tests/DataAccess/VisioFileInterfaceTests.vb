@@ -94,13 +94,14 @@ Public Class VisioFileInterfaceTests
 
         Using visioFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(file, FileAccess.ReadWrite, False)
             Dim ltp As New LoadTimeProcessingInterface(visioFile)
-            ltp.AddGeneratePageFromCatalogue("/maps/Café catalogue.xml", "Übersicht", "P1")
+            ltp.AddGeneratePageFromCatalogue("/maps/Café catalogue.xml", "Übersicht", "Größe")
             ltp.Save(visioFile)
         End Using
         Using visioFile As VisioFileInterface = VisioFileInterface.GetVisioFileInterface(file, FileAccess.Read, False)
             Dim catalogue = New LoadTimeProcessingInterface(visioFile).ReadGenerateFromCatalogue().Single()
             Assert.Equal("/maps/Café catalogue.xml", catalogue.CatalogueFileName)
             Assert.Equal("Übersicht", catalogue.ReadGenerateFileFromCatalogue().Single().FileRef)
+            Assert.Equal("Größe", catalogue.ReadGenerateFileFromCatalogue().Single().ReadGeneratePageFromCatalogue().Single().PageRef)
         End Using
     End Sub
 
