@@ -688,5 +688,5 @@ Public Class ProcessNavigatorConstants
     '8.08.01.02. New constants for HTML templates
     Public Const c_strHTMLSuffix = ".html"
     ' 12.17 Version update process
-    Public Const c_gstrLatestVersionURL As String = "http://updates.example/LatestRelease.xml"
+    Public Const c_gstrLatestVersionURL As String = "https://updates.example/LatestRelease.xml"
 End Class

@@ -627,7 +627,7 @@ Public Class ProcessNavigatorSupport
             ' Prohibiting DTDs makes a feed that contains one fail to load. The XmlException lands
             ' in the handler below and is reported as a problem checking for updates.
             settings.DtdProcessing = DtdProcessing.Prohibit
-            Using reader As XmlReader = XmlReader.Create("http://updates.example/LatestRelease.xml", settings)
+            Using reader As XmlReader = XmlReader.Create("https://updates.example/LatestRelease.xml", settings)
                 doc.Load(reader)
             End Using
             ' If the root path is absent, childNode is Nothing and the next line throws. That
