@@ -19,13 +19,17 @@ Public Class SVGPostProcessor
     _svgXDocument = XDocument.Load(_filename)
   End Sub
 
+  ''' <summary>The page's own group; First throws if the SVG has none.</summary>
+  Private Function ForegroundPageGroup() As XElement
+    Return _svgXDocument.Root.Elements(_svgNS + "g").First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage")
+  End Function
+
   Public Sub [Save]()
     _svgXDocument.Save(_filename)
   End Sub
 
   Public Sub ResetShapeMouseOvers()
-    ' First throws if the SVG has no foregroundPage group.
-    Dim mouseOvers = _svgXDocument.Root.Elements(_svgNS + "g").First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage")
+    Dim mouseOvers = ForegroundPageGroup()
     ' Linked shapes are wrapped in an anchor, so they sit one level deeper than unlinked ones.
     Dim groups = mouseOvers.Elements(_svgNS + "g").Concat(mouseOvers.Elements(_svgNS + "a").Elements(_svgNS + "g"))
     For Each g As XElement In groups
@@ -58,7 +62,7 @@ Public Class SVGPostProcessor
 
   Public Sub ResetShapeData(shapes As Shapes)
     Dim shape As Visio.Shape = Nothing, cell As Visio.Cell = Nothing
-    Dim mouseOvers = _svgXDocument.Root.Elements(_svgNS + "g").First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage")
+    Dim mouseOvers = ForegroundPageGroup()
     For Each svgShape In mouseOvers.Elements(_svgNS + "g").Concat(mouseOvers.Elements(_svgNS + "a").Elements(_svgNS + "g")).Where(Function(g) g.Element(_visioNS + "custProps") IsNot Nothing)
       Dim mastershapeID = svgShape.Attribute(_visioNS + "mID").Value
       ' The mID values must be shape IDs in the given Shapes collection, so it has to be the
@@ -142,9 +146,7 @@ Public Class SVGPostProcessor
   Public Sub ResetSVGHyperlinks(dataXmlFilename As String)
     Dim dataHyperLinks As Dictionary(Of String, HyperlinkData()) = ReadHyperlinksFromDataXML(dataXmlFilename)
 
-    For Each svgAnchor In _svgXDocument.Root.Elements(_svgNS + "g").
-                                            First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage").
-                                            Descendants(_svgNS + "a").Where(Function(a) a.Attribute(_xlinkNS + "href") IsNot Nothing)
+    For Each svgAnchor In ForegroundPageGroup().Descendants(_svgNS + "a").Where(Function(a) a.Attribute(_xlinkNS + "href") IsNot Nothing)
 
       Dim mastershapeID As String = svgAnchor.Element(_svgNS + "g").Attribute(_visioNS + "mID").Value
       Dim svgLinkId As String = Nothing
@@ -207,7 +209,7 @@ Public Class SVGPostProcessor
     Dim dghlinkextNS As XNamespace = "urn:schemas-microsoft-com:office:visio:dghlinkext"
     ' Shape IDs are unique only within a page, so only the page this SVG shows is read; its
     ' foreground page group carries the page's ID as its mID.
-    Dim pageID As String = _svgXDocument.Root.Elements(_svgNS + "g").First(Function(g) g.Attribute(_visioNS + "groupContext") IsNot Nothing AndAlso g.Attribute(_visioNS + "groupContext").Value = "foregroundPage").Attribute(_visioNS + "mID").Value
+    Dim pageID As String = ForegroundPageGroup().Attribute(_visioNS + "mID").Value
     Return xDoc.Root.Element("Pages").Elements("Page").Where(Function(p) p.Attribute("ID").Value = pageID).Elements("Shapes").Elements("Shape").
                      Where(Function(s) s.Element("Scratch") IsNot Nothing AndAlso s.Element("Scratch").Elements("B").Elements("SolutionXML").Elements(dghlinkextNS + "Hyperlinks").Any()).
                      Select(Function(s)
