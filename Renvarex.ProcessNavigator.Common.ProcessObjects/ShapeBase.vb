@@ -271,18 +271,15 @@ Public MustInherit Class ShapeBase
 			' Worked out from PageY on every read, so a moved shape gives its new position.
 			' Only the number before the first space is used, e.g. "85 mm" gives 85. With no
 			' space, or a failed conversion, the value is 0.
-			Dim dblPageYAsDouble As Double = -1.0
-			If dblPageYAsDouble = -1.0 Then
-				Try
-					dblPageYAsDouble = 0.0
-					If PageY.Contains(" ") = True Then
-						Dim strPart() As String = PageY.Split(" "c)
-						dblPageYAsDouble = strPart(0)
-					End If
-				Catch ex As Exception
-					'Do nothing
-				End Try
-			End If
+			Dim dblPageYAsDouble As Double = 0.0
+			Try
+				If PageY.Contains(" ") = True Then
+					Dim strPart() As String = PageY.Split(" "c)
+					dblPageYAsDouble = strPart(0)
+				End If
+			Catch ex As Exception
+				'Do nothing
+			End Try
 			Return dblPageYAsDouble
 		End Get
 	End Property
@@ -291,18 +288,15 @@ Public MustInherit Class ShapeBase
 		Get
 			' Worked out on every read with the same parsing as PageYAsDouble, e.g. "40 mm"
 			' gives 40.
-			Dim dblPageXAsDouble As Double = -1.0
-			If dblPageXAsDouble = -1.0 Then
-				Try
-					dblPageXAsDouble = 0.0
-					If PageX.Contains(" ") = True Then
-						Dim strPart() As String = PageX.Split(" "c)
-						dblPageXAsDouble = strPart(0)
-					End If
-				Catch ex As Exception
-					'Do nothing
-				End Try
-			End If
+			Dim dblPageXAsDouble As Double = 0.0
+			Try
+				If PageX.Contains(" ") = True Then
+					Dim strPart() As String = PageX.Split(" "c)
+					dblPageXAsDouble = strPart(0)
+				End If
+			Catch ex As Exception
+				'Do nothing
+			End Try
 			Return dblPageXAsDouble
 		End Get
 	End Property
