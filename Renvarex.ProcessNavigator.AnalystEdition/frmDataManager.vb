@@ -216,7 +216,8 @@ Public Class frmDataManager
             ' Files and folders are told apart only by the node text ending in the registered
             ' extension, or in VSDX beside VSDM maps as PopulateFolderAndFileList lists them,
             ' ignoring case. Any other node is treated as a folder.
-            If objTreeNode.Text.ToLower.EndsWith(String.Format(".{0}", VisioSupport.GetRegisteredVisioDocExtension(False, "").ToLower)) OrElse (VisioSupport.GetRegisteredVisioDocExtension(False, "") = "VSDM" AndAlso objTreeNode.Text.ToLower.EndsWith(".vsdx")) Then
+            Dim strExtension As String = VisioSupport.GetRegisteredVisioDocExtension(False, "")
+            If objTreeNode.Text.ToLower.EndsWith(String.Format(".{0}", strExtension.ToLower)) OrElse (strExtension = "VSDM" AndAlso objTreeNode.Text.ToLower.EndsWith(".vsdx")) Then
                 If bolIncludeFiles Then
                     colChosenFoldersAndFiles.Add(objTreeNode.Name)
                 End If
@@ -302,11 +303,7 @@ Public Class frmDataManager
         objPropertyTypeNode = objPropertyNode.Nodes(strObjectName)
         Dim strDisplayType As String = "String"
         Select Case strPropertyType
-            Case "Boolean" : strDisplayType = "Boolean"
-            Case "Currency" : strDisplayType = "Currency"
-            Case "Date" : strDisplayType = "Date"
-            Case "Duration" : strDisplayType = "Duration"
-            Case "Number" : strDisplayType = "Number"
+            Case "Boolean", "Currency", "Date", "Duration", "Number" : strDisplayType = strPropertyType
         End Select
         If Not objPropertyTypeNode.Nodes.ContainsKey(strObjectName & ":" & strForm & ":" & strDisplayType) Then objPropertyTypeNode.Nodes.Add(strObjectName & ":" & strForm & ":" & strDisplayType, strForm & ":" & strDisplayType)
         tvwProperties.Sort()
