@@ -929,7 +929,9 @@ Public Class Map
         If strReplace = "" Then
 
             For Each mpgMapPage As MapPage In MapPages
-                For Each shpShapeVisio In mpgMapPage.Source.Shapes
+                ' Walked from the last shape back, so a deletion does not move a shape not yet visited.
+                For intShape As Integer = mpgMapPage.Source.Shapes.Count To 1 Step -1
+                    shpShapeVisio = mpgMapPage.Source.Shapes(intShape)
                     If Not (shpShapeVisio.Master Is Nothing) Then
                         If MasterMatches(shpShapeVisio.Master, strFind, blnReplaceVariants) Then
                             gProcessModel.EventProgress.RaiseDisplayProgressMessage("Deleting " & shpShapeVisio.Text, MessageStatus.trMedium)

@@ -829,8 +829,17 @@ Public Class IVShapes
         End Get
     End Property
 
+    ''' <summary>As Visio's, walks the live collection by index: a shape deleted on the way moves the next one into its place.</summary>
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return mList.ToArray().GetEnumerator()
+        Return LiveShapes().GetEnumerator()
+    End Function
+
+    Private Iterator Function LiveShapes() As IEnumerable(Of Shape)
+        Dim intIndex As Integer = 0
+        Do While intIndex < mList.Count
+            Yield mList(intIndex)
+            intIndex += 1
+        Loop
     End Function
 
     Friend Function OwnerPage() As Page

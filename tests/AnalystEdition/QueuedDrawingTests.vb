@@ -101,6 +101,25 @@ Public Class QueuedDrawingTests
         Assert.Equal("", String.Join(Environment.NewLine, mcolProblems))
     End Sub
 
+    <Fact>
+    Public Sub ReplaceShapesWithNoReplacementDeletesEveryShapeOfTheMaster()
+        Dim strMap As String = MakeMap(mFolder, "order.vsdx", {"Approve order"}, {"Order", "Invoice"})
+        gProcessObjects.CloseVisio()
+        LoadMaps(mFolder)
+        Dim strStencil As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Process Navigator", "Templates and Stencils", "Renvarex", "Renvarex Process Map.vssx")
+        Dim colJobs As New Collection
+        colJobs.Add(New ReplaceShapeJobItem(New ListViewItem({"Deliverable", "", "True", "False", strStencil})))
+
+        Dim objUpdate As New clsFileUpdate
+        objUpdate.ReplaceShapes(colJobs, strStencil, False, "")
+        OpenInVisio(strMap)
+
+        Dim appVisio As New Visio.Application
+        Dim docMap As Visio.Document = appVisio.Documents.Open(strMap)
+        Assert.Equal({"Activity", "ApprovalLock"}, docMap.Pages(1).Shapes.Cast(Of Visio.Shape)().Where(Function(s) s.Master IsNot Nothing).Select(Function(s) s.Master.Name).OrderBy(Function(s) s))
+        appVisio.Quit()
+    End Sub
+
     ''' <summary>
     ''' Generate from Excel on a workbook of two activities, the second following the first, in a plain run with the
     ''' add-in registered: the Visio the job starts to save the new map connects it, and it draws the map from the
