@@ -247,8 +247,8 @@ Partial Friend Class frmMain
             gEventProgress.RaiseDisplayProgressMessage("Upgrade template to Visio 2013-2016 VSTM cancelled.", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium)
             Return
         End If
-        ' There is no Catch here, so an exception propagates to the caller after the Finally
-        ' restores interaction and file-change processing.
+        ' A failure is reported and ends the progress; the Finally restores interaction and
+        ' file-change processing.
         Try
             EnableInteraction(False)
 
@@ -310,6 +310,9 @@ Partial Friend Class frmMain
             End If
 
             gEventProgress.RaiseProgressEnd("Completed upgrading template to Visio 2013-2016 " & strVSTM, Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, False)
+        Catch ex As Exception
+            gEventProgress.RaiseUnanticipatedException("General error while upgrading template to Visio 2013-2016 VSTM.", ex)
+            gEventProgress.RaiseProgressEnd("", Common.Helper.ProcessNavigatorConstants.MessageStatus.trMedium, True)
         Finally
             If ProcessNavigatorSupport.RunMode <> ProcessNavigatorConstants.enumRunMode.trWindowsNonUserInteractive Then gfrmMainMDI.ProcessFileChanges = True
             EnableInteraction(True)

@@ -250,6 +250,20 @@ Public Class StartAndMapListTests
         Assert.Empty(mcolProblems)
     End Sub
 
+    <Fact>
+    Public Sub UpgradeTemplateThatCannotBeReadIsReportedAndEndsItsProgress()
+        LoadMaps(mFolder)
+        Dim strTemplate As String = Path.Combine(mFolder, "Old.vtx")
+        File.WriteAllText(strTemplate, "not a template")
+
+        Using tmr As Timer = AnswerFileDialog(strTemplate)
+            mdlMain.gfrmMainMDI.mnuVSTMUpgrade.PerformClick()
+        End Using
+
+        Assert.Contains(mcolProblems, Function(s) s.StartsWith("General error while upgrading template"))
+        Assert.Equal(0, GetType(frmMain).GetField("mBeginCount", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mdlMain.gfrmMainMDI))
+    End Sub
+
     Private Function Row(ByVal strMap As String) As ListViewItem
         Return mdlMain.gfrmMainMDI.lvwMaps.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(lvi) lvi.SubItems(7).Text = strMap)
     End Function
