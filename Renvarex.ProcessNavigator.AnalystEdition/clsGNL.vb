@@ -253,6 +253,7 @@ Public Class clsGNL
                                         Do While lngDeliverableCount <= colDeliverables.Count And Not blnCancel
                                             objDeliverable = CType(colDeliverables(lngDeliverableCount), Deliverable)
                                             ProcessNavigatorSupport.DoEvents()
+                                            blnCancel = gEventProgress.Cancelled
                                             vtpi.AddSetDeliverableTypeCell("Input", objDeliverable.UniqueID)
                                             blnDeliverableExists = False
                                             If objNewPage.Deliverables.Count > 0 Then
@@ -321,6 +322,7 @@ Public Class clsGNL
                                         Do While lngDeliverableCount <= colDeliverables.Count And Not blnCancel
                                             objDeliverable = CType(colDeliverables(lngDeliverableCount), Deliverable)
                                             ProcessNavigatorSupport.DoEvents()
+                                            blnCancel = gEventProgress.Cancelled
                                             vtpi.AddSetDeliverableTypeCell("Output", objDeliverable.UniqueID)
                                             blnDeliverableExists = False
                                             If objNewPage.Deliverables.Count > 0 Then
@@ -403,6 +405,7 @@ Public Class clsGNL
                         intWorkCompleted += lngRemainingWork
                     End Try
                 Next
+                blnCancel = gEventProgress.Cancelled
                 If Not blnCancel Then
                     gEventProgress.RaiseProgressIncrement("Laying out shapes", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                     objNewPage.LayoutShapes()

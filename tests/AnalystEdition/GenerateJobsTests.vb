@@ -90,6 +90,28 @@ Public Class GenerateJobsTests
     End Sub
 
     <Fact>
+    Public Sub GenerateNextLevelCancelledOnItsFirstStepSavesNoActivity()
+        Dim strSell As String = MakeTwoLevels()
+        LoadMaps(mFolder)
+        Dim strTarget As String = Path.Combine(mFolder, "next", "level.vsdm")
+        ' The progress window's Cancel button, pressed as the target page is made.
+        Dim Cancel As HelperEventProgress.ProgressIncrementEventHandler = Sub(s, m, o) gEventProgress.CancelRequested()
+        AddHandler gEventProgress.ProgressIncrement, Cancel
+
+        Dim objGNL As New clsGNL
+        objGNL.MapPages = New Collection From {gProcessObjects.Maps.Item(strSell).MapPages(1)}
+        objGNL.FullPathAndFileName = strTarget
+        objGNL.PageName = "Map Page-1"
+        Try
+            objGNL.GenerateNextLevel()
+        Finally
+            RemoveHandler gEventProgress.ProgressIncrement, Cancel
+        End Try
+
+        Assert.False(File.Exists(strTarget) AndAlso ShapeTexts(strTarget).Contains("Sell"))
+    End Sub
+
+    <Fact>
     Public Sub GenerateNextLevelQueuesABackButtonOnEverySelectedPageOfAMap()
         Dim strBuy As String = MakeMap(mFolder, "buy.vsdx", {"Order stock"}, {}, strNode:="Buy", onPage:=Sub(p) p.ParentMap.CreatePage("Page-2").CreateNode("Pay"))
         LoadMaps(mFolder)
