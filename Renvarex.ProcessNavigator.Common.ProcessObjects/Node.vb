@@ -2203,6 +2203,8 @@ Public Class Node
         Dim bolOldValue As Boolean
         Dim strFormula As String
         Dim bolNewValue As Boolean
+        ' The formula is set in local syntax, whose list separator is the culture's.
+        Dim objTextInfo As TextInfo = CultureInfo.CurrentCulture.TextInfo
 
         Try
             bolOldValue = False ' whether shape had originally approved or not
@@ -2235,9 +2237,9 @@ Public Class Node
                     ' absent cell.
                     Me.Source.AddNamedRow(Visio.VisSectionIndices.visSectionProp, strAllAuthorisers(x), 0)
                 End If
-                strFormula = strFormula & "OR(STRSAME(Prop." & strAllAuthorisers(x) & "," & Chr(34) & strApprovalDesignator & Chr(34) & ",TRUE),STRSAME(Prop." & strAllAuthorisers(x) & "," & Chr(34) & strApprovalNotNeeded & Chr(34) & ",TRUE))"
+                strFormula = strFormula & "OR(STRSAME(Prop." & strAllAuthorisers(x) & objTextInfo.ListSeparator & Chr(34) & strApprovalDesignator & Chr(34) & objTextInfo.ListSeparator & "TRUE)" & objTextInfo.ListSeparator & "STRSAME(Prop." & strAllAuthorisers(x) & objTextInfo.ListSeparator & Chr(34) & strApprovalNotNeeded & Chr(34) & objTextInfo.ListSeparator & "TRUE))"
                 If x < strAllAuthorisers.GetUpperBound(0) Then
-                    strFormula = strFormula & ","
+                    strFormula = strFormula & objTextInfo.ListSeparator
                 End If
             Next
             strFormula = strFormula & "))"
