@@ -256,7 +256,7 @@ Partial Friend Class frmMain
             gEventProgress.RaiseDisplayProgressMessage("Completed Refreshing Excel Files", ProcessNavigatorConstants.MessageStatus.trLow)
 
         Catch ioex As IO.IOException
-
+            gEventProgress.RaiseAnticipatedExceptionFromString(ioex.Message, "Check that the Excel files and their folders can be read, then try refreshing Excel files again.")
         Catch ex As Exception
             gEventProgress.RaiseUnanticipatedException("General error when Refreshing Excel Files.", ex)
         End Try

@@ -168,6 +168,16 @@ Public Class ModelJobsTests
     End Sub
 
     <Fact>
+    Public Sub RefreshExcelFilesOfARootThatIsGoneIsReported()
+        LoadMaps(mFolder)
+        ProcessNavigatorSupport.MultiMapRoot(True) = Path.Combine(mFolder, "Gone")
+
+        mdlMain.gfrmMainMDI.mnuRefreshExcelFiles.PerformClick()
+
+        Assert.Contains(mcolProblems, Function(s) s.Contains(Path.Combine(mFolder, "Gone")))
+    End Sub
+
+    <Fact>
     Public Sub CreateDataManagerWritesARowPerActivityOfTheChosenMaps()
         Dim strRoot As String = Path.Combine(mFolder, "Library")
         ' The node has a Cost with no value yet.
