@@ -135,7 +135,6 @@ Public Class clsGNL
         End Set
     End Property
     Friend Sub GenerateNextLevel()
-        Dim blnCancel As Boolean
         Dim intWorkCompleted As Integer
         Dim vsi As VisioFileInterface = Nothing
         Dim vtpi As LoadTimeProcessingInterface = Nothing
@@ -250,10 +249,9 @@ Public Class clsGNL
                                     colDeliverables = objMapPage.PageInputs
                                     lngDeliverableCount = 1
                                     If colDeliverables IsNot Nothing Then
-                                        Do While lngDeliverableCount <= colDeliverables.Count And Not blnCancel
+                                        Do While lngDeliverableCount <= colDeliverables.Count And Not gEventProgress.Cancelled
                                             objDeliverable = CType(colDeliverables(lngDeliverableCount), Deliverable)
                                             ProcessNavigatorSupport.DoEvents()
-                                            blnCancel = gEventProgress.Cancelled
                                             vtpi.AddSetDeliverableTypeCell("Input", objDeliverable.UniqueID)
                                             blnDeliverableExists = False
                                             If objNewPage.Deliverables.Count > 0 Then
@@ -319,10 +317,9 @@ Public Class clsGNL
                                     colDeliverables = objMapPage.PageOutputs
                                     lngDeliverableCount = 1
                                     If colDeliverables IsNot Nothing Then
-                                        Do While lngDeliverableCount <= colDeliverables.Count And Not blnCancel
+                                        Do While lngDeliverableCount <= colDeliverables.Count And Not gEventProgress.Cancelled
                                             objDeliverable = CType(colDeliverables(lngDeliverableCount), Deliverable)
                                             ProcessNavigatorSupport.DoEvents()
-                                            blnCancel = gEventProgress.Cancelled
                                             vtpi.AddSetDeliverableTypeCell("Output", objDeliverable.UniqueID)
                                             blnDeliverableExists = False
                                             If objNewPage.Deliverables.Count > 0 Then
@@ -405,14 +402,11 @@ Public Class clsGNL
                         intWorkCompleted += lngRemainingWork
                     End Try
                 Next
-                blnCancel = gEventProgress.Cancelled
-                If Not blnCancel Then
+                If Not gEventProgress.Cancelled Then
                     gEventProgress.RaiseProgressIncrement("Laying out shapes", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                     objNewPage.LayoutShapes()
                     gEventProgress.RaiseProgressIncrement("Saving", ProcessNavigatorConstants.MessageStatus.trLow, Nothing)
                     objNewPage.ParentMap.Save()
-                Else
-                    blnCancel = True
                 End If
                 ' Once the map is saved it is removed from the loaded maps, so it is not held open
                 ' after the run.
@@ -445,7 +439,6 @@ Public Class clsGNL
         Catch exE As Exception
             gEventProgress.RaiseUnanticipatedException("An error has occurred generating the next level.", exE)
         Finally
-            ' The final message depends on gEventProgress.Cancelled rather than blnCancel.
             If gEventProgress.Cancelled Then
                 gEventProgress.RaiseProgressEnd("Generate Next Level cancelled by user.", ProcessNavigatorConstants.MessageStatus.trLow, False)
             Else
